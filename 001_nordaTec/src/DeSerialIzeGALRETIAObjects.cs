@@ -1,7 +1,7 @@
 using System;
 using System.IdentityModel.Tokens.Jwt;
 using System.Text.Json;
-using galretiaCore.VehChk;
+using ctxCore.VehChk;
 
 namespace nordaTec
 {

@@ -1,4 +1,4 @@
-using galretiaCore.Models;
+using ctxCore.Models;
 
 using System.Net.Http.Headers;
 

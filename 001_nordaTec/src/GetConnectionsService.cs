@@ -1032,7 +1032,7 @@ namespace nordaTec
                 }               
                 else
                 {
-                    if (response.StatusCode==HttpStatusCode.Processing)
+                    if (response.StatusCode==(HttpStatusCode)102)
                     {
                         return 0;
                     }

@@ -1,4 +1,4 @@
-using galretiaCore.Models;
+using ctxCore.Models;
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -28,7 +28,7 @@ namespace nordaTec
         public HttpClient OfficeClient { get; private set; }
         public GraphServiceClient GraphClient { get; private set; }
 
-        public galretiaCore.Models.galretiaProxy AppProxy { get; set; }
+        public ctxCore.Models.ctxProxy AppProxy { get; set; }
 
         public string OfficeInstance { get; set; } = "https://login.microsoftonline.com/";
       

@@ -3,7 +3,7 @@ using System.Collections.Generic;
 using System.Security.Cryptography;
 using System.Linq;
 using System.Text;
-using galretiaCore.Models;
+using ctxCore.Models;
 using System.IdentityModel.Tokens.Jwt;
 
 namespace nordaTec

@@ -12,7 +12,6 @@ using Microsoft.Identity.Client.Desktop;
 using System.Security.Cryptography;
 using System.IdentityModel.Tokens.Jwt;
 using System.Security.Claims;
-using ctxCore.Utils;
 using System.Runtime;
 using System.Text.Json;
 using nordaTec;

@@ -1,5 +1,4 @@
-using galretiaCore.Events;
-using galretiaCore.Models;
+using ctxCore.Models;
 using Microsoft.IdentityModel.Tokens;
 using System;
 using System.Net;

@@ -1,11 +1,11 @@
-using galretiaCore;
+using ctxCore;
 using nordaTec;
 using Microsoft.AspNetCore.SignalR.Client;
 using Microsoft.AspNetCore.Http.Connections;
 using System.Text;
 using System.Text.Json;
 using System.Net.Http.Headers;
-using galretiaCore.Models;
+using ctxCore.Models;
 using System.ComponentModel.Design;
 
 namespace nordaTec

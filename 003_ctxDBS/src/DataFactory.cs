@@ -780,7 +780,7 @@ namespace ctxDBS
             }
         }
 
-        public async Task<DataTable> GetDataTableFromProcAsync(string procName, string tbName, List<SimpleParam> prms)
+        public async Task<DataTable> GetDataTableFromProcAsync(string procName, string tbName, List<SimpleParam> prms = null)
         {
             try
             {

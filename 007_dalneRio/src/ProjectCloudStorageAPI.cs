@@ -6,7 +6,7 @@ using System.Net.Http;
 using System.Net.Http.Headers;
 using System.Text.Json;
 using System.Threading.Tasks;
-using galretiaCore.Models;
+using ctxCore.Models;
 
 namespace dalneRio
 {

@@ -1,7 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.IO;
-using galretiaCore.Models;
+using ctxCore.Models;
 namespace dalneRio
 {
     public class ProjectLocalStorage

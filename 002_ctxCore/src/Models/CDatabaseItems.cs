@@ -1,7 +1,4 @@
 using System;
-using ctxCore.CTXUtils;
-using ctxCore.SpatialTools;
-using ctxCore.DataBaseUtils;
 using ctxCore.CtxModels;
 using ctxCore.Models;
 

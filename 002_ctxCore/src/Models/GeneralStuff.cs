@@ -1,8 +1,5 @@
-using ctxCore.CTXUtils;
 using System;
 using System.Collections.Generic;
-using ctxCore.DataBaseUtils;
-using ctxCore.SpatialTools;
 using ctxCore.CtxModels;
 
 namespace ctxCore.Models {

@@ -1,5 +1,3 @@
-using ctxCore.CTXUtils;
-using ctxCore.DataBaseUtils;
 using System;
 using System.Collections.Generic;
 

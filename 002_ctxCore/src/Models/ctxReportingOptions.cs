@@ -31,6 +31,14 @@ namespace ctxCore.Models
             Passengers = 22,
             Patients = 28,
             PersonAttendants = 29,
+            // Report kinds, the engine's numbering plus 30 so no stored value is shared.
+            QuickReport = 30,
+            ctxWrite = 31,
+            XtraReport = 32,
+            TodaysItemsReport = 34,
+            BuildInvoicesReport = 35,
+            Letters = 39,
+            ReportFromGenealWorkspace = 40,
 
         };
 

@@ -1,5 +1,5 @@
-using galretiaCore.GalretiaModels;
-using static galretiaCore.GalretiaModels.galretiaConstants;
+using ctxCore.CtxModels;
+using static ctxCore.CtxModels.ctxConstants;
 using System.Collections.Generic;
 
 namespace telriNex.Models
@@ -72,7 +72,7 @@ namespace telriNex.Models
     public class AppSetting
     {
         public long SettingsId { get; set; }
-        public galretiaUserSettingTypes SettingsType { get; set; }
+        public ctxUserSettingTypes SettingsType { get; set; }
         public string SettingValue { get; set; } = "";
         public string StaffGroup { get; set; } = "";
     }

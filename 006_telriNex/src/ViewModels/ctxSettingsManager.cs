@@ -900,7 +900,7 @@ namespace telriNex.ViewModels
         /// </summary>
         /// <param name="ws">A sql workspace object (base type but derived for system and imports standard)</param>
         /// <returns></returns>
-        public async Task<bool> RefreshWorkspace(ctxSQLWorkspace ws)
+        public async Task<bool> RefreshWorkspace(galretiaSQLWorkspace ws)
         {
             try
             {
@@ -988,7 +988,7 @@ namespace telriNex.ViewModels
                     return ans;
                 // Only the system workspace is refreshed here. Other workspaces must be passed to
                 // RefreshWorkspace separately.
-                ctxSystemSQLWorkspace ws = new ctxSystemSQLWorkspace();
+                galretiaSystemSQLWorkspace ws = new galretiaSystemSQLWorkspace();
                 ans = await this.RefreshWorkspace(ws);
                 return ans;
             }
