@@ -115,13 +115,11 @@ namespace Intuit.Ipp.Data
 
     public abstract class Transaction : IntuitEntity
     {
-        public string DocNumber { get; set; }
         public DateTime TxnDate { get; set; }
         [JsonIgnore] public bool TxnDateSpecified { get; set; }
         public ReferenceType CustomerRef { get; set; }
         public ReferenceType SalesTermRef { get; set; }
         public Line[] Line { get; set; }
-        public decimal TotalAmt { get; set; }
     }
 
     public class Invoice : Transaction { }
