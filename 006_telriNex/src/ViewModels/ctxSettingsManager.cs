@@ -148,12 +148,12 @@ namespace telriNex.ViewModels
                 List<SimpleParam> lP = new List<SimpleParam>();
                 p = new SimpleParam();
                 // The parameter name must match the one declared by
-                // ctxSys_System.GroupSystemSettings.
+                // galretiaSys_System.GroupSystemSettings.
                 p.ParamName = "@Gp";
                 p.ParamType = "varchar(50)";
                 p.ParamValue = Gp;
                 lP.Add(p);
-                d = await DbFactory.GetDataTableFromProcAsync("ctxSys_System.GroupSystemSettings", "Settings", lP);
+                d = await DbFactory.GetDataTableFromProcAsync("galretiaSys_System.GroupSystemSettings", "Settings", lP);
                 if (d != null && d.Rows.Count > 0)
                 {
                     // The list is replaced, not appended to, only once rows have arrived. A reload
@@ -195,7 +195,7 @@ namespace telriNex.ViewModels
             {
                 bool ans = false;
                 DataTable d = null;
-                d = await DbFactory.GetDataTableFromProcAsync("ctxSys_System.AllSystemCodes", "ctCodes");
+                d = await DbFactory.GetDataTableFromProcAsync("galretiaSys_System.AllSystemCodes", "ctCodes");
                 if (d != null && d.Rows.Count > 0)
                 {
                     AppCodes = new List<AppCode>();
@@ -258,7 +258,7 @@ namespace telriNex.ViewModels
                 rec.Value = "0";
                 rec.ctRules = "";
                 this.AllChargeRates.Add(rec);
-                d = await DbFactory.GetDataTableFromProcAsync("ctxSys_System.AllSystemChargeRates", "ctRates");
+                d = await DbFactory.GetDataTableFromProcAsync("galretiaSys_System.AllSystemChargeRates", "ctRates");
                 if (d != null && d.Rows.Count > 0)
                 {
                     foreach (DataRow r in d.Rows)
@@ -303,7 +303,7 @@ namespace telriNex.ViewModels
             {
                 bool ans = false;
                 DataTable d = null;
-                d = await DbFactory.GetDataTableFromProcAsync("ctxSys_System.AllSystemServices", "ctServices");
+                d = await DbFactory.GetDataTableFromProcAsync("galretiaSys_System.AllSystemServices", "ctServices");
                 if (d != null && d.Rows.Count > 0)
                 {
                     AppServices = new List<ServiceItem>();
@@ -359,7 +359,7 @@ namespace telriNex.ViewModels
             {
                 bool ans = false;
                 DataTable d = null;
-                d = await DbFactory.GetDataTableFromProcAsync("ctxSys_System.AllSystemZones", "ctzones");
+                d = await DbFactory.GetDataTableFromProcAsync("galretiaSys_System.AllSystemZones", "ctzones");
                 if (d != null && d.Rows.Count > 0)
                 {
                     // The list is replaced only when rows arrive. Otherwise earlier zones remain.
@@ -403,7 +403,7 @@ namespace telriNex.ViewModels
                 p.ParamType = "bigint";
                 p.ParamValue = stfId;
                 lP.Add(p);
-                d = await DbFactory.GetDataTableFromProcAsync("ctxSys_System.AllUserPrefs", "prefs", lP);
+                d = await DbFactory.GetDataTableFromProcAsync("galretiaSys_System.AllUserPrefs", "prefs", lP);
                 if (d != null && d.Rows.Count > 0)
                 {
                     // With no rows, AppPrefs keeps its earlier value (possibly null).
@@ -479,7 +479,7 @@ namespace telriNex.ViewModels
                 // The enum value is passed as the int type key.
                 p.ParamValue = tp;
                 lP.Add(p);
-                bool ans = await DbFactory.ctxRunStoredProcAsync("ctxSys_System.UpsertGroupSetting", lP);
+                bool ans = await DbFactory.ctxRunStoredProcAsync("galretiaSys_System.UpsertGroupSetting", lP);
                 // DbFactory errors are copied into SystemErrors but not cleared here. They stay on
                 // the factory and are seen again by later ErrorCount checks.
                 if (DbFactory.ErrorCount() > 0)
@@ -529,7 +529,7 @@ namespace telriNex.ViewModels
                 p.ParamType = "int";
                 p.ParamValue = tp;
                 lP.Add(p);
-                bool ans = await DbFactory.ctxRunStoredProcAsync("ctxSys_System.UpsertUserPreference", lP);
+                bool ans = await DbFactory.ctxRunStoredProcAsync("galretiaSys_System.UpsertUserPreference", lP);
                 if (DbFactory.ErrorCount() > 0)
                     SystemErrors.AddLotsOfErrors(DbFactory.MyErrors);
                 return ans;
@@ -703,7 +703,7 @@ namespace telriNex.ViewModels
                 p.ParamValue = inf.GeneralOptions;
                 lP.Add(p);
                 // As with the setting writes, factory errors are copied but not cleared.
-                bool ans = await DbFactory.ctxRunStoredProcAsync("ctxSys_System.UpsertAppSystemInfo", lP);
+                bool ans = await DbFactory.ctxRunStoredProcAsync("galretiaSys_System.UpsertAppSystemInfo", lP);
                 if (DbFactory.ErrorCount() > 0)
                     SystemErrors.AddLotsOfErrors(DbFactory.MyErrors);
                 return ans;
