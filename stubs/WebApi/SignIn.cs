@@ -1,32 +1,61 @@
-// Part of the web stand-in (see Program.cs): Azure AD B2C sign-in as MSAL uses it. Authority
-// https://{host}/tfp/{tenant}/{policy}: the OpenID discovery document, the authorize page
-// (sign-in; the policies whose name holds "reset" set a new password, those holding "edit" change
-// the name), and the token endpoint (authorization code with PKCE, refresh_token). Tokens are
-// HS256 JWTs carrying the claims a B2C ID token carries; client_info names the account
-// "{oid}-{policy}" as B2C does.
+// Part of the web stand-in (see Program.cs): sign-in as MSAL uses it, for Azure AD B2C (authority
+// https://{host}/tfp/{tenant}/{policy}; the policies whose name holds "reset" set a new password,
+// those holding "edit" change the name) and for Entra ID (authority https://{host}/{tenant}, the
+// Microsoft 365 sign-in, with the instance discovery MSAL asks for). Each serves the OpenID
+// discovery document, the authorize page and the token endpoint (authorization code with PKCE,
+// refresh_token). Tokens are HS256 JWTs carrying the claims the real ID tokens carry; client_info
+// names the account as each service does (B2C: "{oid}-{policy}").
 using System.Collections.Concurrent;
 using System.Net;
 using System.Text.Json.Nodes;
 
 namespace WebApi
 {
-    static class B2C
+    static class SignIn
     {
         record Grant(string UserRef, string ClientId, string Redirect, string Challenge, string Scope, string Nonce, DateTime Expires);
         static readonly ConcurrentDictionary<string, Grant> codes = new();
 
-        static bool KnownClient(State st, string clientId) =>
-            st.Data["B2CConfigs"].AsObject().Any(c => (string)c.Value["ClientId"] == clientId);
+        /// <summary>The policy of a B2C request; null for Entra ID.</summary>
+        static string Policy(HttpRequest r) => (string)r.RouteValues["policy"];
+
+        /// <summary>Whether the client id is registered: with a B2C configuration, or with the Entra tenant
+        /// the request names (its id, its domain, or "organizations"/"common").</summary>
+        static bool KnownClient(State st, HttpRequest r, string clientId)
+        {
+            if (Policy(r) != null) return st.Data["B2CConfigs"].AsObject().Any(c => (string)c.Value["ClientId"] == clientId);
+            var entra = st.Data["Entra"];
+            var tenant = ((string)r.RouteValues["tenant"]).ToLowerInvariant();
+            return (tenant == (string)entra["TenantId"] || tenant == (string)entra["Domain"] || tenant is "organizations" or "common")
+                   && entra["ClientIds"].AsArray().Any(c => (string)c == clientId);
+        }
 
         public static void Map(WebApplication app, State st)
         {
-            var g = app.MapGroup("/tfp/{tenant}/{policy}");
-            g.MapGet("/v2.0/.well-known/openid-configuration", (HttpRequest r, string tenant, string policy) =>
+            MapFlow(app.MapGroup("/tfp/{tenant}/{policy}"), st);
+            MapFlow(app.MapGroup("/{tenant}"), st);
+
+            // MSAL's instance discovery for an Entra ID authority on an unknown host.
+            app.MapGet("/common/discovery/instance", (HttpRequest r) => Http.Json(new JsonObject
             {
-                var auth = $"{r.BaseUrl()}/tfp/{tenant}/{policy}";
+                ["tenant_discovery_endpoint"] = $"{r.BaseUrl()}/common/v2.0/.well-known/openid-configuration",
+                ["api-version"] = "1.1",
+                ["metadata"] = new JsonArray(new JsonObject
+                {
+                    ["preferred_network"] = r.Host.ToString(), ["preferred_cache"] = r.Host.ToString(),
+                    ["aliases"] = new JsonArray(r.Host.ToString())
+                })
+            }));
+        }
+
+        static void MapFlow(RouteGroupBuilder g, State st)
+        {
+            g.MapGet("/v2.0/.well-known/openid-configuration", (HttpRequest r) =>
+            {
+                var auth = r.BaseUrl() + r.Path.Value.Substring(0, r.Path.Value.IndexOf("/v2.0/"));
                 return Http.Json(new JsonObject
                 {
-                    ["issuer"] = $"{r.BaseUrl()}/{st.Data["TenantId"]}/v2.0/",
+                    ["issuer"] = $"{r.BaseUrl()}/{TenantId(st, r)}/v2.0/",
                     ["authorization_endpoint"] = auth + "/oauth2/v2.0/authorize",
                     ["token_endpoint"] = auth + "/oauth2/v2.0/token",
                     ["end_session_endpoint"] = auth + "/oauth2/v2.0/logout",
@@ -36,25 +65,26 @@ namespace WebApi
                     ["subject_types_supported"] = new JsonArray("pairwise"),
                     ["id_token_signing_alg_values_supported"] = new JsonArray("HS256"),
                     ["token_endpoint_auth_methods_supported"] = new JsonArray("none"),
-                    ["claims_supported"] = new JsonArray("sub", "oid", "name", "given_name", "family_name", "emails", "tfp", "nonce")
+                    ["claims_supported"] = new JsonArray("sub", "oid", "tid", "name", "given_name", "family_name", "emails", "preferred_username", "tfp", "nonce")
                 });
             });
 
-            g.MapGet("/oauth2/v2.0/authorize", (HttpRequest r, string policy) =>
+            g.MapGet("/oauth2/v2.0/authorize", (HttpRequest r) =>
             {
                 var q = r.Query.ToDictionary(k => k.Key, k => k.Value.ToString());
-                if (!KnownClient(st, q.GetValueOrDefault("client_id")) || string.IsNullOrEmpty(q.GetValueOrDefault("redirect_uri")))
-                    return Results.Content("<html><body>AADB2C90117: unknown client or redirect.</body></html>", "text/html", null, 400);
-                return Page(q, policy, "");
+                if (!KnownClient(st, r, q.GetValueOrDefault("client_id")) || string.IsNullOrEmpty(q.GetValueOrDefault("redirect_uri")))
+                    return Results.Content("<html><body>Unknown client or redirect.</body></html>", "text/html", null, 400);
+                return Page(q, Policy(r), "");
             });
 
-            g.MapPost("/oauth2/v2.0/authorize", async (HttpRequest r, string policy) =>
+            g.MapPost("/oauth2/v2.0/authorize", async (HttpRequest r) =>
             {
+                var policy = Policy(r);
                 var form = await r.ReadFormAsync();
                 var q = form.ToDictionary(k => k.Key, k => k.Value.ToString());
                 var redirect = q.GetValueOrDefault("redirect_uri");
-                if (!KnownClient(st, q.GetValueOrDefault("client_id")) || string.IsNullOrEmpty(redirect))
-                    return Results.Content("<html><body>AADB2C90117: unknown client or redirect.</body></html>", "text/html", null, 400);
+                if (!KnownClient(st, r, q.GetValueOrDefault("client_id")) || string.IsNullOrEmpty(redirect))
+                    return Results.Content("<html><body>Unknown client or redirect.</body></html>", "text/html", null, 400);
                 var state = q.GetValueOrDefault("state") ?? "";
                 var action = q.GetValueOrDefault("action");
                 if (action == "cancel")
@@ -88,11 +118,11 @@ namespace WebApi
                 return Reply(q, new() { ["code"] = code, ["state"] = state });
             });
 
-            g.MapPost("/oauth2/v2.0/token", async (HttpRequest r, string tenant, string policy) =>
+            g.MapPost("/oauth2/v2.0/token", async (HttpRequest r) =>
             {
                 var f = await r.ReadFormAsync();
                 string clientId = f["client_id"];
-                if (!KnownClient(st, clientId)) return Error("unauthorized_client", "AADB2C90051: unknown client id.");
+                if (!KnownClient(st, r, clientId)) return Error("unauthorized_client", "AADB2C90051: unknown client id.");
                 JsonObject user;
                 string scope, nonce = null;
                 switch ((string)f["grant_type"])
@@ -119,44 +149,61 @@ namespace WebApi
                         return Error("unsupported_grant_type", "AADB2C90086: The supplied grant_type is not supported.");
                 }
                 if (user == null) return Error("invalid_grant", "AADB2C99002: This user does not exist.");
-                return Http.Json(Issue(st, r, user, clientId, policy, scope, nonce));
+                return Http.Json(Issue(st, r, user, clientId, scope, nonce));
             });
         }
 
-        static bool Is(string policy, string kind) => policy.Contains(kind, StringComparison.OrdinalIgnoreCase);
+        static string TenantId(State st, HttpRequest r) => Policy(r) != null ? (string)st.Data["TenantId"] : (string)st.Data["Entra"]["TenantId"];
+
+        static bool Is(string policy, string kind) => policy != null && policy.Contains(kind, StringComparison.OrdinalIgnoreCase);
 
         static IResult Error(string error, string description) =>
             Results.Content(new JsonObject { ["error"] = error, ["error_description"] = description }.ToJsonString(), "application/json", null, 400);
 
-        static JsonObject Issue(State st, HttpRequest r, JsonObject user, string clientId, string policy, string scope, string nonce)
+        static JsonObject Issue(State st, HttpRequest r, JsonObject user, string clientId, string scope, string nonce)
         {
+            var policy = Policy(r);
             long now = DateTimeOffset.UtcNow.ToUnixTimeSeconds(), life = st.Lifetime * 60;
-            string tid = (string)st.Data["TenantId"], uRef = (string)user["UserRef"];
-            JsonObject Claims(string use) => new JsonObject
+            string tid = TenantId(st, r), uRef = (string)user["UserRef"];
+            JsonObject Claims(string use, string aud)
             {
-                ["exp"] = now + life, ["nbf"] = now, ["ver"] = "1.0",
-                ["iss"] = $"{r.BaseUrl()}/{tid}/v2.0/", ["sub"] = uRef, ["aud"] = clientId,
-                ["iat"] = now, ["auth_time"] = now, ["oid"] = uRef, ["tid"] = tid,
-                ["name"] = (string)user["DisplayName"], ["given_name"] = (string)user["FirstName"],
-                ["family_name"] = (string)user["Surname"], ["emails"] = new JsonArray((string)user["Email"]),
-                ["tfp"] = policy, ["token_use"] = use
-            };
-            var id = Claims("id");
+                var c = new JsonObject
+                {
+                    ["exp"] = now + life, ["nbf"] = now, ["ver"] = policy != null ? "1.0" : "2.0",
+                    ["iss"] = $"{r.BaseUrl()}/{tid}/v2.0/", ["sub"] = uRef, ["aud"] = aud,
+                    ["iat"] = now, ["auth_time"] = now, ["oid"] = uRef, ["tid"] = tid,
+                    ["name"] = (string)user["DisplayName"], ["given_name"] = (string)user["FirstName"],
+                    ["family_name"] = (string)user["Surname"], ["token_use"] = use
+                };
+                if (policy != null)
+                {
+                    c["emails"] = new JsonArray((string)user["Email"]);
+                    c["tfp"] = policy;
+                }
+                else
+                {
+                    c["preferred_username"] = (string)user["Email"];
+                    c["upn"] = (string)user["Email"];
+                }
+                return c;
+            }
+            var id = Claims("id", clientId);
             if (nonce != null) id["nonce"] = nonce;
-            var access = Claims("access");
+            var access = Claims("access", policy != null ? clientId : "https://graph.microsoft.com");
             access["scp"] = scope;
             var refresh = new JsonObject
             {
-                ["sub"] = uRef, ["aud"] = clientId, ["tfp"] = policy, ["scope"] = scope, ["token_use"] = "refresh",
+                ["sub"] = uRef, ["aud"] = clientId, ["scope"] = scope, ["token_use"] = "refresh",
                 ["jti"] = Guid.NewGuid().ToString(), ["iat"] = now, ["exp"] = now + 14 * 86400
             };
+            var uid = policy != null ? $"{uRef}-{policy.ToLowerInvariant()}" : uRef;
             return new JsonObject
             {
                 ["access_token"] = st.MakeToken(access), ["id_token"] = st.MakeToken(id), ["token_type"] = "Bearer",
                 ["not_before"] = now, ["expires_in"] = life, ["ext_expires_in"] = life, ["expires_on"] = now + life,
                 ["id_token_expires_in"] = life, ["scope"] = scope, ["refresh_token"] = st.MakeToken(refresh),
                 ["refresh_token_expires_in"] = 14 * 86400,
-                ["client_info"] = State.B64($"{{\"uid\":\"{uRef}-{policy.ToLowerInvariant()}\",\"utid\":\"{tid}\"}}")
+                ["client_info"] = State.B64($"{{\"uid\":\"{uid}\",\"utid\":\"{tid}\"}}")
             };
         }
 
@@ -189,7 +236,7 @@ namespace WebApi
             }
             else
             {
-                title = Is(policy, "edit") ? "Edit your profile" : "Sign in";
+                title = Is(policy, "edit") ? "Edit your profile" : policy == null ? "Sign in to Microsoft 365" : "Sign in";
                 fields = Field("username", "User name or e-mail") + Field("password", "Password", "password");
                 if (Is(policy, "edit"))
                     fields += Field("DisplayName", "Display name") + Field("FirstName", "First name") + Field("Surname", "Surname");

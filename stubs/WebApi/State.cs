@@ -11,6 +11,7 @@ namespace WebApi
         readonly string dataPath;
         readonly object gate = new object();
         public JsonObject Data { get; }
+        public string Dir { get; }
         public string StoreRoot { get; }
         public string SqlServer { get; }
         readonly byte[] key;
@@ -20,8 +21,10 @@ namespace WebApi
             Directory.CreateDirectory(stateDir);
             dataPath = Path.Combine(stateDir, "data.json");
             if (!File.Exists(dataPath)) File.Copy(Path.Combine(seedDir, "data.json"), dataPath);
+            Dir = stateDir;
+            foreach (var seed in new[] { "store", "drive" })
+                if (!Directory.Exists(Path.Combine(stateDir, seed))) CopyDir(Path.Combine(seedDir, seed), Path.Combine(stateDir, seed));
             StoreRoot = Path.Combine(stateDir, "store");
-            if (!Directory.Exists(StoreRoot)) CopyDir(Path.Combine(seedDir, "store"), StoreRoot);
             Data = JsonNode.Parse(File.ReadAllText(dataPath)).AsObject();
             key = Convert.FromBase64String((string)Data["SigningKey"]);
             SqlServer = sqlServer;
