@@ -280,7 +280,11 @@ namespace ctxCore.CtxModels
             ProgressTypes=159,
             CashCollectedTypes = 160,
             UserTags = 161,
-            StaffTags = 162
+            StaffTags = 162,
+            /// <summary>
+            /// The VAT rates code list under the name the invoicing program uses.
+            /// </summary>
+            VatType = ctxSystemVATRates
 
 
 
@@ -793,7 +797,35 @@ MappingURL,
             what3wordsApiKey,
             EmailFromName,
             EmailUseSharedInbox,
-            AutoZoneProcedure
+            AutoZoneProcedure,
+            ctOfficeTenant,
+            ctOfficeClId,
+            UserSettings_AllowSignOut,
+            UserSettings_AllowUpdateDOcuments,
+            DiagMode,
+            /// <summary>
+            /// Names the invoicing program uses for settings above; each is that setting.
+            /// </summary>
+            SignInAuto = AllowAutoSignIn,
+            CtxSyncFilesToWeb = SyncReportTemplates,
+            ctxInvoiceAppChoice = AccountsApplication,
+            Invoice_Accounts_Application = AccountsApplication,
+            ctxDocMonthlyDate = AccountsUseLastDayOfMonth,
+            Invoice_LastDayOfMonth = AccountsUseLastDayOfMonth,
+            ctxCompleteBatch = AccountsCombineInvsAndCredits,
+            Invoice_Combine_QB_Gls = AccountsCombineInvsAndCredits,
+            ctxQbPaymentTerms1 = AccountsQBTermsName,
+            Invoice_QB_NetTerms = AccountsQBTermsName,
+            EmailAddress = EmailFrom,
+            ctEmailAddress = EmailFrom,
+            UserSenderAddress = EmailFrom,
+            fromAddress = EmailFrom,
+            copyAddress = EmailCopyToAddress,
+            emailType = EmailHost,
+            emailAccount = EmailUserName,
+            emailKey = EmailPassword,
+            ReplyTo = EmailFromName,
+            saveSharedMail = EmailUseSharedInbox
         }
         /// <summary>
         /// ctxNoneSelected is -1 and 19 is never assigned, so ctxModeling is 20.
