@@ -1,11 +1,13 @@
 // Stand-in for the outside servers the program talks to, serving only the calls the project
 // makes: the product's web API (configuration, user profiles, project administration; Api.cs),
-// Azure AD B2C sign-in for MSAL and the Entra ID sign-in for Microsoft 365 (SignIn.cs), Microsoft
-// Graph mail and shared files (Graph.cs), the cloud template storage (TemplateStore.cs), and a
-// mail server for the SMTP path (Smtp.cs). One ASP.NET Core program on 127.0.0.1; its users,
-// projects and profiles come from data.json beside it, the demo template store from store/ and
-// the shared files from drive/. What a run changes (data, uploads, sent mail) is kept in the
-// state folder (--StateDir, default "state" beside the binary), seeded from those on first start.
+// Azure AD B2C sign-in for MSAL and the Entra ID sign-in for Microsoft 365 (SignIn.cs),
+// Microsoft Graph mail and shared files (Graph.cs), the cloud template storage
+// (TemplateStore.cs), QuickBooks Online's OAuth server, redirect service and company API
+// (Qbo.cs), and a mail server for the SMTP path (Smtp.cs). One ASP.NET Core program on
+// 127.0.0.1; its users, projects and profiles come from data.json beside it, the demo template
+// store from store/, the shared files from drive/ and a new QuickBooks company from
+// qbo-seed.json. What a run changes (data, uploads, sent mail, companies) is kept in the state
+// folder (--StateDir, default "state" beside the binary), seeded from those on first start.
 //
 // Run: dotnet WebApi.dll --urls https://127.0.0.1:5443
 //        --Kestrel:Certificates:Default:Path=certs/server.pem --Kestrel:Certificates:Default:KeyPath=certs/server.key
@@ -42,6 +44,7 @@ SignIn.Map(app, state);
 Api.Map(app, state);
 TemplateStore.Map(app, state);
 Graph.Map(app, state);
+Qbo.Map(app, state);
 Smtp.Start(Path.Combine(state.Dir, "smtp"), int.Parse(app.Configuration["SmtpPort"] ?? "2525"));
 
 app.Run();
