@@ -3,6 +3,8 @@ using System;
 using System.Collections;
 using System.Collections.Generic;
 using System.ComponentModel;
+using System.Data;
+using System.Linq;
 using System.Drawing;
 using System.Windows.Forms;
 
@@ -175,4 +177,27 @@ namespace DevExpress.Data
     public delegate void CustomSummaryEventHandler(object sender, CustomSummaryEventArgs e);
     public delegate void RowDeletingEventHandler(object sender, RowDeletingEventArgs e);
     public delegate void RowDeletedEventHandler(object sender, RowDeletedEventArgs e);
+}
+
+namespace DevExpress.Data
+{
+    // The rows and fields of a data source (DataSet, DataTable, list source or list).
+    internal static class ListHelper
+    {
+        internal static IList GetList(object source, string member)
+        {
+            if (source is DataSet ds) source = string.IsNullOrEmpty(member) ? (ds.Tables.Count > 0 ? ds.Tables[0] : null) : ds.Tables[member.Split('.')[0]];
+            if (source is DataTable t) return t.DefaultView;
+            if (source is IListSource ls) return ls.GetList();
+            return source as IList;
+        }
+        internal static PropertyDescriptorCollection GetItemProperties(object source, string member)
+        {
+            var list = GetList(source, member);
+            if (list is ITypedList tl) return tl.GetItemProperties(null);
+            var gen = list?.GetType().GetInterfaces().FirstOrDefault(i => i.IsGenericType && i.GetGenericTypeDefinition() == typeof(IList<>));
+            if (gen != null) return TypeDescriptor.GetProperties(gen.GetGenericArguments()[0]);
+            return list != null && list.Count > 0 ? TypeDescriptor.GetProperties(list[0]) : new PropertyDescriptorCollection(new PropertyDescriptor[0]);
+        }
+    }
 }

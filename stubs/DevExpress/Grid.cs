@@ -414,7 +414,7 @@ namespace DevExpress.XtraGrid.Views.Grid
 
         void PopulateFrom(object ds, string member)
         {
-            var props = ListBindingHelper.GetListItemProperties(ds, member, null);
+            var props = ListHelper.GetItemProperties(ds, member);
             int i = 0;
             foreach (PropertyDescriptor p in props)
             {
@@ -454,7 +454,7 @@ namespace DevExpress.XtraGrid.Views.Grid
         int SourceIndex(object item, int fallback)
         {
             if (item is DataRowView drv) return drv.Row.Table.Rows.IndexOf(drv.Row);
-            var list = ListBindingHelper.GetList(GridControl?.DataSource, GridControl?.DataMember) as IList;
+            var list = ListHelper.GetList(GridControl?.DataSource, GridControl?.DataMember);
             if (list != null && item != null) { int i = list.IndexOf(item); if (i >= 0) return i; }
             return fallback;
         }
@@ -512,7 +512,7 @@ namespace DevExpress.XtraGrid.Views.Grid
         public void SelectAll() => dgv?.SelectAll();
         public void DeleteSelectedRows()
         {
-            var list = ListBindingHelper.GetList(GridControl?.DataSource, GridControl?.DataMember) as IList;
+            var list = ListHelper.GetList(GridControl?.DataSource, GridControl?.DataMember);
             foreach (var h in GetSelectedRows().OrderByDescending(i => i))
             {
                 var row = GetRow(h);

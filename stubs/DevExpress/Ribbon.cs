@@ -229,7 +229,7 @@ namespace DevExpress.XtraBars.Ribbon
         public RibbonControl()
         {
             Dock = DockStyle.Top;
-            Height = 150;
+            Height = 170;
             Pages = new RibbonPageCollection(p => { p.Ribbon = this; OnStructureChanged(); });
             PageCategories = new RibbonPageCategoryCollection(this);
             Messages = new RibbonMessages(this);
@@ -317,9 +317,20 @@ namespace DevExpress.XtraBars.Ribbon
                     foreach (var g in page.Groups.Where(g => g.Visible))
                     {
                         var box = new GroupBox { Text = g.Text, Tag = g, Name = g.Name, AutoSize = true, AutoSizeMode = AutoSizeMode.GrowAndShrink, Padding = new Padding(3) };
-                        var inner = new FlowLayoutPanel { Dock = DockStyle.Fill, AutoSize = true, AutoSizeMode = AutoSizeMode.GrowAndShrink, FlowDirection = FlowDirection.TopDown, WrapContents = true, MaximumSize = new Size(0, 80) };
-                        foreach (var l in g.ItemLinks) inner.Controls.Add(BarItemViews.Create(l));
-                        box.Controls.Add(inner);
+                        var row = new FlowLayoutPanel { Location = new Point(3, 16), AutoSize = true, AutoSizeMode = AutoSizeMode.GrowAndShrink, WrapContents = false, Margin = Padding.Empty };
+                        FlowLayoutPanel col = null;
+                        foreach (var l in g.ItemLinks)
+                        {
+                            // Items stack three to a column; a large item takes a column of its own.
+                            bool large = (l.Item.RibbonStyle & RibbonItemStyles.Large) != 0 && !(l.Item is BarEditItem);
+                            if (col == null || large || l.BeginGroup || col.Controls.Count == 3 || col.Tag is bool)
+                            {
+                                col = new FlowLayoutPanel { FlowDirection = FlowDirection.TopDown, AutoSize = true, AutoSizeMode = AutoSizeMode.GrowAndShrink, WrapContents = false, Margin = new Padding(0, 0, 4, 0), Tag = large ? (object)true : null };
+                                row.Controls.Add(col);
+                            }
+                            col.Controls.Add(BarItemViews.Create(l));
+                        }
+                        box.Controls.Add(row);
                         flow.Controls.Add(box);
                     }
                     tp.Controls.Add(flow);

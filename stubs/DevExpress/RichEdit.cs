@@ -82,13 +82,7 @@ namespace DevExpress.XtraRichEdit
     // Reads the records of a merge data source as name/value lookups.
     internal static class MergeData
     {
-        internal static IList Rows(object source, string member)
-        {
-            if (source == null) return new object[0];
-            if (source is DataSet ds) source = string.IsNullOrEmpty(member) && ds.Tables.Count > 0 ? ds.Tables[0] : ds.Tables[member];
-            if (source is DataTable t) return t.DefaultView;
-            return ListBindingHelper.GetList(source, member) as IList ?? new object[0];
-        }
+        internal static IList Rows(object source, string member) => Data.ListHelper.GetList(source, member) ?? new object[0];
         internal static string Value(object row, string field)
         {
             if (row == null) return "";
