@@ -259,7 +259,7 @@ Public Class AppCentral
                     Dim uN As String = Carr(1)
                     Dim uNm As String = ""
                     Dim pWrd As String = ""
-                    Dim ens As New dalneRio.ctxEncrypt
+                    Dim ens As New dalneRio.galretiaEncrypt
                     If Carr.Length > 2 Then
                         uNm = ens.DecryptString(Carr(2))
                     End If
@@ -342,7 +342,7 @@ Public Class AppCentral
                 Dim tStr = Manager.GetUserSettingValue(ctxCore.CtxModels.ctxConstants.ctxUserSettingTypes.ctOfficeClId)
                 Dim cEcn As New ctxEncryptor
                 ' The client id is stored encrypted in user settings and is decrypted before use.
-                Dim ClientCode = cEcn.DecryptData(tStr)
+                Dim ClientCode = cEcn.DecryptString(tStr)
                 OfficeMan = New OfficeManager(AppProxy)
                 OfficeMan.OfficeClientId = ClientCode
                 OfficeMan.OfficeTennant = tenantId
@@ -378,7 +378,7 @@ Public Class AppCentral
             Dim Comps As List(Of ctxCompany) = Nothing
             Dim comp As ctxCompany = Nothing
             Dim dt As DataTable = Nothing
-            dt = Await MyDataFactory.GetDataTableFromProcAsync("ctxSys_Accounts.ActiveCompanies", "Companies", Nothing)
+            dt = Await MyDataFactory.GetDataTableFromProcAsync("galretiaSys_Accounts.ActiveCompanies", "Companies", Nothing)
             If dt Is Nothing Then Return Nothing
             If dt.Rows.Count < 1 Then Return Nothing
             Comps = New List(Of ctxCompany)
@@ -557,7 +557,7 @@ Public Class AppCentral
                 sysInfo = Await Manager.LoadctxSystemInfo(sysInfo)
                 If sysInfo.ViewVer < SystemViewVersion Then
 
-                    Dim wspc As New telriNex.ViewModels.ctxAccountSQLWorkspace
+                    Dim wspc As New telriNex.ViewModels.galretiaAccountSQLWorkspace
                     systemResp = Await Manager.RefreshWorkspace(wspc)
                     If systemResp Then
                         sysInfo.ViewVer = SystemViewVersion

@@ -139,7 +139,7 @@ Partial Public Class Form1
             param.ParamValue = CentralApp.Manager.AppUser.UserName
             sParams.Add(param)
 
-            Dim res = Await CentralApp.MyDataFactory.ctxRunStoredProcAsync("ctxSys_Accounts.UpdateCustomerLinkRef", sParams)
+            Dim res = Await CentralApp.MyDataFactory.ctxRunStoredProcAsync("galretiaSys_Accounts.UpdateCustomerLinkRef", sParams)
             ' Errors are cleared after display so they do not carry over into the next call on
             ' CentralApp.MyDataFactory.
             If CentralApp.MyDataFactory.ErrorCount > 0 Then
@@ -194,7 +194,7 @@ Partial Public Class Form1
             param.ParamValue = CentralApp.Manager.AppUser.UserName
             sParams.Add(param)
 
-            Dim res = Await CentralApp.MyDataFactory.ctxRunStoredProcAsync("ctxSys_Accounts.CompleteInvoiceAfterPosting", sParams)
+            Dim res = Await CentralApp.MyDataFactory.ctxRunStoredProcAsync("galretiaSys_Accounts.CompleteInvoiceAfterPosting", sParams)
             If CentralApp.MyDataFactory.ErrorCount > 0 Then
                 ShowDBErrors(CentralApp.MyDataFactory.MyErrors)
                 CentralApp.MyDataFactory.ClearErrors()

@@ -1,5 +1,5 @@
 Imports garmeLix.InvoiceRules
-Imports galretiaCore.Models
+Imports ctxCore.Models
 Imports DevExpress.Utils
 Imports DevExpress.XtraEditors
 Imports System.ComponentModel
@@ -20,10 +20,10 @@ Partial Public Class Form1
             ' ease of reporting Invoice Totals... Tax etc
             Me.ActiveInvoice.SetMyTotals()
             ' A key below 1 marks an invoice not yet stored, so only a first save draws a number,
-            ' and tax invoices draw from a separate sequence.
+            ' and credit notes draw from their own counter.
             If Me.ActiveInvoice.InvoiceKey < 1 Then
                 isNewInvoice = True
-                If Me.ActiveInvoice.InvoiceType = InvoiceTypes.TaxInvoice Then
+                If Me.ActiveInvoice.InvoiceType <> InvoiceTypes.TaxInvoice Then
                     Me.ActiveInvoice.InvoiceNumber = Await GetNewInvoiceNo(ActiveInvoice.CompanyId, True)
                 Else
                     Me.ActiveInvoice.InvoiceNumber = Await GetNewInvoiceNo(ActiveInvoice.CompanyId, False)

@@ -121,7 +121,7 @@ Partial Public Class Form1
     ''' calls were made. An empty Lines collection returns 0.
     ''' </summary>
     Private Async Function SaveInvoiceLines() As Task(Of Integer)
-        Dim Sproc As String = "ctxSys_Accounts.InsertNewInvoiceLines"
+        Dim Sproc As String = "galretiaSys_Accounts.InsertNewInvoiceLines"
         Dim cnt As Integer
         Try
             Dim WorkingLineId As Integer = 0
@@ -131,14 +131,14 @@ Partial Public Class Form1
                 ' sent first. Otherwise it is inserted. Sproc is set again on every pass so one
                 ' line's choice never carries into the next.
                 If Iline.LineId > 0 Then
-                    Sproc = "ctxSys_Accounts.UpdateExistingInvoiceLines"
+                    Sproc = "galretiaSys_Accounts.UpdateExistingInvoiceLines"
                     Dim aParam As New ctxCore.Models.SimpleParam
                     aParam.ParamName = "@pLineId"
                     aParam.ParamType = "bigint"
                     aParam.ParamValue = Iline.LineId
                     ParamList.Add(aParam)
                 Else
-                    Sproc = "ctxSys_Accounts.InsertNewInvoiceLines"
+                    Sproc = "galretiaSys_Accounts.InsertNewInvoiceLines"
                 End If
                 Dim newParam As ctxCore.Models.SimpleParam
                 newParam = New ctxCore.Models.SimpleParam

@@ -21,7 +21,7 @@ Partial Public Class Form1
     Private Async Function SaveInvoice() As Task(Of Integer)
 
         Try
-            Dim mProcName As String = "ctxSys_Accounts.InsertNewInvoice"
+            Dim mProcName As String = "galretiaSys_Accounts.InsertNewInvoice"
 
             Dim MyParams As New List(Of SimpleParam)
 
@@ -37,9 +37,9 @@ Partial Public Class Form1
                 oKey.ParamValue = WorkingInvoice.InvoiceKey
                 MyParams.Add(oKey)
 
-                mProcName = "ctxSys_Accounts.UpdateExistingInvoices"
+                mProcName = "galretiaSys_Accounts.UpdateExistingInvoices"
             Else
-                mProcName = "ctxSys_Accounts.InsertNewInvoice"
+                mProcName = "galretiaSys_Accounts.InsertNewInvoice"
             End If
 
             Dim oParam As New SimpleParam
@@ -365,7 +365,7 @@ Partial Public Class Form1
             ' Score is reset on the in-memory company only. It is not among the parameters sent.
             c.Score = 0
 
-            Await CentralApp.MyDataFactory.ctxRunStoredProcAsync("ctxSys_Accounts.UpdateCompanyCounters", MyParams)
+            Await CentralApp.MyDataFactory.ctxRunStoredProcAsync("galretiaSys_Accounts.UpdateCompanyCounters", MyParams)
 
             If CentralApp.MyDataFactory.ErrorCount > 0 Then
                 ShowDBErrors(CentralApp.MyDataFactory.MyErrors)
@@ -431,7 +431,7 @@ Partial Public Class Form1
                 oParam.ParamValue = CentralApp.Manager.AppUser.UserName
                 MyParams.Add(oParam)
 
-                Await CentralApp.MyDataFactory.ctxRunStoredProcAsync("ctxSys_Accounts.UpdateCompanyCounters", MyParams)
+                Await CentralApp.MyDataFactory.ctxRunStoredProcAsync("galretiaSys_Accounts.UpdateCompanyCounters", MyParams)
 
             Next
 

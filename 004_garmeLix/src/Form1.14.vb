@@ -205,7 +205,7 @@ Partial Public Class Form1
         Dim i As Integer = 0
         Try
             LastBatches = New List(Of cboBatchItem)
-            Dim dt As DataTable = Await CentralApp.MyDataFactory.GetDataTableFromProcAsync("ctxSys_Accounts.Last12Batches", "batches", Nothing)
+            Dim dt As DataTable = Await CentralApp.MyDataFactory.GetDataTableFromProcAsync("galretiaSys_Accounts.Last12Batches", "batches", Nothing)
             If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
                 Dim bi As cboBatchItem
                 For i = 0 To dt.Rows.Count - 1

@@ -86,13 +86,13 @@ Partial Public Class Form1
 
             ' CtId is a new GUID made here. Only CompanyId comes from the stored procedure's
             ' identity result.
-            AddDefaultCompany = New galretiaCompany() With {.CompanyName = "Default Company", .CompanyId = CompID, .CtId = Guid.NewGuid.ToString}
+            Return New galretiaCompany() With {.CompanyName = "Default Company", .CompanyId = CompID, .CtId = Guid.NewGuid.ToString}
 
         Catch ex As Exception
             ctErrorBox(ex.Message & " in AddDefCompany", MsgBoxStyle.OkOnly + MsgBoxStyle.ApplicationModal, "valroLia Error")
 
             ' Nothing is returned on failure after the error box has been shown.
-            AddDefaultCompany = Nothing
+            Return Nothing
         End Try
 
     End Function
@@ -105,13 +105,13 @@ Partial Public Class Form1
             DefaultAdded = False
             InvSettings = New InvoiceSettings
 
-            stKeyWord = CentralApp.Manager.GetUserSettingValue(GalretiaConstants.galretiaUserSettingTypes.Invoice_Accounts_Application)
+            stKeyWord = CentralApp.Manager.GetUserSettingValue(ctxCore.CtxModels.ctxConstants.ctxUserSettingTypes.Invoice_Accounts_Application)
             ' A blank setting becomes 0. Any other non-numeric text makes CType throw, which lands
             ' in the Catch below.
             If stKeyWord = "" Then stKeyWord = "0"
             InvSettings.AccountsApplication = CType(stKeyWord, Integer)
 
-            stKeyWord = CentralApp.Manager.GetUserSettingValue(GalretiaConstants.galretiaUserSettingTypes.Invoice_LastDayOfMonth)
+            stKeyWord = CentralApp.Manager.GetUserSettingValue(ctxCore.CtxModels.ctxConstants.ctxUserSettingTypes.Invoice_LastDayOfMonth)
 
             ' The comparison ignores case. "yes" maps to 1, blank or non-numeric text maps to 0,
             ' and a numeric value is used as is, so "15" gives 15.
@@ -130,7 +130,7 @@ Partial Public Class Form1
             End If
 
 
-            stKeyWord = CentralApp.Manager.GetUserSettingValue(GalretiaConstants.galretiaUserSettingTypes.Invoice_Combine_QB_Gls)
+            stKeyWord = CentralApp.Manager.GetUserSettingValue(ctxCore.CtxModels.ctxConstants.ctxUserSettingTypes.Invoice_Combine_QB_Gls)
             ' Only "YES", in any case, turns combining on. Every other value, including blank,
             ' leaves it off.
             If UCase(stKeyWord) = "YES" Then
@@ -139,7 +139,7 @@ Partial Public Class Form1
                 InvSettings.CombineLines = False
             End If
 
-            stKeyWord = CentralApp.Manager.GetUserSettingValue(GalretiaConstants.galretiaUserSettingTypes.Invoice_QB_NetTerms)
+            stKeyWord = CentralApp.Manager.GetUserSettingValue(ctxCore.CtxModels.ctxConstants.ctxUserSettingTypes.Invoice_QB_NetTerms)
             If String.IsNullOrWhiteSpace(stKeyWord) Then
                 ' "Net 30" is used whenever the stored terms are blank or whitespace.
                 InvSettings.QBNetTerms = "Net 30"
@@ -174,12 +174,12 @@ Partial Public Class Form1
                 Next
             End If
 
-            BuildSettings = DefaultAdded
+            Return DefaultAdded
 
         Catch ex As Exception
             ctErrorBox(ex.Message & " in   BuildSettings", MsgBoxStyle.OkOnly + MsgBoxStyle.ApplicationModal, "valroLia Error")
 
-            BuildSettings = Nothing
+            Return Nothing
         End Try
     End Function
     Private Async Sub PrepareTheView()
@@ -201,7 +201,7 @@ Partial Public Class Form1
 
             ' When sign-out is not allowed, silent log-in is pinned to 3 and saved only if it
             ' differs. The button is disabled so the user cannot change it back.
-            If CentralApp.Manager.GetUserSettingValue(GalretiaConstants.galretiaUserSettingTypes.UserSettings_AllowSignOut).ToLower = "no" Then
+            If CentralApp.Manager.GetUserSettingValue(ctxCore.CtxModels.ctxConstants.ctxUserSettingTypes.UserSettings_AllowSignOut).ToLower = "no" Then
                 If My.Settings.AllowSilentLogIn <> 3 Then
                     My.Settings.AllowSilentLogIn = 3
                     My.Settings.Save()
@@ -222,7 +222,7 @@ Partial Public Class Form1
             LoadInvoicePrintMenus()
             BuildReportRibbon()
 
-            If UCase(CentralApp.Manager.GetUserSettingValue(GalretiaConstants.galretiaUserSettingTypes.UserSettings_AllowUpdateDOcuments)) <> "YES" Then btnUpdateReports.Enabled = False
+            If UCase(CentralApp.Manager.GetUserSettingValue(ctxCore.CtxModels.ctxConstants.ctxUserSettingTypes.UserSettings_AllowUpdateDOcuments)) <> "YES" Then btnUpdateReports.Enabled = False
 
             SetPostingDate()
 

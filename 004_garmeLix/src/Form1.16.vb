@@ -38,7 +38,7 @@ Partial Public Class Form1
 
     Private Async Sub XTRAMenuClickV3(sender As Object, e As ItemClickEventArgs)
         Dim rdfs As List(Of galretiaReportDef)
-        Dim rpt As galretiaReportingCore.galretiaReporting
+        Dim rpt As ctxReportingCore.ctxReporting
 
 
         Dim pms As List(Of galretiaParam)
@@ -116,14 +116,14 @@ Partial Public Class Form1
             Dim report1 As New XtraReport()
             report1.LoadLayout(myreportfile)
 
-            rpt = New galretiaReportingCore.galretiaReporting(Module1.CentralApp.MyDataFactory.ConStr)
+            rpt = New ctxReportingCore.ctxReporting(Module1.CentralApp.MyDataFactory.ConStr)
             rpt.IsMixedLocalAndCloud = False
 
             'Set up Params and subreports
             rdfs = mnuitm.GetMySubReports(mainReportDef.ReportName)
 
             ' When the wizard is skipped, pms is still Nothing here.
-            Dim dt As Data.DataTable = Await rpt.RunGalretiaReport(mainReportDef, pms)
+            Dim dt As Data.DataTable = Await rpt.RunCtxReport(mainReportDef, pms)
 
             Dim mydt As Data.DataTable
 
@@ -135,7 +135,7 @@ Partial Public Class Form1
             If rdfs IsNot Nothing Then
                 For Each Rd As galretiaReportDef In rdfs
 
-                    mydt = Await rpt.RunGalretiaReport(Rd, pms)
+                    mydt = Await rpt.RunCtxReport(Rd, pms)
                     ' A sub-report that returns Nothing adds no table, so it also gets no relation
                     ' and no band binding.
                     If mydt IsNot Nothing Then
@@ -208,7 +208,7 @@ Partial Public Class Form1
 
         Try
 
-            Dim rpt As New galretiaReportingCore.galretiaReporting(Module1.CentralApp.MyDataFactory.ConStr)
+            Dim rpt As New ctxReportingCore.ctxReporting(Module1.CentralApp.MyDataFactory.ConStr)
 
 
             Dim rDefs As galretiaReports = Await rpt.LoadAllReports()
@@ -218,7 +218,7 @@ Partial Public Class Form1
                 If rDefs.AllReportDefs.Count > 0 Then
 
 
-                    Module1.CentralApp.CentralReports = rpt.GetGalretiaReportMenus(rDefs.AllReportDefs)
+                    Module1.CentralApp.CentralReports = rpt.GetCtxReportMenus(rDefs.AllReportDefs)
                     If Module1.CentralApp.CentralReports Is Nothing Then Return False
                     Return True
                 End If

@@ -11,10 +11,10 @@ Partial Public Class Form1
     Inherits RibbonForm
 
     ''' <summary>
-    ''' Clears earlier ribbon messages first so only this one shows; happy=False gives the warning
+    ''' Clears earlier ribbon messages first so only this one shows; happy=False (the default) gives the warning
     ''' icon and colour, True the info ones.
     ''' </summary>
-    Private Sub DisplayAlert(msg As String, happy As Boolean)
+    Private Sub DisplayAlert(msg As String, Optional happy As Boolean = False)
         Try
             RibbonControl1.Messages.Clear()
             Dim level As Integer = 1

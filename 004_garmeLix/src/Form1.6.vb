@@ -236,7 +236,7 @@ Partial Public Class Form1
     Try
       ' The list is built only once. Later calls do nothing, and the combo is not filled again.
       If VatRates Is Nothing Then
-        Dim codes = CentralApp.Manager.GetCodeList(galretiaConstants.galretiaCodeTypes.VatType)
+        Dim codes = CentralApp.Manager.GetCodeList(ctxCore.CtxModels.ctxConstants.ctxCodeTypes.VatType)
         If codes IsNot Nothing Then
           If codes.Count > 0 Then
             VatRates = New List(Of Double)
@@ -285,14 +285,14 @@ Partial Public Class Form1
   Private Sub AddQuickReports()
     Try
       Dim bb As BarSubItem
-      Dim readerList As List(Of galretiaCore.Models.galretiaReportMenuItem) = Nothing
+      Dim readerList As List(Of ctxCore.Models.ctxReportMenuItem) = Nothing
 
       btnQuickReports = New BarButtonItem With {.Caption = "Quick Reports"}
       btnQuickReports.ImageOptions.SvgImage = SvgImageCollection1(2)
       btnQuickReports.RibbonStyle = RibbonItemStyles.Large
 
       If CentralApp.CentralReports IsNot Nothing Then
-        readerList = CentralApp.CentralReports.GetWorkspaceQuickReports("valroLia", galretiaCore.Models.galretiaReportingOptions.galretiaReportTypes.QuickReport)
+        readerList = CentralApp.CentralReports.GetWorkspaceQuickReports("valroLia", ctxCore.Models.ctxReportingOptions.ctxReportTypes.QuickReport)
       End If
 
       btnQuickReports.ButtonStyle = BarButtonStyle.DropDown
@@ -333,17 +333,17 @@ Partial Public Class Form1
 
   Private Sub GridMenuClickV3(sender As Object, e As ItemClickEventArgs)
 
-    Dim q As galretiaCore.Models.galretiaReportMenuItem = Nothing
+    Dim q As ctxCore.Models.ctxReportMenuItem = Nothing
 
     Try
-      q = DirectCast(e.Item.Tag, galretiaCore.Models.galretiaReportMenuItem)
+      q = DirectCast(e.Item.Tag, ctxCore.Models.ctxReportMenuItem)
 
-      ' The form is disposed as soon as ShowGalretiaReportV3 returns.
+      ' The form is disposed as soon as ShowCtxReportV3 returns.
       Using grfm As New frmQReport
         ' Closes the dropdown before the report opens.
         mnuG.HidePopup()
         grfm.Owner = Me
-        grfm.ShowGalretiaReportV3(q, True, Nothing)
+        grfm.ShowCtxReportV3(q, True, Nothing)
       End Using
 
     Catch ex As Exception
@@ -359,10 +359,10 @@ Partial Public Class Form1
       btnAllLetters.ImageOptions.SvgImage = SvgImageCollection1(3)
       btnAllLetters.RibbonStyle = RibbonItemStyles.Large
 
-      Dim readerList As List(Of galretiaCore.Models.galretiaReportMenuItem) = Nothing
+      Dim readerList As List(Of ctxCore.Models.ctxReportMenuItem) = Nothing
 
       If CentralApp.CentralReports IsNot Nothing Then
-        readerList = CentralApp.CentralReports.GetWorkspaceQuickReports("valroLia", galretiaCore.Models.galretiaReportingOptions.galretiaReportTypes.galretiaWrite)
+        readerList = CentralApp.CentralReports.GetWorkspaceQuickReports("valroLia", ctxCore.Models.ctxReportingOptions.ctxReportTypes.ctxWrite)
       End If
 
       btnAllLetters.ButtonStyle = BarButtonStyle.DropDown
@@ -399,10 +399,10 @@ Partial Public Class Form1
   End Sub
 
   Private Sub LettersMenuClickV3(sender As Object, e As ItemClickEventArgs)
-    Dim q As galretiaCore.Models.galretiaReportMenuItem = Nothing
+    Dim q As ctxCore.Models.ctxReportMenuItem = Nothing
 
     Try
-      q = DirectCast(e.Item.Tag, galretiaCore.Models.galretiaReportMenuItem)
+      q = DirectCast(e.Item.Tag, ctxCore.Models.ctxReportMenuItem)
 
       Using ltf As New frmWriteRib
         mnuL.HidePopup()
@@ -422,10 +422,10 @@ Partial Public Class Form1
       btnAllXtraReports.ImageOptions.SvgImage = SvgImageCollection1(4)
       btnAllXtraReports.RibbonStyle = RibbonItemStyles.Large
 
-      Dim readerList As List(Of galretiaCore.Models.galretiaReportMenuItem) = Nothing
+      Dim readerList As List(Of ctxCore.Models.ctxReportMenuItem) = Nothing
 
       If CentralApp.CentralReports IsNot Nothing Then
-        readerList = CentralApp.CentralReports.GetWorkspaceQuickReports("valroLia", galretiaCore.Models.galretiaReportingOptions.galretiaReportTypes.XtraReport)
+        readerList = CentralApp.CentralReports.GetWorkspaceQuickReports("valroLia", ctxCore.Models.ctxReportingOptions.ctxReportTypes.XtraReport)
       End If
 
       btnAllXtraReports.ButtonStyle = BarButtonStyle.DropDown

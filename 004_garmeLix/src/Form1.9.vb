@@ -270,11 +270,11 @@ Partial Public Class Form1
                 Exit Sub
             End If
 
-            If galretiaSage Is Nothing Then
+            If sg Is Nothing Then
                 ctMsgBox("You are not logged on to your accounts")
                 Exit Sub
             End If
-            If galretiaSage.Connected = False Then
+            If sg.Connected = False Then
                 ctMsgBox("You are not logged on to your accounts")
                 Exit Sub
             End If
@@ -287,7 +287,7 @@ Partial Public Class Form1
             End If
 
             ShowBusy(True)
-            Dim UnknownCustomers As Integer = galretiaSage.CheckInvoices(Ins)
+            Dim UnknownCustomers As Integer = sg.CheckInvoices(Ins)
             If UnknownCustomers > 0 Then
                 DisplayAlert($"{UnknownCustomers} Customers to add")
                 btnAddCustomersSage.Enabled = True
@@ -296,7 +296,7 @@ Partial Public Class Form1
             End If
 
             For Each Inv In Ins
-                If (Inv.CompanyId <> galretiaSage.ActiveCompanyId) Then Continue For
+                If (Inv.CompanyId <> sg.ActiveCompanyId) Then Continue For
                 ' A customer that already has a link reference is left alone. Otherwise the
                 ' account reference itself becomes the link. It is always set in memory, but only
                 ' written to the store when UseLinkRef is set.

@@ -36,7 +36,7 @@ Public Class SG25
 
                 oPurchInv = oWS.CreateObject("InvoicePost")
 
-                oPurchInv.Type = InvoiceType.InvoiceType_SalesInvoice
+                oPurchInv.Type = CType(264, InvoiceType)
                 ' The number is read before any line is added and is only copied back to
                 ' i.InvoiceRef once Update succeeds.
                 Invoiceref = oPurchInv.GetNextNumber
@@ -134,7 +134,7 @@ Public Class SG25
 
                 oPurchInv = oWS.CreateObject("InvoicePost")
 
-                oPurchInv.Type = InvoiceType.CreditType_SalesCredit
+                oPurchInv.Type = CType(279, InvoiceType)
                 Invoiceref = oPurchInv.GetNextNumber
                 oPurchInv.Header("INVOICE_NUMBER").Value = Invoiceref
 

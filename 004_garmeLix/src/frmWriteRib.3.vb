@@ -7,8 +7,13 @@ Partial Public Class frmWriteRib
 #Region "Ribbon Form variables"
     Private DefcboIndex As Integer = 0
     Private TheReportsFolder As String = ""
-    Private MyAutoCriteria As galretiaDBS.ctCriteria = Nothing
-    Private AutoMode As Boolean = False
+    Private MyAutoCriteria As AutoCriteria = Nothing
+    Public AutoMode As Boolean = False
+    Private isLoading As Boolean = False
+    Private isV3 As Boolean = False
+    Private v3Params As List(Of ctxCore.Models.ctxParam) = Nothing
+    Private v3SuccessParams As List(Of ctxCore.Models.ctxParam) = Nothing
+    Private v3NeedToRunSuccess As Boolean = False
     Private UseExistingDataView As Integer = 0
     Private ReportIndex As Integer = 0
     Private ReportDefPath As String = ""
@@ -16,19 +21,7 @@ Partial Public Class frmWriteRib
     Private SuccessSQL As String = ""
     Private UserEmailAddress As String = ""
     Private BuildingEmailList As Boolean = False
-    Private bulk As List(Of List(Of DevExpress.XtraRichEdit.RichEditControl)) = Nothing
-    Private WaitForm As WaitFormStandard = Nothing
-    Private UserId As Integer = 0
 
-#If ctUseCoreLib = "yes" Then
-    ''' <summary>
-    ''' The ctUseCoreLib compile constant decides which report definition model type is used for
-    ''' sub-reports.
-    ''' </summary>
-    Dim SubReportDefs As List(Of galretiaCore.Models.galretiaReportDef) = Nothing
-#Else
-    Dim SubReportDefs As List(Of galretiaDBS.Models.ctReportDef) = Nothing
-#End If
 #End Region
 
     Public Sub New()
@@ -224,7 +217,7 @@ Partial Public Class frmWriteRib
             ReportSubFolder = pth
             ' Every report entry with the same ReportId gets the new name, edit time and user
             ' before the list is saved.
-            For Each r As galretiaCore.Models.galretiaReportDef In v3Reps.Reports
+            For Each r As ctxCore.Models.ctxReportDef In v3Reps.Reports
                 If r.ReportId = CurrentDefv3.ReportId Then
                     r.ReportFileName = CurrentDefv3.ReportFileName
                     r.LastEdit = Now
@@ -306,7 +299,7 @@ Partial Public Class frmWriteRib
                 Else
                     CurrentDefv3.ReportFileName = dif.Name
 
-                    For Each r As galretiaCore.Models.galretiaReportDef In v3Reps.Reports
+                    For Each r As ctxCore.Models.ctxReportDef In v3Reps.Reports
                         If r.ReportId = CurrentDefv3.ReportId Then
                             r.ReportFileName = CurrentDefv3.ReportFileName
                             r.LastEdit = Now
@@ -502,9 +495,7 @@ Partial Public Class frmWriteRib
 #Region "Sync Files and RepDefs"
 
 #Region "Sync to the server"
-    Private FilesToSync As List(Of String) = Nothing
     Private BreakList As List(Of Integer) = Nothing
-    Private Cloud As dalneRio.Manager = Nothing
 
 #End Region
 

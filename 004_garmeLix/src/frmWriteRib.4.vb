@@ -37,7 +37,6 @@ Partial Public Class frmWriteRib
 
     Public v3Reps As ctxCore.Models.ctxReportMenuItem
     Public RecId As Integer
-    Private TheReportsFolder As String
     Private SubReportDefs As List(Of ctxCore.Models.ctxReportDef)
     ''' <summary>
     ''' Template paths queued for syncing, with no duplicates. A path is added only when the sync
@@ -157,7 +156,7 @@ Partial Public Class frmWriteRib
         Try
             ' The first definition for the table wins. If SubReportDefs is Nothing, the query
             ' throws and the Catch returns "".
-            Dim s = From k In SubReportDefs Where k.DataTableName = DataTableName
+            Dim s = From k In SubReportDefs Where k.WorkingTableName = DataTableName
             If s.Count < 1 Then
                 Return ""
             Else

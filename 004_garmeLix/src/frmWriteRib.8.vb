@@ -21,7 +21,7 @@ Partial Public Class frmWriteRib
     ''' </summary>
     Private Async Sub SaveReportDefs()
         Try
-            Dim lgReporting As New galretiaReportingCore.galretiaReporting(CentralApp.MyDataFactory.ConStr)
+            Dim lgReporting As New ctxReportingCore.ctxReporting(CentralApp.MyDataFactory.ConStr)
             For Each ccDef In v3Reps.Reports
                 ccDef.LastEdit = Now()
                 ccDef.ctStaff = CentralApp.Manager.AppUser.UserName

@@ -68,17 +68,17 @@ Partial Public Class frmWriteRib
     Private Async Function PrepareEmail() As Task(Of Integer)
         Dim myReply As Integer
         Try
-            Dim mt As String = CentralApp.Manager.GetUserSettingValue(galretiaConstants.galretiaUserSettingTypes.emailType)
+            Dim mt As String = CentralApp.Manager.GetUserSettingValue(ctxCore.CtxModels.ctxConstants.ctxUserSettingTypes.emailType)
 
             Select Case UCase(mt)
 
                 Case "MS365"
                     If Await CentralApp.ConfigOfficeMan Then
                         bulk = New BulkEmailer(CentralApp.OfficeMan)
-                        bulk.CopyToAddress = CentralApp.Manager.GetUserSettingValue(galretiaConstants.galretiaUserSettingTypes.copyAddress)
-                        bulk.DefFromAddress = CentralApp.Manager.GetUserSettingValue(galretiaConstants.galretiaUserSettingTypes.fromAddress)
-                        bulk.ReplyToName = CentralApp.Manager.GetUserSettingValue(galretiaConstants.galretiaUserSettingTypes.ReplyTo)
-                        If CentralApp.Manager.GetUserSettingValue(galretiaConstants.galretiaUserSettingTypes.saveSharedMail).ToLower = "yes" Then bulk.SharedMailbox = True
+                        bulk.CopyToAddress = CentralApp.Manager.GetUserSettingValue(ctxCore.CtxModels.ctxConstants.ctxUserSettingTypes.copyAddress)
+                        bulk.DefFromAddress = CentralApp.Manager.GetUserSettingValue(ctxCore.CtxModels.ctxConstants.ctxUserSettingTypes.fromAddress)
+                        bulk.ReplyToName = CentralApp.Manager.GetUserSettingValue(ctxCore.CtxModels.ctxConstants.ctxUserSettingTypes.ReplyTo)
+                        If CentralApp.Manager.GetUserSettingValue(ctxCore.CtxModels.ctxConstants.ctxUserSettingTypes.saveSharedMail).ToLower = "yes" Then bulk.SharedMailbox = True
                         bulk.UseMS365 = True
                         ' Saving to Sent Items applies only to MS365, so the button is shown and
                         ' pressed only on that path.
@@ -95,15 +95,15 @@ Partial Public Class frmWriteRib
                     bulk = New BulkEmailer
                     ' Any email type other than MS365 is taken as the SMTP host name itself.
                     bulk.EmailHost = mt
-                    bulk.EmailPort = CentralApp.Manager.GetUserSettingValue(galretiaConstants.galretiaUserSettingTypes.emailPort)
-                    bulk.DefFromAddress = CentralApp.Manager.GetUserSettingValue(galretiaConstants.galretiaUserSettingTypes.fromAddress)
-                    bulk.CopyToAddress = CentralApp.Manager.GetUserSettingValue(galretiaConstants.galretiaUserSettingTypes.copyAddress)
-                    bulk.EmailUserName = CentralApp.Manager.GetUserSettingValue(galretiaConstants.galretiaUserSettingTypes.emailAccount)
-                    Dim key As String = CentralApp.Manager.GetUserSettingValue(galretiaConstants.galretiaUserSettingTypes.emailKey)
+                    bulk.EmailPort = CentralApp.Manager.GetUserSettingValue(ctxCore.CtxModels.ctxConstants.ctxUserSettingTypes.emailPort)
+                    bulk.DefFromAddress = CentralApp.Manager.GetUserSettingValue(ctxCore.CtxModels.ctxConstants.ctxUserSettingTypes.fromAddress)
+                    bulk.CopyToAddress = CentralApp.Manager.GetUserSettingValue(ctxCore.CtxModels.ctxConstants.ctxUserSettingTypes.copyAddress)
+                    bulk.EmailUserName = CentralApp.Manager.GetUserSettingValue(ctxCore.CtxModels.ctxConstants.ctxUserSettingTypes.emailAccount)
+                    Dim key As String = CentralApp.Manager.GetUserSettingValue(ctxCore.CtxModels.ctxConstants.ctxUserSettingTypes.emailKey)
                     Dim enc As New galretiaEncryptor
                     ' The SMTP password is kept encrypted in user settings and only decrypted
                     ' here.
-                    bulk.EmailPassword = enc.DecryptData(key)
+                    bulk.EmailPassword = enc.DecryptString(key)
 
                     btnSaveToSentItems.Visibility = DevExpress.XtraBars.BarItemVisibility.Never
                     btnSaveToSentItems.Down = False
@@ -126,7 +126,7 @@ Partial Public Class frmWriteRib
             UpdateTemplate()
 
             ' An invalid from address throws here and ends the merge through the handler below.
-            Dim fromAddress As New MailAddress(CentralApp.Manager.GetUserSettingValue(galretiaConstants.galretiaUserSettingTypes.fromAddress))
+            Dim fromAddress As New MailAddress(CentralApp.Manager.GetUserSettingValue(ctxCore.CtxModels.ctxConstants.ctxUserSettingTypes.fromAddress))
             Dim reportName As String = CurrentDefv3.ReportName
             If bulk Is Nothing Then
                 ' A 0 means neither MS365 nor SMTP could be set up, so nothing is merged.

@@ -54,7 +54,6 @@ Partial Class frmWriteRib
     Dim WaitForm As frmWait
     Dim _UserId As Integer
     Dim ReviewMails As List(Of ctxMailMessage)
-    Dim CurrentReviewMailIndex As Integer
     Dim Cloud As ProjectCloudStorageAPI
     Dim AnyFilesMissing As Boolean
     Dim CurrentDefv3 As ctxReportDef

@@ -75,6 +75,11 @@ Public Class BulkEmailer
         Man = oMan
     End Sub
     ''' <summary>
+    ''' The SMTP path: no Microsoft 365 manager.
+    ''' </summary>
+    Public Sub New()
+    End Sub
+    ''' <summary>
     ''' Any failure, such as an invalid address, drops the message silently, and nothing is queued.
     ''' </summary>
     Public Sub AddNewMail(ByRef Addy As String, bdy As String, sb As String, stnme As String, st As System.IO.MemoryStream)

@@ -3,9 +3,10 @@ Imports Intuit.Ipp.Security
 Imports Intuit.Ipp.OAuth2PlatformClient
 Imports Intuit.Ipp.Core
 Imports Intuit.Ipp.Data
+Imports Data = Intuit.Ipp.Data
 Imports Intuit.Ipp.QueryFilter
 
-Imports galretiaCore.Models
+Imports ctxCore.Models
 
 ''' <summary>
 ''' Holds one connection to a single company (realm). Expected order: GetAuthURL,
