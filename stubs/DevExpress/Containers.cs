@@ -20,8 +20,8 @@ namespace DevExpress.XtraTab
 
     public class XtraTabControl : TabControl, ISupportInitialize
     {
-        XtraTabPage last;
-        public XtraTabPage SelectedTabPage { get => SelectedTab as XtraTabPage; set { if (value != null && TabPages.Contains(value)) SelectedTab = value; } }
+        XtraTabPage last, wanted;
+        public XtraTabPage SelectedTabPage { get => SelectedTab as XtraTabPage; set { wanted = value; if (value != null && TabPages.Contains(value)) SelectedTab = value; } }
         public int SelectedTabPageIndex { get => SelectedIndex; set => SelectedIndex = value; }
         public new event TabPageChangedEventHandler SelectedPageChanged;
         protected override void OnSelectedIndexChanged(EventArgs e)
@@ -35,7 +35,7 @@ namespace DevExpress.XtraTab
         protected override void OnControlAdded(ControlEventArgs e)
         {
             base.OnControlAdded(e);
-            if (e.Control is XtraTabPage p) { p.Owner = this; if (!p.PageVisible) BeginInvokeHide(p); }
+            if (e.Control is XtraTabPage p) { p.Owner = this; if (!p.PageVisible) BeginInvokeHide(p); else if (p == wanted) SelectedTab = p; }
         }
         void BeginInvokeHide(XtraTabPage p) { if (IsHandleCreated) BeginInvoke((Action)(() => TabPages.Remove(p))); else HandleCreated += (s, e) => { if (!p.PageVisible) TabPages.Remove(p); }; }
         public void BeginInit() { }

@@ -126,15 +126,23 @@ namespace DevExpress.XtraEditors
             ItemsChanged(null, null);
             EditorLook.Follow(this, p, () => { EditorLook.Apply(this, p.Appearance); Enabled = p.Enabled; });
         }
+        // Follows the item list without raising selection events, as a list change is no user choice.
         void ItemsChanged(object s, EventArgs e)
         {
             if (IsDisposed) return;
             var sel = SelectedIndex >= 0 ? SelectedItem : null;
-            BeginUpdate();
-            base.Items.Clear();
-            foreach (var o in props.Items) base.Items.Add(o ?? "");
-            EndUpdate();
-            if (sel != null && base.Items.Contains(sel)) SelectedItem = sel;
+            setting = true;
+            try
+            {
+                BeginUpdate();
+                base.Items.Clear();
+                foreach (var o in props.Items) base.Items.Add(o ?? "");
+                EndUpdate();
+                if (sel != null && base.Items.Contains(sel)) SelectedItem = sel;
+                else if (free != null && base.Items.Contains(free)) { SelectedItem = free; free = null; }
+                else if (sel != null) free = sel;
+            }
+            finally { setting = false; }
         }
         public RepositoryItemComboBox Properties => props;
         public object EditValue
@@ -159,8 +167,7 @@ namespace DevExpress.XtraEditors
         protected override void OnSelectedIndexChanged(EventArgs e)
         {
             base.OnSelectedIndexChanged(e);
-            props.RaiseSelectedIndexChanged(this);
-            if (!setting) { free = null; RaiseEditValueChanged(); }
+            if (!setting) { free = null; props.RaiseSelectedIndexChanged(this); RaiseEditValueChanged(); }
         }
         protected override void OnTextChanged(EventArgs e)
         {

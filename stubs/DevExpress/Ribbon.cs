@@ -249,6 +249,8 @@ namespace DevExpress.XtraBars.Ribbon
             SearchEditItem = new BarEditItem { Name = "SearchEditItem" };
         }
 
+        // The ribbon keeps its own height, whatever size the designer gives it.
+        protected override void SetBoundsCore(int x, int y, int width, int height, BoundsSpecified specified) => base.SetBoundsCore(x, y, width, 170, specified);
         public BarItemCollection Items { get; } = new BarItemCollection();
         public RibbonPageCollection Pages { get; }
         public RibbonPageCategoryCollection PageCategories { get; }
