@@ -26,12 +26,12 @@ namespace WebApi
                 return Results.Content(conf.ToJsonString().Replace("{Base}", r.BaseUrl()), "application/json");
             });
 
-            // The signed-in user's project profiles.
+            // The signed-in user's project profiles (not those waiting for activation).
             api.MapGet("/Profiles", (HttpContext ctx, string AppKey) =>
             {
                 if (!KnownApp(st, AppKey)) return Results.NotFound();
                 var user = ctx.User();
-                return Http.Json(new JsonArray(user["Profiles"].AsArray()
+                return Http.Json(new JsonArray(user["Profiles"].AsArray().Where(p => !((bool?)p["Pending"] ?? false))
                     .Select(p => ProjectUser(st, user, p.AsObject())).Where(p => p != null).ToArray()));
             });
         }

@@ -1,5 +1,5 @@
 // Stand-in for the outside servers the program talks to, serving only the calls the project
-// makes: the product's web API (configuration, user profiles, project administration; Api.cs),
+// makes: the product's web API (configuration, user profiles; Api.cs; project administration; Admin.cs),
 // Azure AD B2C sign-in for MSAL and the Entra ID sign-in for Microsoft 365 (SignIn.cs),
 // Microsoft Graph mail and shared files (Graph.cs), the cloud template storage
 // (TemplateStore.cs), QuickBooks Online's OAuth server, redirect service and company API
@@ -42,6 +42,7 @@ app.Use(async (ctx, next) =>
 
 SignIn.Map(app, state);
 Api.Map(app, state);
+Admin.Map(app, state);
 TemplateStore.Map(app, state);
 Graph.Map(app, state);
 Qbo.Map(app, state);

@@ -101,7 +101,8 @@ namespace WebApi
                 }
                 else
                 {
-                    if (user == null || (string)user["Password"] != pwd) return Page(q, policy, "Your password is incorrect.");
+                    if (user == null || string.IsNullOrEmpty((string)user["Password"]) || (string)user["Password"] != pwd)
+                        return Page(q, policy, "Your password is incorrect.");
                     if (Is(policy, "edit"))
                     {
                         st.Change(() =>
