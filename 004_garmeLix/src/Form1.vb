@@ -70,7 +70,17 @@ Partial Public Class Form1
     Dim sg As Sage
 
 
-    Dim ctxQB As ctxQuickBooks
+    ''' <summary>
+    ''' The QuickBooks connection under its other name: one field, galretiaQB.
+    ''' </summary>
+    Private Property ctxQB As galretiaQuickBooks
+        Get
+            Return galretiaQB
+        End Get
+        Set(value As galretiaQuickBooks)
+            galretiaQB = value
+        End Set
+    End Property
 
     ''' <summary>
     ''' These fields and the mnu menus below are not WithEvents. A Handles clause cannot bind to

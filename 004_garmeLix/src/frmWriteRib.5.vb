@@ -355,11 +355,11 @@ Partial Public Class frmWriteRib
                         ' Blocking on Result is acceptable only because this runs on the
                         ' worker thread. The returned code is ignored, and the second pass
                         ' below decides success.
-                        Dim downloadResult As Integer = DownloadSpecificFile(FullPath).Result
+                        Dim downloadResult As String = DownloadSpecificFile(FullPath).Result
                     End If
                 Else
                     ' Folders are downloaded on every run, whether or not they already exist.
-                    Dim downloadResult As Integer = DownloadSpecificDirectory(TheReportsFolder, ctr.ReportFileName).Result
+                    Dim downloadResult As String = DownloadSpecificDirectory(TheReportsFolder, ctr.ReportFileName).Result
                 End If
             Next
 

@@ -357,8 +357,7 @@ Public Class SG30
         Dim x As String
         Dim z As String = ""
         Try
-            ' Creates the engine from its class ID rather than from a compile-time reference.
-            oSDO = Activator.CreateInstance(Marshal.GetTypeFromCLSID(New Guid("966F2F86-3663-4D34-9AFE-06A255594BCF")))
+            oSDO = New SageDataObject300.SDOEngine
             ' A name built from the current time gives each logon its own workspace. The same name
             ' is passed again as the last Connect argument.
             x = "TRE" & CType(Format(Now(), "ddMMyyyhhmmss"), String)
