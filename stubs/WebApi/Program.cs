@@ -1,5 +1,6 @@
 // Stand-in for the outside servers the program talks to, serving only the calls the project
-// makes: the product's web API (configuration, user profiles; Api.cs; project administration; Admin.cs),
+// makes: the product's web API (configuration and user profiles, Api.cs; project administration, Admin.cs; live
+// messaging with its SignalR hub, GoLive.cs),
 // Azure AD B2C sign-in for MSAL and the Entra ID sign-in for Microsoft 365 (SignIn.cs),
 // Microsoft Graph mail and shared files (Graph.cs), the cloud template storage
 // (TemplateStore.cs), QuickBooks Online's OAuth server, redirect service and company API
@@ -17,6 +18,7 @@ using WebApi;
 
 var builder = WebApplication.CreateBuilder(new WebApplicationOptions { Args = args, ContentRootPath = AppContext.BaseDirectory });
 builder.Logging.SetMinimumLevel(LogLevel.Warning);
+builder.Services.AddSignalR();
 var app = builder.Build();
 
 var state = new State(app.Configuration["StateDir"] ?? Path.Combine(AppContext.BaseDirectory, "state"),
@@ -43,6 +45,7 @@ app.Use(async (ctx, next) =>
 SignIn.Map(app, state);
 Api.Map(app, state);
 Admin.Map(app, state);
+GoLive.Map(app, state);
 TemplateStore.Map(app, state);
 Graph.Map(app, state);
 Qbo.Map(app, state);
