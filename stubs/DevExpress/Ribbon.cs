@@ -222,7 +222,7 @@ namespace DevExpress.XtraBars.Ribbon
         readonly Panel header = new Panel { Dock = DockStyle.Top, Height = 28 };
         readonly Button appButton = new Button { Text = "File", Dock = DockStyle.Left, AutoSize = true, FlatStyle = FlatStyle.System };
         readonly Label message = new Label { Dock = DockStyle.Bottom, Height = 24, Visible = false, TextAlign = ContentAlignment.MiddleLeft, Padding = new Padding(6, 0, 0, 0) };
-        int init; bool dirty, building;
+        int init; bool building, pending;
         RibbonPage selected;
         string appText = "";
 
@@ -298,13 +298,20 @@ namespace DevExpress.XtraBars.Ribbon
         public void BeginInit() => init++;
         public void EndInit() { if (--init <= 0) { init = 0; Rebuild(); } }
 
-        internal void OnStructureChanged() { if (init > 0) dirty = true; else Rebuild(); }
+        // Once shown, the ribbon is rebuilt after the running event, so no control is disposed while it raises one.
+        internal void OnStructureChanged()
+        {
+            if (init > 0) return;
+            if (!IsHandleCreated) { Rebuild(); return; }
+            if (pending) return;
+            pending = true;
+            BeginInvoke((Action)(() => { pending = false; if (!IsDisposed) Rebuild(); }));
+        }
 
         IEnumerable<RibbonPage> AllPages() => Pages.Concat(PageCategories.Where(c => c.Visible).SelectMany(c => c.Pages));
 
         void Rebuild()
         {
-            dirty = false;
             building = true;
             SuspendLayout();
             try
