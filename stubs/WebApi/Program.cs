@@ -1,14 +1,15 @@
 // Stand-in for the outside servers the program talks to, serving only the calls the project
-// makes: the product's web API (configuration and user profiles, Api.cs; project administration, Admin.cs; live
-// messaging with its SignalR hub, GoLive.cs),
-// Azure AD B2C sign-in for MSAL and the Entra ID sign-in for Microsoft 365 (SignIn.cs),
-// Microsoft Graph mail and shared files (Graph.cs), the cloud template storage
-// (TemplateStore.cs), QuickBooks Online's OAuth server, redirect service and company API
-// (Qbo.cs), and a mail server for the SMTP path (Smtp.cs). One ASP.NET Core program on
-// 127.0.0.1; its users, projects and profiles come from data.json beside it, the demo template
-// store from store/, the shared files from drive/ and a new QuickBooks company from
-// qbo-seed.json. What a run changes (data, uploads, sent mail, companies) is kept in the state
-// folder (--StateDir, default "state" beside the binary), seeded from those on first start.
+// makes: the product's web API (configuration and user profiles, Api.cs; project and user
+// administration, Admin.cs; live messaging and its SignalR hub, GoLive.cs; SQL, procedures,
+// documents and the report library, Data.cs), Azure AD B2C sign-in for MSAL and the Entra ID
+// sign-in for Microsoft 365 (SignIn.cs), Microsoft Graph mail and shared files (Graph.cs), the
+// cloud template storage (TemplateStore.cs), QuickBooks Online's OAuth server, redirect service
+// and company API (Qbo.cs), and a mail server for the SMTP path (Smtp.cs). One ASP.NET Core
+// program on 127.0.0.1; its users, projects and profiles come from data.json beside it, the
+// demo template store from store/, the shared files from drive/, a new QuickBooks company from
+// qbo-seed.json and the report library from reports.json. What a run changes (data, uploads,
+// sent mail, companies, documents) is kept in the state folder (--StateDir, default "state"
+// beside the binary), seeded from those on the first start.
 //
 // Run: dotnet WebApi.dll --urls https://127.0.0.1:5443
 //        --Kestrel:Certificates:Default:Path=certs/server.pem --Kestrel:Certificates:Default:KeyPath=certs/server.key
@@ -46,6 +47,7 @@ SignIn.Map(app, state);
 Api.Map(app, state);
 Admin.Map(app, state);
 GoLive.Map(app, state);
+Data.Map(app, state);
 TemplateStore.Map(app, state);
 Graph.Map(app, state);
 Qbo.Map(app, state);
