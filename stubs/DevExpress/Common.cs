@@ -103,7 +103,7 @@ namespace DevExpress.Utils
         public FlyoutPanelOptions Options { get; } = new FlyoutPanelOptions();
         public FlyoutPanelBeakOptions OptionsBeakPanel { get; } = new FlyoutPanelBeakOptions();
         public Control OwnerControl { get; set; }
-        public new Form ParentForm { get; set; }
+        public Form ParentForm { get; set; }
         public void ShowPopup() { Visible = true; BringToFront(); }
         public void HidePopup() { Visible = false; }
         public void BeginInit() { }

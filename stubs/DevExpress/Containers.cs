@@ -23,7 +23,7 @@ namespace DevExpress.XtraTab
         XtraTabPage last, wanted;
         public XtraTabPage SelectedTabPage { get => SelectedTab as XtraTabPage; set { wanted = value; if (value != null && TabPages.Contains(value)) SelectedTab = value; } }
         public int SelectedTabPageIndex { get => SelectedIndex; set => SelectedIndex = value; }
-        public new event TabPageChangedEventHandler SelectedPageChanged;
+        public event TabPageChangedEventHandler SelectedPageChanged;
         protected override void OnSelectedIndexChanged(EventArgs e)
         {
             base.OnSelectedIndexChanged(e);

@@ -345,7 +345,7 @@ namespace DevExpress.XtraEditors
             };
         }
         public AppearanceObject Appearance { get; } = new AppearanceObject();
-        public new LabelAutoSizeMode AutoSizeMode { get => mode; set { mode = value; AutoSize = value != LabelAutoSizeMode.None && value != LabelAutoSizeMode.Vertical; } }
+        public LabelAutoSizeMode AutoSizeMode { get => mode; set { mode = value; AutoSize = value != LabelAutoSizeMode.None && value != LabelAutoSizeMode.Vertical; } }
         public ImageAlignToText ImageAlignToText { get; set; }
         public ImageOptions ImageOptions { get; } = new ImageOptions();
         public bool AllowHtmlString { get; set; }
@@ -378,7 +378,7 @@ namespace DevExpress.XtraEditors
     public class SimpleButton : Button
     {
         public SimpleButton() { Appearance.Changed += (s, e) => EditorLook.Apply(this, Appearance); }
-        public new AppearanceObject Appearance { get; } = new AppearanceObject();
+        public AppearanceObject Appearance { get; } = new AppearanceObject();
         public ImageOptions ImageOptions { get; } = new ImageOptions();
         public string ToolTip { get; set; }
         public bool AllowFocus { get; set; } = true;
