@@ -11,7 +11,7 @@
 // sent mail, companies, documents) is kept in the state folder (--StateDir, default "state"
 // beside the binary), seeded from those on the first start.
 //
-// Run: dotnet WebApi.dll --urls https://127.0.0.1:5443
+// Run: start.sh (makes the certificate), or: dotnet WebApi.dll --urls https://127.0.0.1:5443
 //        --Kestrel:Certificates:Default:Path=certs/server.pem --Kestrel:Certificates:Default:KeyPath=certs/server.key
 //        [--SqlServer=127.0.0.1,14333] [--StateDir=DIR] [--SmtpPort=2525]
 using System.Text.Json.Nodes;
