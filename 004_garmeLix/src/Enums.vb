@@ -12,7 +12,8 @@ Public Module InvoiceRules
 End Module
 
 ''' <summary>
-''' InvoiceSettings.AccountsApplication: the position in frmInvoiceSettings' accounts list.
+''' InvoiceSettings.AccountsApplication: the position in frmInvoiceSettings' accounts list. Basic is
+''' Print Only and QuickBooks is QuickBooks Online; the Sage names are the first Line 50 entries.
 ''' </summary>
 Public Enum vbAccountsApplication
     Basic = 0
@@ -22,7 +23,6 @@ Public Enum vbAccountsApplication
     SageAccountsOnline = 4
     QuickBooks = 5
     Sage200 = 6
-    Xero = 7
 End Enum
 
 Public Enum AppType
@@ -35,14 +35,12 @@ End Enum
 ''' </summary>
 Public Enum QbSyncedStatus
     NotInQuicksoft = 0
-    InQuicksoft = 1
 End Enum
 
 ''' <summary>
 ''' Invoice.InvoiceStatus: below 3 the invoice is not yet posted (or confirmed).
 ''' </summary>
 Public Enum InvoiceStatusEnum
-    Created = 0
     Confirmed = 3
 End Enum
 

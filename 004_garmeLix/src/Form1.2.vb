@@ -11,8 +11,8 @@ Partial Public Class Form1
     Inherits RibbonForm
 
     ''' <summary>
-    ''' Clears earlier ribbon messages first so only this one shows; happy=False (the default) gives the warning
-    ''' icon and colour, True the info ones.
+    ''' Clears earlier ribbon messages first so only this one shows; happy=False (the default) gives
+    ''' the warning icon and colour, True the info ones.
     ''' </summary>
     Private Sub DisplayAlert(msg As String, Optional happy As Boolean = False)
         Try

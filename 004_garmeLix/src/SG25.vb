@@ -415,7 +415,7 @@ Public Class SG25
                 Return ex.Message
             Else
                 ctErrorBox(ex.Message & " in LogOnAccounts", MsgBoxStyle.ApplicationModal, "valroLia Error")
-                Return ex.Message
+                Return ""
             End If
 
         End Try

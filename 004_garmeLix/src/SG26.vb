@@ -348,7 +348,7 @@ Public Class SG26
                 Return ex.Message
             Else
                 ctErrorBox(ex.Message & " in LogOnAccounts", MsgBoxStyle.ApplicationModal, "valroLia Error")
-                Return ex.Message
+                Return ""
             End If
         End Try
     End Function

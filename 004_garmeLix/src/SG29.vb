@@ -359,7 +359,7 @@ Public Class SG29
                 Exit Function
             Else
                 ctErrorBox(ex.Message & " in LogOnAccounts", MsgBoxStyle.ApplicationModal, "valroLia Error")
-                LogOnAccounts = ex.Message
+                LogOnAccounts = ""
             End If
         End Try
 

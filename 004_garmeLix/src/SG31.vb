@@ -365,7 +365,7 @@ Partial Public Class SG31
                 Return ex.Message
             End If
             ctErrorBox(ex.Message & " in LogOnAccounts", vbOKOnly, "valroLia Error")
-            Return ex.Message
+            Return ""
         End Try
     End Function
 

@@ -402,7 +402,7 @@ Public Class SG32
                     Return ex.Message
                 Else
                     ctErrorBox(ex.Message & " in LogOnAccounts", MsgBoxStyle.ApplicationModal, "valroLia Error")
-                    Return ex.Message
+                    Return ""
                 End If
             End Try
 

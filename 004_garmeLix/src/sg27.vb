@@ -365,7 +365,7 @@ Public Class SG27
                 Return ex.Message
             Else
                 ctErrorBox(ex.Message & " in LogOnAccounts", MsgBoxStyle.ApplicationModal, "valroLia Error")
-                Return ex.Message
+                Return ""
             End If
         End Try
     End Function

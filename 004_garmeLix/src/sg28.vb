@@ -359,7 +359,7 @@ Public Class SG28
                 Exit Function
             Else
                 ctErrorBox(ex.Message & " in LogOnAccounts", MsgBoxStyle.ApplicationModal, "valroLia Error")
-                LogOnAccounts = ex.Message
+                LogOnAccounts = ""
                 Exit Function
             End If
 

@@ -390,7 +390,7 @@ Public Class SG30
                 Return ex.Message
             Else
                 Call ctErrorBox(ex.Message & " in LogOnAccounts", MsgBoxStyle.ApplicationModal, "valroLia Error")
-                Return ex.Message
+                Return ""
             End If
         End Try
 
