@@ -409,8 +409,7 @@ Public Class SG25
             Return TestCoName
 
         Catch ex As Exception
-            ' This message is returned without a box; on every path the result is the company
-            ' name, an empty string or an error message, so callers have to tell them apart.
+            ' This message is returned without a box; any other exception is shown and gives "".
             If ex.Message = "Username is already in use" Then
                 Return ex.Message
             Else

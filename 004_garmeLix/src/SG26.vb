@@ -338,8 +338,7 @@ Public Class SG26
                 Connected = False
             End If
             ' The result is the company name on success and an empty string on a failed connect or
-            ' empty path. A non-empty result can also be an exception message, so text alone does
-            ' not prove a logon.
+            ' empty path.
             Return lCompName
         Catch ex As Exception
             ' This message is passed back without a dialog; every other exception shows an error

@@ -311,9 +311,8 @@ Public Class SG29
 
     End Function
     ''' <summary>
-    ''' Returns the company name on success and "" when the connection fails or no path is set. On
-    ''' an exception it returns the exception message, so callers cannot tell a company name from an
-    ''' error by type.
+    ''' Returns the company name on success and "" when the connection fails, no path is set or an
+    ''' exception other than "Username is already in use" (returned as it is) occurs.
     ''' </summary>
     Public Overrides Function LogOnAccounts(ByVal User As String, ByVal Pwd As String) As String
         Dim szCountry As String = ""

@@ -350,8 +350,8 @@ Public Class SG32
     End Function
 
         ''' <summary>
-        ''' Returns the company name on success and "" on a failed connect. On an exception it
-        ''' returns the exception text, so a non-empty result alone does not mean success.
+        ''' Returns the company name on success and "" on a failed connect or an exception, but for
+        ''' "Username is already in use", which is returned as it is.
         ''' </summary>
         Public Overrides Function LogOnAccounts(User As String, Pwd As String) As String
             Dim sComp As String = ""

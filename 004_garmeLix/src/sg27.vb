@@ -323,9 +323,8 @@ Public Class SG27
     End Function
 
     ''' <summary>
-    ''' Success returns the company name and a refused connection returns an empty string. An
-    ''' exception returns its message, so a non-empty result does not prove a logon and Connected
-    ''' must be checked.
+    ''' Success returns the company name; a refused connection or an exception returns an empty
+    ''' string, but for "Username is already in use", which is returned as it is.
     ''' </summary>
     Public Overrides Function LogOnAccounts(ByVal User As String, ByVal Pwd As String) As String
 

@@ -351,9 +351,8 @@ Public Class SG28
             LogOnAccounts = t
             Exit Function
         Catch ex As Exception
-            ' This message is returned without a dialog. Any other exception shows a dialog and is
-            ' also returned. Either way the caller gets error text instead of a company name, and
-            ' Connected is left unchanged.
+            ' This message is returned without a dialog. Any other exception shows a dialog and
+            ' gives "". Connected is left unchanged.
             If ex.Message = "Username is already in use" Then
                 LogOnAccounts = ex.Message
                 Exit Function

@@ -348,8 +348,7 @@ Public Class SG30
 
     ''' <summary>
     ''' Returns the company name on success. A failed connect or an empty data path returns an empty
-    ''' string. An exception returns its message, so a non-empty result alone does not mean the
-    ''' connection is open.
+    ''' string, as does an exception other than "Username is already in use" (returned as it is).
     ''' </summary>
     Public Overrides Function LogOnAccounts(User As String, Pwd As String) As String
 
