@@ -130,20 +130,21 @@ public partial class Engine
     public long LastRowId => raw.sqlite3_last_insert_rowid(db);
 
     static readonly System.Text.RegularExpressions.Regex DateRx = new(@"^\d{4}-\d\d-\d\d \d\d:\d\d:\d\d\.\d{3}$");
+    static readonly System.Text.RegularExpressions.Regex TimeRx = new(@"^\d\d:\d\d:\d\d\.\d{3}$");
     static ColType Infer(IEnumerable<object?> vals)
     {
-        bool any = false, dbl = false, big = false, str = false, date = true, bin = false;
+        bool any = false, dbl = false, big = false, str = false, date = true, time = true, bin = false;
         foreach (var v in vals)
         {
             if (v == null) continue; any = true;
             if (v is long l) { if (l > int.MaxValue || l < int.MinValue) big = true; date = false; }
             else if (v is double) { dbl = true; date = false; }
-            else if (v is string s) { str = true; if (!DateRx.IsMatch(s)) date = false; }
+            else if (v is string s) { str = true; if (!DateRx.IsMatch(s)) date = false; if (!TimeRx.IsMatch(s)) time = false; }
             else { bin = true; date = false; }
         }
         if (!any) return new(K.Str);
         if (bin) return new(K.Bin);
-        if (str) return date ? new(K.DateTime) : new(K.Str);
+        if (str) return date ? new(K.DateTime) : time ? new(K.Time) : new(K.Str);
         if (dbl) return new(K.Float);
         return big ? new(K.BigInt) : new(K.Int);
     }
@@ -331,6 +332,7 @@ public partial class Engine
                 foreach (var st in b.Statements) { Exec(fr, st, text); if (fr.Returned) break; }
         }
         catch (SqlError e) { Error(w, e, 0xFD); }
+        catch (Exception e) when (e is not IOException) { Error(w, new SqlError(50000, e.Message), 0xFD); }
     }
 
     void Error(TdsWriter w, SqlError e, byte doneToken)
@@ -383,6 +385,7 @@ public partial class Engine
             w.Done(0xFE, 0, 0);
         }
         catch (SqlError e) { Error(w, e, 0xFE); }
+        catch (Exception e) when (e is not IOException) { Error(w, new SqlError(50000, e.Message), 0xFE); }
     }
 
     static IEnumerable<(string name, ColType type, bool output)> SplitDecls(string s)

@@ -52,7 +52,7 @@ public partial class Engine
     void DmlDone(Frame f, long n)
     {
         f.RowCount = n;
-        if (!f.NoCount) f.W.Done(DoneTok(f), TdsWriter.More | TdsWriter.Count, n);
+        if (!f.NoCount) f.W.Done(DoneTok(f), TdsWriter.More | TdsWriter.Count, n, 0xC5);
     }
 
     string StmtText(TSqlFragment st, string text) => text.Substring(st.StartOffset, st.FragmentLength);

@@ -82,10 +82,10 @@ public class TdsWriter
         });
 
     public const int More = 0x1, Error = 0x2, Count = 0x10, Attn = 0x20;
-    public void Done(byte token, int status, long rows)
+    public void Done(byte token, int status, long rows, int curCmd = 0xC1)
     {
         lastDone = (int)Ms.Length;
-        B(token); U16(status); U16(0xC1); I64(rows);
+        B(token); U16(status); U16(curCmd); I64(rows);
     }
     // Clears the MORE bit of the last DONE written (the end of a response).
     public void EndResponse()

@@ -293,7 +293,7 @@ public class Tr
         string U = name.ToUpperInvariant();
         if (U is "DATEADD" or "DATEDIFF" or "DATEPART" or "DATENAME")
         {
-            string part = fc.Parameters[0] is ColumnReferenceExpression pc ? pc.MultiPartIdentifier.Identifiers[^1].Value : Expr(fc.Parameters[0]).sql.Trim('\'');
+            string part = fc.Parameters[0] switch { ColumnReferenceExpression pc => pc.MultiPartIdentifier.Identifiers[^1].Value, IdentifierLiteral il => il.Value, var x => Expr(x).sql.Trim('\'') };
             var rest = fc.Parameters.Skip(1).Select(x => Expr(x)).ToList();
             var kind = U switch { "DATEADD" => rest[1].t.Kind == K.Date ? K.Date : K.DateTime, "DATENAME" => K.Str, _ => K.Int };
             return ($"t_{U.ToLowerInvariant()}({Lit(part)}{string.Concat(rest.Select(r => ", " + r.sql))})", new(kind));
