@@ -84,7 +84,7 @@ Partial Public Class Form1
                 ' Only customers of the active company that have no LinkedRef are linked, using
                 ' their own AccRef. Customers already linked are skipped on later runs.
                 For Each Inv In Ins
-                    If Inv.CompanyId = sg.ActiveCompanyId Then
+                    If Inv.CompanyId = sg.ActiveCompanyId AndAlso Inv.Customer IsNot Nothing Then
                         If String.IsNullOrEmpty(Inv.Customer.LinkedRef) Then
                             ' Each update is awaited in turn, so the database writes happen one
                             ' after another.
@@ -248,9 +248,9 @@ Partial Public Class Form1
                         If inv.CompanyId = sg.ActiveCompanyId Then
                             If inv.ctStatus < 50 Then
                                 sg.PostOneInvoice(False, inv)
-                                ' The invoice fields are read after PostOneInvoice has run, so any
-                                ' change that call made to inv is what gets recorded.
-                                Await UpdateCompletedInvoice(inv.InvoiceKey, inv.InvoiceRef, inv.InvoiceStatus)
+                                ' Only a post that went through (status 3) is recorded, with the
+                                ' number and status PostOneInvoice gave the invoice.
+                                If inv.InvoiceStatus >= 3 Then Await UpdateCompletedInvoice(inv.InvoiceKey, inv.InvoiceRef, inv.InvoiceStatus)
                             End If
                         End If
 

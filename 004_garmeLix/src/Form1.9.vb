@@ -296,7 +296,7 @@ Partial Public Class Form1
             End If
 
             For Each Inv In Ins
-                If (Inv.CompanyId <> sg.ActiveCompanyId) Then Continue For
+                If Inv.CompanyId <> sg.ActiveCompanyId OrElse Inv.Customer Is Nothing Then Continue For
                 ' A customer that already has a link reference is left alone. Otherwise the
                 ' account reference itself becomes the link. It is always set in memory, but only
                 ' written to the store when UseLinkRef is set.

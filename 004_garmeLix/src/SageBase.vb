@@ -125,6 +125,13 @@ Public MustInherit Class SageBase
             If ins IsNot Nothing Then
                 For Each iHdr As Invoice In ins
                     If iHdr.isSelected AndAlso iHdr.CompanyId = ActiveCompanyId AndAlso iHdr.ctStatus < 50 Then
+                        ' Without a customer record there is nothing to add: valid only when the
+                        ' account is already in the accounts.
+                        If iHdr.Customer Is Nothing Then
+                            iHdr.HasValidCustomer = CheckCustomer(iHdr.AccRef)
+                            If Not iHdr.HasValidCustomer Then iVal = iVal + 1
+                            Continue For
+                        End If
                         ' With linked refs off, the sync status is reset, so every customer is
                         ' looked up in the accounts again. This changes the invoice's Customer
                         ' object.
