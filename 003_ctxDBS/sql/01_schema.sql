@@ -51,8 +51,8 @@ CREATE TABLE ctCodes (CodeId bigint IDENTITY(1,1) PRIMARY KEY, ctCode varchar(15
   ctMatch varchar(50), ctIcon int, ctParent int, ctType int, ctOwner varchar(50), CtId varchar(50), LastEdit datetime,
   DateCreated datetime, ctStatus int, ctStaff varchar(50), ctIndex int, ctReason varchar(50), Score int, BackColor int, ForeColor int)
 CREATE TABLE ctZones (ZoneId bigint IDENTITY(1,1) PRIMARY KEY, ctZone varchar(50), ctIndex int, ctStatus int)
-CREATE TABLE ctServices (ServiceId bigint IDENTITY(1,1) PRIMARY KEY, ctService varchar(50), ctIndex int, ctStatus int, BSOG bit,
-  Charging bit, MembershipMonths int, MembershipPrice money, PassengerService bit)
+CREATE TABLE ctServices (ServiceId bigint IDENTITY(1,1) PRIMARY KEY, ctService varchar(50), ctIndex int, ctStatus int, ctRules varchar(50),
+  BSOG int, Charging bit, MembershipMonths int, MembershipPrice money, PassengerService bit, BackColorName varchar(150), ForeColorName varchar(150))
 CREATE TABLE ChargeRates (RateId bigint IDENTITY(1,1) PRIMARY KEY, RateName varchar(50), RateType int, ctRules varchar(500),
   ctStyle varchar(50), ctStatus int)
 CREATE TABLE ctRuns (RunId bigint IDENTITY(1,1) PRIMARY KEY, RunName varchar(50), UserId bigint)

@@ -17,8 +17,8 @@ WHERE (Trips.PuTime >= @SD) AND (Trips.PuTime < DATEADD(day, 1, @FD)) AND (ISNUL
   AND (Trips.ctStatus < 50) AND (Trips.ExternalPrice > 0)
 ORDER BY Trips.AccRef, Trips.PuTime
 GO
+-- No SET NOCOUNT here: the program reads the row count of a success procedure (-1 means failure).
 CREATE PROCEDURE dbo.BuildInvoicesSuccess @SD date, @FD date AS
-SET NOCOUNT ON
 UPDATE Trips SET InvoiceKey = InvoiceLines.InvoiceKey
 FROM Trips INNER JOIN InvoiceLines ON InvoiceLines.ExternalLink1 = Trips.JourneyId
 WHERE (Trips.PuTime >= @SD) AND (Trips.PuTime < DATEADD(day, 1, @FD)) AND (ISNULL(Trips.InvoiceKey, 0) = 0) AND (InvoiceLines.ctStatus < 50)

@@ -27,8 +27,8 @@ INSERT INTO ctxCustomers (AccRef, AccName, CompanyId, PlaceId, PersonId, Objecti
 ('BAKER01', 'Ann Baker', 1, 1, 1, '4000', 'TRANS', '', 0, 'DEMO', GETDATE()),
 ('CLARK01', 'Tom Clark', 1, 2, 2, '4000', 'TRANS', '', 0, 'DEMO', GETDATE()),
 ('RIVER01', 'Riverside Day Centre', 2, 3, 3, '4010', 'DAR', '', 0, 'DEMO', GETDATE())
-INSERT INTO ctServices (ctService, ctIndex, ctStatus, BSOG, Charging, MembershipMonths, MembershipPrice, PassengerService) VALUES
-('Community Car', 1, 0, 0, 1, 12, 10, 1), ('Dial-a-Ride', 2, 0, 1, 1, 12, 15, 1)
+INSERT INTO ctServices (ctService, ctIndex, ctStatus, ctRules, BSOG, Charging, MembershipMonths, MembershipPrice, PassengerService, BackColorName, ForeColorName) VALUES
+('Community Car', 1, 0, '', 0, 1, 12, 10, 1, 'White', 'Black'), ('Dial-a-Ride', 2, 0, '', 1, 1, 12, 15, 1, 'LightBlue', 'Black')
 INSERT INTO ctZones (ctZone, ctIndex, ctStatus) VALUES ('Central', 1, 0), ('North', 2, 0), ('South', 3, 0)
 INSERT INTO ChargeRates (RateName, RateType, ctRules, ctStyle, ctStatus) VALUES ('Standard Mileage', 0, '0.45', '', 0), ('Fixed Fare', 1, '5.00', '', 0)
 INSERT INTO ctCodes (ctCode, ctStyle, ctRules, ctMatch, ctIcon, ctParent, ctType, ctOwner, CtId, LastEdit, DateCreated, ctStatus, ctStaff, ctIndex, ctReason, Score, BackColor, ForeColor) VALUES
