@@ -44,7 +44,7 @@ public class Session
                 var (type, status, data) = ReadMessage();
                 if (type < 0) break;
                 var w = new TdsWriter();
-                if ((status & 0x18) != 0) engine.ResetSession(this);
+                if ((status & 0x08) != 0) lock (engine) engine.ResetSession(this);
                 switch (type)
                 {
                     case 0x12: PreLogin(w); break;

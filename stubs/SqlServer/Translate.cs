@@ -10,6 +10,8 @@ public class Tr
     readonly Engine E; readonly Frame F; readonly bool inline;
     public readonly Dictionary<string, object?> P = new();
     int pn;
+    // Tables in FROM clauses being translated (exposed name, SQLite name), innermost last; used to type column references.
+    readonly List<(string exposed, string sql)> scope = new();
     public Tr(Engine e, Frame f, bool inlineOnly = false) { E = e; F = f; inline = inlineOnly; }
 
     static string Q(string n) => "[" + n + "]";
@@ -29,8 +31,8 @@ public class Tr
             case QueryParenthesisExpression p: return Query(p.QueryExpression);
             case BinaryQueryExpression b:
                 {
-                    var (a, ha) = Query(b.FirstQueryExpression);
-                    var (c, _) = Query(b.SecondQueryExpression);
+                    var (a, ha) = Part(b.FirstQueryExpression);
+                    var (c, _) = Part(b.SecondQueryExpression);
                     string op = b.BinaryQueryExpressionType switch { BinaryQueryExpressionType.Union => b.All ? " UNION ALL " : " UNION ", BinaryQueryExpressionType.Except => " EXCEPT ", _ => " INTERSECT " };
                     return (a + op + c + OrderBy(b.OrderByClause), ha);
                 }
@@ -39,11 +41,18 @@ public class Tr
         throw new SqlError(40000, "Unsupported query " + q.GetType().Name);
     }
 
+    (string, List<ColType>?) Part(QueryExpression q)
+    {
+        var (sql, h) = Query(q);
+        return q is QuerySpecification qs && (qs.TopRowFilter != null || qs.OrderByClause != null) || q is QueryParenthesisExpression ? ("SELECT * FROM (" + sql + ")", h) : (sql, h);
+    }
+
     (string, List<ColType>?) Spec(QuerySpecification s)
     {
         var hints = new List<ColType>(); bool star = false;
         var elems = new List<string>(); var names = new List<string>();
-        int i = 0;
+        int i = 0, mark = scope.Count;
+        string from = s.FromClause != null ? From(s.FromClause) : "";
         foreach (var e in s.SelectElements)
         {
             switch (e)
@@ -68,13 +77,13 @@ public class Tr
             }
             i++;
         }
-        string from = s.FromClause != null ? From(s.FromClause) : "";
         string rest = from;
         if (s.WhereClause?.SearchCondition != null) rest += " WHERE " + Bool(s.WhereClause.SearchCondition);
         if (s.GroupByClause != null)
             rest += " GROUP BY " + string.Join(", ", s.GroupByClause.GroupingSpecifications.OfType<ExpressionGroupingSpecification>().Select(g => Expr(g.Expression).sql));
         if (s.HavingClause != null) rest += " HAVING " + Bool(s.HavingClause.SearchCondition);
         string distinct = s.UniqueRowFilter == UniqueRowFilter.Distinct ? "DISTINCT " : "";
+        string order = OrderBy(s.OrderByClause);
         var top = s.TopRowFilter;
         string limit = "";
         if (top != null && !top.Percent) limit = " LIMIT " + Expr(top.Expression).sql;
@@ -87,9 +96,12 @@ public class Tr
             string dirs(int _) => string.Join(", ", ob.Select((o, k) => Q("__o" + k) + (o.SortOrder == SortOrder.Descending ? " DESC" : "")));
             string inner = $"SELECT {distinct}{string.Join(", ", elems.Concat(keys))}{rest}";
             string mid = $"SELECT *, rank() OVER (ORDER BY {dirs(0)}) AS [__rk] FROM ({inner})";
-            return ($"SELECT {string.Join(", ", names.Select(Q))} FROM ({mid}) WHERE [__rk] <= {Expr(top.Expression).sql} ORDER BY {dirs(0)}", hints);
+            string n = Expr(top.Expression).sql;
+            scope.RemoveRange(mark, scope.Count - mark);
+            return ($"SELECT {string.Join(", ", names.Select(Q))} FROM ({mid}) WHERE [__rk] <= {n} ORDER BY {dirs(0)}", hints);
         }
-        return ($"SELECT {distinct}{string.Join(", ", elems)}{rest}{OrderBy(s.OrderByClause)}{limit}", star ? null : hints);
+        scope.RemoveRange(mark, scope.Count - mark);
+        return ($"SELECT {distinct}{string.Join(", ", elems)}{rest}{order}{limit}", star ? null : hints);
     }
 
     string OrderBy(OrderByClause? o) => o == null ? "" :
@@ -106,6 +118,8 @@ public class Tr
                     string sql = E.TableSql(n.SchemaObject);
                     var (sch, name) = Engine.Split(n.SchemaObject);
                     string? alias = n.Alias?.Value ?? (sql != Engine.SqlName(sch, name) && !sql.Equals(name, StringComparison.OrdinalIgnoreCase) ? name : null);
+                    scope.Add((alias ?? sql, sql));
+                    if (alias == null && sql != name) scope.Add((name, sql));
                     return Q(sql) + (alias != null ? " AS " + Q(alias) : "");
                 }
             case QueryDerivedTable d: return "(" + Query(d.QueryExpression).sql + ") AS " + Q(d.Alias.Value);
@@ -137,6 +151,20 @@ public class Tr
         return Ident(ids.Take(ids.Count - 1).ToList()) + "." + Q(ids[^1]);
     }
 
+    ColType ColumnType(MultiPartIdentifier m)
+    {
+        var ids = m.Identifiers.Select(x => x.Value).ToList();
+        string col = ids[^1];
+        string? q = ids.Count >= 3 ? Engine.SqlName(ids[^3], ids[^2]) : ids.Count == 2 ? ids[0] : null;
+        for (int k = scope.Count - 1; k >= 0; k--)
+        {
+            if (q != null && !scope[k].exposed.Equals(q, StringComparison.OrdinalIgnoreCase)) continue;
+            if (E.ColTypes(scope[k].sql).TryGetValue(col, out var t)) return t;
+            if (q != null) break;
+        }
+        return ColType.Unknown;
+    }
+
     // ---------- expressions ----------
     public (string sql, ColType t) Expr(ScalarExpression e)
     {
@@ -166,8 +194,8 @@ public class Tr
                     _ => ("0", new(K.Int))
                 };
             case ColumnReferenceExpression c:
-                if (c.ColumnType == ColumnType.Wildcard) return ("*", ColType.Unknown);
-                return (Column(c.MultiPartIdentifier), ColType.Unknown);
+                if (c.ColumnType == Microsoft.SqlServer.TransactSql.ScriptDom.ColumnType.Wildcard) return ("*", ColType.Unknown);
+                return (Column(c.MultiPartIdentifier), ColumnType(c.MultiPartIdentifier));
             case ParenthesisExpression p: { var (s, t) = Expr(p.Expression); return ("(" + s + ")", t); }
             case UnaryExpression u:
                 {
@@ -312,7 +340,7 @@ public class Tr
             if (o.OrderByClause != null) parts.Add(OrderBy(o.OrderByClause).Trim());
             sql += " OVER (" + string.Join(" ", parts) + ")";
         }
-        ColType t = map.kind is K k ? new(k) : U is "SUM" or "AVG" && ps.Count > 0 && ps[0].t.Kind is K.Int or K.SmallInt or K.TinyInt && !ps[0].t.IsUnknown && U == "SUM" ? new(K.Int)
+        ColType t = U == "ISNULL" ? (ps[0].t.IsUnknown ? ps[1].t : ps[0].t) : map.kind is K k ? new(k) : U is "SUM" or "AVG" && ps.Count > 0 && ps[0].t.Kind is K.Int or K.SmallInt or K.TinyInt && !ps[0].t.IsUnknown && U == "SUM" ? new(K.Int)
             : ps.Select(x => x.t).FirstOrDefault(x => !x.IsUnknown) ?? ColType.Unknown;
         if (U == "ROUND" && t.IsUnknown) t = ColType.Unknown;
         return (sql, t);
