@@ -13,11 +13,11 @@ namespace nordaTec
     /// </summary>
     public class UserBuilder
     {
-        public static string Tenant = "sampletenant.onmicrosoft.example";
+        public static string Tenant = ctxAPIMappings.ReadSetting("ctxB2CTenant", "sampletenant.onmicrosoft.example");
         public static string PolicySignUpSignIn = "B2C_1A_signup_signin";
         public static string PolicyEditProfile = "B2C_1A_ProfieEdit";
         public static string PolicyResetPassword = "B2C_1A_PasswordReset";
-        public static string AzureADB2CHostname = "identity.sample.example";
+        public static string AzureADB2CHostname = ctxAPIMappings.ReadSetting("ctxB2CHostname", "identity.sample.example");
         public static string[] Scopes = { "openid " };
         public string ClientID = "YOUR_CLIENT_ID";
         public static string ApiEndpoint = null;

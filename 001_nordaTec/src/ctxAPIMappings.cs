@@ -62,7 +62,7 @@ namespace nordaTec
         /// Reads one appSettings value from the running program's config file; fallback when the
         /// file or the key is not there.
         /// </summary>
-        static string ReadSetting(string key, string fallback)
+        internal static string ReadSetting(string key, string fallback)
         {
             try
             {

@@ -15,7 +15,7 @@ namespace ctxReportingCore
     {
         public bool IsMixedLocalAndCloud { get; set; }
         private SqlTransaction sharedTrans;
-        public static string BaseUrl = "https://api.transport-reports.example/api/";
+        public static string BaseUrl = System.Configuration.ConfigurationManager.AppSettings["ctxReportingBaseUrl"] ?? "https://api.transport-reports.example/api/";
         public List<string> MissingProcs { get; set; }
         public List<string> SupportedRecordReportRecords
         {

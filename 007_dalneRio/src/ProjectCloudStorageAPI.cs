@@ -12,7 +12,7 @@ namespace dalneRio
 {
     public class ProjectCloudStorageAPI
     {
-        public static string DataRootURL { get; set; } = "https://data.cloudhost.example/api/";
+        public static string DataRootURL { get; set; } = System.Configuration.ConfigurationManager.AppSettings["ctxCloudStorageUrl"] ?? "https://data.cloudhost.example/api/";
         public string ProjectContainerName { get; set; }
 
         public string ProjectName { get; set; }
