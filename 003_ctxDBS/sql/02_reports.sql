@@ -60,6 +60,15 @@ SELECT Trips.JourneyId, Trips.PuTime, Trips.PuName, Trips.DoName, Trips.AccRef, 
 FROM Trips WHERE (Trips.PuTime >= @SD) AND (Trips.PuTime < DATEADD(day, 1, @FD)) AND (ISNULL(Trips.InvoiceKey, 0) = 0) AND (Trips.ctStatus < 50)
 ORDER BY Trips.PuTime
 GO
+CREATE PROCEDURE dbo.CustomerMailing AS
+SET NOCOUNT ON
+SELECT ctxCustomers.AccRef, ctxCustomers.AccName, ctxPeople.Title, ctxPeople.Forename, ctxPeople.Surname, ctxPeople.Email,
+  ctxPlaces.PostalAddress, ctxPlaces.Postcode
+FROM ctxCustomers LEFT OUTER JOIN ctxPeople ON ctxCustomers.PersonId = ctxPeople.PersonId
+  LEFT OUTER JOIN ctxPlaces ON ctxCustomers.PlaceId = ctxPlaces.PlaceId
+WHERE ctxCustomers.ctStatus < 50
+ORDER BY ctxCustomers.AccRef
+GO
 CREATE PROCEDURE dbo.XRCustomerBalances AS
 SET NOCOUNT ON
 SELECT ctxCustomers.AccRef, ctxCustomers.AccName, COUNT(Invoices.InvoiceKey) AS Invoices,
@@ -76,5 +85,6 @@ INSERT INTO ctxReports (ReportName, ReportFileName, RecordReportName, WorkspaceN
 ('Invoice Batch Letters', 'InvoiceBatch.docx', 'InvoiceBatch', '', 39, 'Invoice Batch', '', 0, 'InvoiceBatch', 'dbo.InvoiceBatchLetters', '', 'ID,0,Batch', '', NEWID(), 0, GETDATE(), GETDATE(), 'DEMO', ''),
 ('Invoices In Period', '', '', 'valroLia', 30, 'Invoices', '', 0, 'QRInvoices', 'dbo.QRInvoicesInPeriod', '', 'SD,0,Start Date|FD,0,Finish Date', '', NEWID(), 0, GETDATE(), GETDATE(), 'DEMO', ''),
 ('Journeys Not Invoiced', '', '', 'valroLia', 30, 'Journeys', '', 0, 'QRTrips', 'dbo.QRUninvoicedTrips', '', 'SD,0,Start Date|FD,0,Finish Date', '', NEWID(), 0, GETDATE(), GETDATE(), 'DEMO', ''),
+('Customer Letters', 'CustomerLetter.docx', '', 'valroLia', 31, 'Customers', '', 0, 'Mailing', 'dbo.CustomerMailing', '', '', '', NEWID(), 0, GETDATE(), GETDATE(), 'DEMO', ''),
 ('Customer Balances', 'CustomerBalances.repx', '', 'valroLia', 32, 'Customers', '', 0, 'Balances', 'dbo.XRCustomerBalances', '', '', '', NEWID(), 0, GETDATE(), GETDATE(), 'DEMO', '')
 GO
