@@ -51,10 +51,17 @@ namespace DevExpress.XtraGrid
             Dock = DockStyle.Fill, AutoGenerateColumns = false, AllowUserToAddRows = false, AllowUserToDeleteRows = false,
             SelectionMode = DataGridViewSelectionMode.FullRowSelect, RowHeadersWidth = 24, BackgroundColor = SystemColors.Window
         };
+        // The footer under the rows, where the main view draws its column summaries.
+        internal readonly Panel Footer = new FooterPanel { Dock = DockStyle.Bottom, Height = 22, Visible = false };
+        sealed class FooterPanel : Panel { public FooterPanel() { DoubleBuffered = true; ResizeRedraw = true; } }
+        // Stands for the new-item row: a click adds a row to the data source.
+        internal readonly Label NewRow = new Label { Dock = DockStyle.Bottom, Height = 20, Text = "Click here to add a new row", TextAlign = ContentAlignment.MiddleLeft, ForeColor = SystemColors.GrayText, BorderStyle = BorderStyle.FixedSingle, Visible = false };
         object source; string member = ""; BaseView main; int update;
         public GridControl()
         {
             Controls.Add(Grid);
+            Controls.Add(NewRow);
+            Controls.Add(Footer);
             Grid.DataError += (s, e) => e.ThrowException = false;
         }
         public BaseView MainView { get => main; set { main = value; if (value != null) value.GridControl = this; } }
@@ -262,13 +269,16 @@ namespace DevExpress.XtraGrid.Views.Grid
         public AppearanceObject EvenRow { get; } = new AppearanceObject();
         public AppearanceObject OddRow { get; } = new AppearanceObject();
     }
+    // Options the shown grid follows at once (Changed) are those the program changes while rows are shown.
     public class GridOptionsBehavior
     {
+        internal Action Changed;
+        DefaultBoolean add; bool editable = true, readOnly;
         public DefaultBoolean AlignGroupSummaryInGroupRow { get; set; }
-        public DefaultBoolean AllowAddRows { get; set; }
+        public DefaultBoolean AllowAddRows { get => add; set { add = value; Changed?.Invoke(); } }
         public DefaultBoolean AllowDeleteRows { get; set; }
-        public bool Editable { get; set; } = true;
-        public bool ReadOnly { get; set; }
+        public bool Editable { get => editable; set { editable = value; Changed?.Invoke(); } }
+        public bool ReadOnly { get => readOnly; set { readOnly = value; Changed?.Invoke(); } }
         public GridEditingMode EditingMode { get; set; }
     }
     public class GridOptionsCustomization { public bool AllowFilter { get; set; } = true; public bool AllowRowSizing { get; set; } public bool AllowSort { get; set; } = true; public bool AllowGroup { get; set; } = true; }
@@ -288,11 +298,13 @@ namespace DevExpress.XtraGrid.Views.Grid
     }
     public class GridOptionsView
     {
-        public bool ColumnAutoWidth { get; set; } = true;
+        internal Action Changed;
+        bool autoWidth = true, footer; NewItemRowPosition newRow;
+        public bool ColumnAutoWidth { get => autoWidth; set { autoWidth = value; Changed?.Invoke(); } }
         public GroupFooterShowMode GroupFooterShowMode { get; set; }
-        public NewItemRowPosition NewItemRowPosition { get; set; }
+        public NewItemRowPosition NewItemRowPosition { get => newRow; set { newRow = value; Changed?.Invoke(); } }
         public ShowFilterPanelMode ShowFilterPanelMode { get; set; }
-        public bool ShowFooter { get; set; }
+        public bool ShowFooter { get => footer; set { footer = value; Changed?.Invoke(); } }
         public bool ShowGroupPanel { get; set; } = true;
         public bool ShowGroupedColumns { get; set; }
         public bool ShowIndicator { get; set; } = true;
@@ -301,8 +313,16 @@ namespace DevExpress.XtraGrid.Views.Grid
     // Rows are shown in the grid control's DataGridView; a row handle is the shown row's index.
     public class GridView : BaseView
     {
-        DataGridView dgv; int lastFocus = InvalidRowHandle; bool binding;
-        public GridView() { Columns = new GridColumnCollection(this); }
+        const string CheckName = "\u0001check";
+        DataGridView dgv; int lastFocus = InvalidRowHandle, dirtyRow = -1; bool binding, filtering, fitPending;
+        object boundSource; string sortField; ListSortDirection sortDir;
+        readonly HashSet<object> check = new HashSet<object>();
+        Control editor; int editRow; GridColumn editCol;
+        public GridView()
+        {
+            Columns = new GridColumnCollection(this);
+            OptionsView.Changed = OptionsBehavior.Changed = ApplyOptions;
+        }
         public GridView(IContainer c) : this() { c?.Add(this); }
         public GridColumnCollection Columns { get; }
         public GridViewAppearances Appearance { get; } = new GridViewAppearances();
@@ -335,48 +355,112 @@ namespace DevExpress.XtraGrid.Views.Grid
         {
             if (GridControl == null || dgv == GridControl.Grid) return;
             dgv = GridControl.Grid;
-            dgv.CurrentCellChanged += (s, e) => { if (!binding) CheckFocus(); };
-            dgv.SelectionChanged += (s, e) => { if (!binding) SelectionChanged?.Invoke(this, EventArgs.Empty); };
+            dgv.AllowUserToOrderColumns = true;
+            dgv.CurrentCellChanged += (s, e) => { if (!binding && !filtering) CheckFocus(); };
+            dgv.SelectionChanged += (s, e) => { if (!binding && !CheckMode) SelectionChanged?.Invoke(this, EventArgs.Empty); };
             dgv.DoubleClick += (s, e) => DoubleClick?.Invoke(this, e);
+            // Rows go only through the view's own delete calls, as the program handles the Delete key itself.
             dgv.KeyDown += (s, e) => KeyDown?.Invoke(this, e);
-            dgv.CellValueChanged += (s, e) => { if (!binding && e.RowIndex >= 0 && e.ColumnIndex >= 0) CellValueChanged?.Invoke(this, new CellValueChangedEventArgs(e.RowIndex, ColumnOf(e.ColumnIndex), dgv.Rows[e.RowIndex].Cells[e.ColumnIndex].Value)); };
+            dgv.CellValueChanged += (s, e) =>
+            {
+                if (binding || e.RowIndex < 0 || ColumnOf(e.ColumnIndex) == null) return;
+                dirtyRow = e.RowIndex;
+                CellValueChanged?.Invoke(this, new CellValueChangedEventArgs(e.RowIndex, ColumnOf(e.ColumnIndex), dgv.Rows[e.RowIndex].Cells[e.ColumnIndex].Value));
+                dgv.InvalidateRow(e.RowIndex);
+            };
+            dgv.CellParsing += Parse;
             dgv.RowValidating += (s, e) =>
             {
-                if (binding || ValidateRow == null || e.RowIndex < 0 || !dgv.IsCurrentRowDirty) return;
+                if (binding || ValidateRow == null || e.RowIndex < 0 || !(dgv.IsCurrentRowDirty || dirtyRow == e.RowIndex)) return;
                 var a = new ValidateRowEventArgs(e.RowIndex, GetRow(e.RowIndex));
                 ValidateRow(this, a);
                 if (!a.Valid) { e.Cancel = true; if (!string.IsNullOrEmpty(a.ErrorText)) MessageBox.Show(a.ErrorText); }
+                else dirtyRow = -1;
             };
-            dgv.UserDeletingRow += (s, e) => { var a = new RowDeletingEventArgs(e.Row.Index, e.Row.DataBoundItem); RowDeleting?.Invoke(this, a); e.Cancel = a.Cancel; };
-            dgv.UserDeletedRow += (s, e) => RowDeleted?.Invoke(this, new RowDeletedEventArgs(e.Row.Index, e.Row.DataBoundItem));
             dgv.CellFormatting += Format;
-            foreach (var a in new[] { Appearance.Row, Appearance.HeaderPanel, Appearance.SelectedRow }) a.Changed += (s, e) => ApplyLook();
+            // The grid makes its rows only once it is on a form: the filter, check marks and best fit wait for that.
+            dgv.DataBindingComplete += (s, e) => { if (binding || filtering) return; ShowChecks(); ApplyFilter(); CheckFocus(); if (fitPending) BestFitColumns(); };
+            dgv.CellBeginEdit += (s, e) => { var c = ColumnOf(e.ColumnIndex); if (c?.ColumnEdit != null) { e.Cancel = true; ShowEditor(e.RowIndex, e.ColumnIndex); } };
+            dgv.CellClick += (s, e) => { if (e.RowIndex >= 0 && ColumnOf(e.ColumnIndex)?.ColumnEdit != null && !dgv.Rows[e.RowIndex].Cells[e.ColumnIndex].ReadOnly) ShowEditor(e.RowIndex, e.ColumnIndex); };
+            dgv.CellMouseClick += (s, e) =>
+            {
+                if (e.ColumnIndex < 0 || dgv.Columns[e.ColumnIndex].Name != CheckName) return;
+                if (e.RowIndex >= 0) SetChecked(e.RowIndex, !IsChecked(e.RowIndex));
+                else if (OptionsSelection.ShowCheckBoxSelectorInColumnHeader != DefaultBoolean.False) { if (SelectedRowsCount == RowCount) ClearSelection(); else SelectAll(); }
+            };
+            dgv.Scroll += (s, e) => { CloseEditor(true); GridControl.Footer.Invalidate(); };
+            dgv.ColumnWidthChanged += (s, e) => { CloseEditor(true); GridControl.Footer.Invalidate(); };
+            dgv.Paint += (s, e) => { if (GridControl.Footer.Visible) GridControl.Footer.Invalidate(); };
+            GridControl.Footer.Paint += PaintFooter;
+            GridControl.NewRow.Click += (s, e) => AddNewRow();
+            foreach (var a in new[] { Appearance.Row, Appearance.HeaderPanel, Appearance.SelectedRow, Appearance.FooterPanel }) a.Changed += (s, e) => ApplyLook();
             GridControl.Bind();
         }
 
-        GridColumn ColumnOf(int dgvIndex) => dgv.Columns[dgvIndex].Tag as GridColumn;
+        GridColumn ColumnOf(int dgvIndex) => dgvIndex < 0 ? null : dgv.Columns[dgvIndex].Tag as GridColumn;
+        bool CheckMode => OptionsSelection.MultiSelect && OptionsSelection.MultiSelectMode == GridMultiSelectMode.CheckBoxRowSelect;
+        bool Editable => OptionsBehavior.Editable && !OptionsBehavior.ReadOnly;
 
         void ApplyLook()
         {
             if (dgv == null) return;
             if (Appearance.Row.FontSet) dgv.DefaultCellStyle.Font = Appearance.Row.Font;
             if (Appearance.HeaderPanel.FontSet) dgv.ColumnHeadersDefaultCellStyle.Font = Appearance.HeaderPanel.Font;
-            if (Appearance.SelectedRow.Options.UseBackColor) dgv.DefaultCellStyle.SelectionBackColor = Appearance.SelectedRow.BackColor;
+            // A see-through selection colour leaves selected rows in their own colours.
+            var sel = Appearance.SelectedRow;
+            if (sel.Options.UseBackColor) dgv.DefaultCellStyle.SelectionBackColor = sel.BackColor.A < 255 ? dgv.DefaultCellStyle.BackColor : sel.BackColor;
+            if (sel.Options.UseBackColor && sel.BackColor.A < 255) dgv.DefaultCellStyle.SelectionForeColor = dgv.DefaultCellStyle.ForeColor;
+            var f = GridControl.Footer;
+            f.Font = Appearance.FooterPanel.FontSet ? Appearance.FooterPanel.Font : dgv.Font;
+            f.Height = f.Font.Height + 8;
+            f.Invalidate();
+        }
+
+        // Follows the options the program changes while rows are shown: editing, the new-item row, footer and column widths.
+        void ApplyOptions()
+        {
+            if (dgv == null || binding) return;
+            bool editable = Editable;
+            var props = ListHelper.GetItemProperties(GridControl.DataSource, GridControl.DataMember);
+            foreach (DataGridViewColumn dc in dgv.Columns)
+            {
+                if (!(dc.Tag is GridColumn c)) continue;
+                var p = props.Find(c.FieldName, true);
+                dc.ReadOnly = !editable || c.OptionsColumn.ReadOnly || !c.OptionsColumn.AllowEdit || p == null || p.IsReadOnly;
+            }
+            dgv.AllowUserToAddRows = dgv.AllowUserToDeleteRows = false;
+            GridControl.NewRow.Visible = editable && OptionsBehavior.AllowAddRows == DefaultBoolean.True && OptionsView.NewItemRowPosition != NewItemRowPosition.None
+                && ListHelper.GetList(GridControl.DataSource, GridControl.DataMember) is IBindingList bl && bl.AllowNew;
+            dgv.AutoSizeColumnsMode = OptionsView.ColumnAutoWidth ? DataGridViewAutoSizeColumnsMode.Fill : DataGridViewAutoSizeColumnsMode.None;
+            GridControl.Footer.Visible = OptionsView.ShowFooter;
         }
 
         void Format(object s, DataGridViewCellFormattingEventArgs e)
         {
-            if (e.RowIndex < 0 || e.ColumnIndex < 0) return;
+            if (e.RowIndex < 0 || e.ColumnIndex < 0 || dgv.Rows[e.RowIndex].IsNewRow) return;
             var col = ColumnOf(e.ColumnIndex);
-            if (col != null && !string.IsNullOrEmpty(col.DisplayFormat.FormatString) && e.Value != null && !(e.Value is DBNull))
+            if (col == null) return;
+            if (!string.IsNullOrEmpty(col.DisplayFormat.FormatString) && e.Value != null && !(e.Value is DBNull))
             { e.Value = col.DisplayFormat.Format(e.Value); e.FormattingApplied = true; }
             if (RowStyle == null && RowCellStyle == null) return;
             var look = new AppearanceObject();
             RowStyle?.Invoke(this, new RowStyleEventArgs(e.RowIndex, look));
             RowCellStyle?.Invoke(this, new RowCellStyleEventArgs(e.RowIndex, col, look) { CellValue = dgv.Rows[e.RowIndex].Cells[e.ColumnIndex].Value });
-            if (look.Options.UseBackColor) e.CellStyle.BackColor = look.BackColor;
-            if (look.Options.UseForeColor) e.CellStyle.ForeColor = look.ForeColor;
+            var back = look.Options.UseBackColor ? look.BackColor : look.BackColor2;
+            if (!back.IsEmpty) { e.CellStyle.BackColor = back; if (Appearance.SelectedRow.BackColor.A < 255 && Appearance.SelectedRow.Options.UseBackColor) e.CellStyle.SelectionBackColor = back; }
+            if (look.Options.UseForeColor) e.CellStyle.ForeColor = e.CellStyle.SelectionForeColor = look.ForeColor;
             if (look.FontSet) e.CellStyle.Font = look.Font;
+        }
+
+        // Typed text is read back whatever display format (currency, percent) the cell was shown in.
+        void Parse(object s, DataGridViewCellParsingEventArgs e)
+        {
+            var t = Nullable.GetUnderlyingType(e.DesiredType) ?? e.DesiredType;
+            var text = Convert.ToString(e.Value)?.Trim();
+            if (string.IsNullOrEmpty(text) || !(t == typeof(decimal) || t == typeof(double) || t == typeof(float) || t == typeof(int) || t == typeof(long) || t == typeof(short))) return;
+            bool pct = text.EndsWith("%");
+            if (decimal.TryParse(text.TrimEnd('%', ' '), System.Globalization.NumberStyles.Any, System.Globalization.CultureInfo.CurrentCulture, out var d))
+            { e.Value = Convert.ChangeType(pct ? d / 100 : d, t); e.ParsingApplied = true; }
         }
 
         internal void ColumnsChanged() { if (dgv != null && !binding) Bind(); }
@@ -384,29 +468,29 @@ namespace DevExpress.XtraGrid.Views.Grid
         internal void Bind()
         {
             if (dgv == null) return;
+            CloseEditor(false);
             binding = true;
             try
             {
                 var ds = GridControl.DataSource;
+                if (!ReferenceEquals(ds, boundSource)) { check.Clear(); boundSource = ds; dirtyRow = -1; }
                 if (Columns.Count == 0 && ds != null) PopulateFrom(ds, GridControl.DataMember);
                 dgv.DataSource = null;
                 dgv.Columns.Clear();
-                bool editable = OptionsBehavior.Editable && !OptionsBehavior.ReadOnly;
+                if (CheckMode)
+                    dgv.Columns.Add(new DataGridViewCheckBoxColumn { Name = CheckName, HeaderText = "", Width = 26, ReadOnly = true, Frozen = true, SortMode = DataGridViewColumnSortMode.NotSortable, AutoSizeMode = DataGridViewAutoSizeColumnMode.None });
                 foreach (var c in Columns.Where(c => c.Visible).OrderBy(c => c.VisibleIndex))
-                {
-                    var dc = new DataGridViewTextBoxColumn { DataPropertyName = c.FieldName, HeaderText = c.GetCaption(), Name = string.IsNullOrEmpty(c.Name) ? c.FieldName : c.Name, Width = c.Width, Tag = c };
-                    dc.ReadOnly = !editable || c.OptionsColumn.ReadOnly || !c.OptionsColumn.AllowEdit;
-                    dgv.Columns.Add(dc);
-                }
-                dgv.ReadOnly = !editable;
-                dgv.MultiSelect = OptionsSelection.MultiSelect;
-                dgv.AllowUserToDeleteRows = OptionsBehavior.AllowDeleteRows == DefaultBoolean.True;
-                dgv.AutoSizeColumnsMode = OptionsView.ColumnAutoWidth ? DataGridViewAutoSizeColumnsMode.Fill : DataGridViewAutoSizeColumnsMode.None;
+                    dgv.Columns.Add(new DataGridViewTextBoxColumn { DataPropertyName = c.FieldName, HeaderText = c.GetCaption(), Name = string.IsNullOrEmpty(c.Name) ? c.FieldName : c.Name, Width = c.Width, FillWeight = Math.Max(1, c.Width), Tag = c });
+                dgv.MultiSelect = OptionsSelection.MultiSelect && !CheckMode;
                 dgv.DataMember = GridControl.DataMember;
                 dgv.DataSource = ds;
                 ApplyLook();
             }
             finally { binding = false; }
+            ApplyOptions();
+            var sc = sortField == null ? null : dgv.Columns.Cast<DataGridViewColumn>().FirstOrDefault(d => (d.Tag as GridColumn)?.FieldName == sortField);
+            if (sc != null) try { dgv.Sort(sc, sortDir); } catch (InvalidOperationException) { }
+            ShowChecks();
             ApplyFilter();
             lastFocus = InvalidRowHandle;
             CheckFocus();
@@ -420,27 +504,27 @@ namespace DevExpress.XtraGrid.Views.Grid
             {
                 if (typeof(IList).IsAssignableFrom(p.PropertyType) && p.PropertyType != typeof(byte[])) continue;
                 var c = new GridColumn { FieldName = p.Name, Name = "col" + p.Name, Caption = p.DisplayName };
-                c.View = this; c.VisibleIndex = i++;
+                c.VisibleIndex = i++;
                 Columns.AddSilently(c);
             }
         }
 
+        // Rows the program's filter rejects are hidden; the row at the binding position must stay shown, so the position moves
+        // first, and when no row is left the grid lets go of its rows until the next refresh.
         void ApplyFilter()
         {
-            if (dgv == null || CustomRowFilter == null) return;
-            var cm = dgv.DataSource == null ? null : dgv.BindingContext?[dgv.DataSource, dgv.DataMember] as CurrencyManager;
-            cm?.SuspendBinding();
+            if (dgv == null || CustomRowFilter == null || dgv.DataSource == null) return;
+            var rows = dgv.Rows.Cast<DataGridViewRow>().Where(r => !r.IsNewRow).ToList();
+            var show = rows.Select(r => { var a = new RowFilterEventArgs(SourceIndex(r.DataBoundItem, r.Index), true); CustomRowFilter(this, a); return !a.Handled || a.Visible; }).ToList();
+            filtering = true;
             try
             {
-                foreach (DataGridViewRow r in dgv.Rows)
-                {
-                    if (r.IsNewRow) continue;
-                    var a = new RowFilterEventArgs(SourceIndex(r.DataBoundItem, r.Index), true);
-                    CustomRowFilter(this, a);
-                    try { r.Visible = !a.Handled || a.Visible; } catch (InvalidOperationException) { }
-                }
+                if (rows.Count > 0 && !show.Contains(true)) { binding = true; try { dgv.DataSource = null; } finally { binding = false; } return; }
+                var cm = dgv.BindingContext?[dgv.DataSource, dgv.DataMember] as CurrencyManager;
+                if (cm != null && cm.Position >= 0 && cm.Position < show.Count && !show[cm.Position]) cm.Position = show.IndexOf(true);
+                for (int i = 0; i < rows.Count; i++) try { rows[i].Visible = show[i]; } catch (InvalidOperationException) { }
             }
-            finally { cm?.ResumeBinding(); }
+            finally { filtering = false; GridControl.Footer.Invalidate(); }
         }
 
         void CheckFocus()
@@ -459,8 +543,10 @@ namespace DevExpress.XtraGrid.Views.Grid
             return fallback;
         }
 
-        bool Valid(int h) => dgv != null && h >= 0 && h < RowCount;
-        public int RowCount => dgv == null ? 0 : dgv.Rows.Cast<DataGridViewRow>().Count(r => !r.IsNewRow);
+        // The handles of the data rows shown (the new-item row and filtered rows left out).
+        IEnumerable<int> Handles() => dgv == null ? Enumerable.Empty<int>() : dgv.Rows.Cast<DataGridViewRow>().Where(r => !r.IsNewRow && r.Visible).Select(r => r.Index);
+        bool Valid(int h) => dgv != null && h >= 0 && h < dgv.Rows.Count && !dgv.Rows[h].IsNewRow;
+        public int RowCount => Handles().Count();
         public int DataRowCount => RowCount;
         public object GetRow(int handle) => Valid(handle) ? dgv.Rows[handle].DataBoundItem : null;
         public DataRow GetDataRow(int handle) => (GetRow(handle) as DataRowView)?.Row;
@@ -480,38 +566,69 @@ namespace DevExpress.XtraGrid.Views.Grid
             var row = GetRow(handle);
             var p = row == null ? null : TypeDescriptor.GetProperties(row).Find(field, true);
             if (p == null) return;
+            var t = Nullable.GetUnderlyingType(p.PropertyType) ?? p.PropertyType;
+            if (value is DBNull || (value == null && t.IsValueType)) value = p.PropertyType == typeof(object) || !t.IsValueType ? value : Activator.CreateInstance(t);
+            else if (value is IConvertible && !t.IsInstanceOfType(value) && typeof(IConvertible).IsAssignableFrom(t)) value = Convert.ChangeType(value, t);
             p.SetValue(row, value);
-            dgv.InvalidateRow(handle);
+            dirtyRow = handle;
             CellValueChanged?.Invoke(this, new CellValueChangedEventArgs(handle, Columns.ColumnByFieldName(field), value));
+            dgv.InvalidateRow(handle);
         }
         public void SetRowCellValue(int handle, GridColumn col, object value) => SetRowCellValue(handle, col.FieldName, value);
         public int FocusedRowHandle
         {
-            get => dgv?.CurrentCell == null ? InvalidRowHandle : dgv.CurrentCell.RowIndex;
+            get => dgv?.CurrentCell == null || dgv.CurrentCell.OwningRow.IsNewRow ? InvalidRowHandle : dgv.CurrentCell.RowIndex;
             set
             {
-                if (!Valid(value)) return;
-                var cell = dgv.Rows[value].Cells.Cast<DataGridViewCell>().FirstOrDefault(c => c.Visible);
-                if (cell != null && dgv.Rows[value].Visible) dgv.CurrentCell = cell;
+                if (!Valid(value) || !dgv.Rows[value].Visible) return;
+                var cell = dgv.Rows[value].Cells.Cast<DataGridViewCell>().FirstOrDefault(c => c.Visible && c.OwningColumn.Name != CheckName);
+                if (cell != null) dgv.CurrentCell = cell;
                 CheckFocus();
             }
         }
         public GridColumn FocusedColumn { get => dgv?.CurrentCell == null ? null : ColumnOf(dgv.CurrentCell.ColumnIndex); set { } }
+
+        // Check-box selection keeps its marks in the selector field, or else for each row object.
+        object Key(int h) { var o = GetRow(h); return o is DataRowView v ? v.Row : o; }
+        bool IsChecked(int h)
+        {
+            if (string.IsNullOrEmpty(OptionsSelection.CheckBoxSelectorField)) return Key(h) != null && check.Contains(Key(h));
+            var v = GetRowCellValue(h, OptionsSelection.CheckBoxSelectorField);
+            return v != null && !(v is DBNull) && Convert.ToBoolean(v);
+        }
+        void SetChecked(int h, bool on, bool notify = true)
+        {
+            if (!Valid(h)) return;
+            var field = OptionsSelection.CheckBoxSelectorField;
+            var row = GetRow(h);
+            var p = string.IsNullOrEmpty(field) ? null : TypeDescriptor.GetProperties(row).Find(field, true);
+            if (p != null) p.SetValue(row, on);
+            else if (on) check.Add(Key(h)); else check.Remove(Key(h));
+            if (dgv.Columns.Contains(CheckName)) dgv.Rows[h].Cells[CheckName].Value = on;
+            if (notify) SelectionChanged?.Invoke(this, EventArgs.Empty);
+        }
+        void ShowChecks()
+        {
+            if (dgv == null || !dgv.Columns.Contains(CheckName)) return;
+            foreach (var h in Handles()) dgv.Rows[h].Cells[CheckName].Value = IsChecked(h);
+        }
         public int SelectedRowsCount => GetSelectedRows().Length;
         public int[] GetSelectedRows()
         {
             if (dgv == null) return new int[0];
-            var sel = dgv.SelectedRows.Cast<DataGridViewRow>().Where(r => !r.IsNewRow).Select(r => r.Index).OrderBy(i => i).ToArray();
-            if (sel.Length == 0 && dgv.CurrentCell != null) sel = new[] { dgv.CurrentCell.RowIndex };
+            if (CheckMode) return Handles().Where(IsChecked).ToArray();
+            var sel = dgv.SelectedRows.Cast<DataGridViewRow>().Where(r => !r.IsNewRow && r.Visible).Select(r => r.Index).OrderBy(i => i).ToArray();
+            if (sel.Length == 0 && FocusedRowHandle >= 0) sel = new[] { FocusedRowHandle };
             return sel;
         }
         public bool IsRowSelected(int handle) => GetSelectedRows().Contains(handle);
-        public void SelectRow(int handle) { if (Valid(handle)) dgv.Rows[handle].Selected = true; }
-        public void UnselectRow(int handle) { if (Valid(handle)) dgv.Rows[handle].Selected = false; }
-        public void ClearSelection() => dgv?.ClearSelection();
-        public void SelectAll() => dgv?.SelectAll();
+        public void SelectRow(int handle) { if (CheckMode) SetChecked(handle, true); else if (Valid(handle)) dgv.Rows[handle].Selected = true; }
+        public void UnselectRow(int handle) { if (CheckMode) SetChecked(handle, false); else if (Valid(handle)) dgv.Rows[handle].Selected = false; }
+        public void ClearSelection() { if (CheckMode) { foreach (var h in Handles().ToList()) SetChecked(h, false, false); SelectionChanged?.Invoke(this, EventArgs.Empty); } else dgv?.ClearSelection(); }
+        public void SelectAll() { if (CheckMode) { foreach (var h in Handles().ToList()) SetChecked(h, true, false); SelectionChanged?.Invoke(this, EventArgs.Empty); } else dgv?.SelectAll(); }
         public void DeleteSelectedRows()
         {
+            CloseEditor(false);
             var list = ListHelper.GetList(GridControl?.DataSource, GridControl?.DataMember);
             foreach (var h in GetSelectedRows().OrderByDescending(i => i))
             {
@@ -519,28 +636,59 @@ namespace DevExpress.XtraGrid.Views.Grid
                 var a = new RowDeletingEventArgs(h, row);
                 RowDeleting?.Invoke(this, a);
                 if (a.Cancel) continue;
-                if (row is DataRowView drv) drv.Row.Delete(); else if (list != null && !list.IsReadOnly && !list.IsFixedSize) list.Remove(row);
+                var key = Key(h);
+                binding = true;
+                try { if (row is DataRowView drv) drv.Row.Delete(); else if (list != null && !list.IsReadOnly && !list.IsFixedSize) list.Remove(row); }
+                finally { binding = false; }
+                check.Remove(key);
                 RowDeleted?.Invoke(this, new RowDeletedEventArgs(h, row));
             }
             RefreshData();
         }
-        public void DeleteRow(int handle) { if (!Valid(handle)) return; ClearSelection(); SelectRow(handle); dgv.CurrentCell = null; DeleteSelectedRows(); }
+        public void DeleteRow(int handle) { if (!Valid(handle)) return; ClearSelection(); SelectRow(handle); DeleteSelectedRows(); }
         public override void RefreshData()
         {
             if (dgv == null) return;
+            CloseEditor(true);
             var cm = dgv.DataSource == null ? null : dgv.BindingContext?[dgv.DataSource, dgv.DataMember] as CurrencyManager;
+            if (cm == null && GridControl.DataSource != null) { Bind(); return; }
             binding = true;
             try { cm?.Refresh(); } catch (Exception) { } finally { binding = false; }
             dgv.Invalidate();
+            ShowChecks();
             ApplyFilter();
             CheckFocus();
+        }
+        public void AddNewRow()
+        {
+            if (!(ListHelper.GetList(GridControl?.DataSource, GridControl?.DataMember) is IBindingList list) || !list.AllowNew || dgv == null) return;
+            CloseEditor(true);
+            var item = list.AddNew();
+            (item as IEditableObject)?.EndEdit();
+            (list as ICancelAddNew)?.EndNew(list.Count - 1);
+            var r = dgv.Rows.Cast<DataGridViewRow>().LastOrDefault(x => x.DataBoundItem == item || (x.DataBoundItem as DataRowView)?.Row == (item as DataRowView)?.Row);
+            var cell = r?.Cells.Cast<DataGridViewCell>().FirstOrDefault(c => c.Visible && !c.ReadOnly && c.OwningColumn.Tag != null);
+            dgv.Focus();
+            if (cell != null) { dgv.CurrentCell = cell; dgv.BeginEdit(true); }
         }
         public void RefreshRow(int handle) { if (Valid(handle)) dgv.InvalidateRow(handle); }
         public void BeginDataUpdate() { }
         public void EndDataUpdate() => RefreshData();
         public void BeginUpdate() { }
         public void EndUpdate() => RefreshData();
-        public void BestFitColumns() => dgv?.AutoResizeColumns(DataGridViewAutoSizeColumnsMode.AllCells);
+        public void BestFitColumns()
+        {
+            if (dgv == null || OptionsView.ColumnAutoWidth) return;
+            fitPending = dgv.FindForm() == null;
+            dgv.AutoResizeColumns(DataGridViewAutoSizeColumnsMode.AllCells);
+            foreach (DataGridViewColumn dc in dgv.Columns)
+            {
+                if (!(dc.Tag is GridColumn c)) continue;
+                if (OptionsView.ShowFooter && c.Summary.Count > 0)
+                    dc.Width = Math.Max(dc.Width, TextRenderer.MeasureText(string.Join(" ", c.Summary.Select(i => SummaryText(c, i))), GridControl.Footer.Font).Width + 8);
+                c.Width = dc.Width;
+            }
+        }
         public void PopulateColumns() { Columns.Clear(); if (GridControl?.DataSource != null) { PopulateFrom(GridControl.DataSource, GridControl.DataMember); Bind(); } }
         public void Focus() => dgv?.Focus();
         public void CopyToClipboard()
@@ -550,20 +698,114 @@ namespace DevExpress.XtraGrid.Views.Grid
             var content = dgv.GetClipboardContent();
             if (content != null) Clipboard.SetDataObject(content);
         }
-        public bool PostEditor() => dgv == null || dgv.EndEdit();
+        public bool PostEditor() { CloseEditor(true); return dgv == null || dgv.EndEdit(); }
         public bool UpdateCurrentRow() => PostEditor();
-        public void CloseEditor() => dgv?.EndEdit();
+        public void CloseEditor() => PostEditor();
         public void ExpandAllGroups() { }
         public void ShowPrintPreview() => GridControl?.ShowPrintPreview();
         public void Print() => GridControl?.Print();
 
-        // The layout file keeps each column's field, caption, place and width.
+        // A column with a repository item is edited in that item's own editor, laid over the cell.
+        void ShowEditor(int row, int col)
+        {
+            CloseEditor(true);
+            var gc = ColumnOf(col);
+            if (!Valid(row) || gc == null || dgv.Rows[row].Cells[col].ReadOnly) return;
+            var ed = gc.ColumnEdit.CreateEditor();
+            var be = (XtraEditors.BaseEdit)ed;
+            be.EditValue = GetRowCellValue(row, gc.FieldName);
+            ed.Bounds = dgv.GetCellDisplayRectangle(col, row, false);
+            editor = ed; editRow = row; editCol = gc;
+            if (!(ed is TextBox)) be.EditValueChanged += (s, e) => { if (editor == ed) Post(); };
+            ed.Leave += (s, e) => { if (editor == ed) CloseEditor(true); };
+            ed.KeyDown += (s, e) =>
+            {
+                if (e.KeyCode != Keys.Enter && e.KeyCode != Keys.Escape) return;
+                CloseEditor(e.KeyCode == Keys.Enter); dgv.Focus(); e.Handled = true;
+            };
+            dgv.Controls.Add(ed);
+            ed.Focus();
+        }
+        void Post()
+        {
+            var v = ((XtraEditors.BaseEdit)editor).EditValue;
+            var old = GetRowCellValue(editRow, editCol.FieldName);
+            if (Equals(old, v) || (v != null && old != null && Convert.ToString(v) == Convert.ToString(old))) return;
+            SetRowCellValue(editRow, editCol.FieldName, v);
+        }
+        void CloseEditor(bool post)
+        {
+            var ed = editor;
+            if (ed == null) return;
+            try { if (post) Post(); }
+            finally { editor = null; dgv.Controls.Remove(ed); ed.Dispose(); }
+        }
+
+        // The footer shows each column's summaries; custom ones come from CustomSummaryCalculate.
+        void PaintFooter(object s, PaintEventArgs e)
+        {
+            if (dgv == null) return;
+            var f = GridControl.Footer;
+            var fore = Appearance.FooterPanel.Options.UseForeColor ? Appearance.FooterPanel.ForeColor : SystemColors.ControlText;
+            foreach (DataGridViewColumn dc in dgv.Columns)
+            {
+                if (!(dc.Tag is GridColumn c) || c.Summary.Count == 0) continue;
+                var r = dgv.GetColumnDisplayRectangle(dc.Index, false);
+                if (r.Width <= 0) continue;
+                var text = string.Join(" ", c.Summary.Select(i => SummaryText(c, i)));
+                TextRenderer.DrawText(e.Graphics, text, f.Font, new Rectangle(r.X + 2, 0, r.Width - 4, f.Height), fore, TextFormatFlags.VerticalCenter | TextFormatFlags.EndEllipsis);
+            }
+        }
+        string SummaryText(GridColumn c, GridSummaryItem it)
+        {
+            var v = Summarize(string.IsNullOrEmpty(it.FieldName) ? c.FieldName : it.FieldName, it);
+            it.SummaryValue = v;
+            try { return string.Format(string.IsNullOrEmpty(it.DisplayFormat) ? "{0}" : it.DisplayFormat, v); } catch (FormatException) { return Convert.ToString(v); }
+        }
+        object Summarize(string field, GridSummaryItem it)
+        {
+            var rows = Handles().ToList();
+            if (it.SummaryType == SummaryItemType.Count) return rows.Count;
+            if (it.SummaryType == SummaryItemType.Custom)
+            {
+                var a = new CustomSummaryEventArgs { Item = it, SummaryProcess = CustomSummaryProcess.Start };
+                if (CustomSummaryCalculate == null) return null;
+                CustomSummaryCalculate(this, a);
+                a.SummaryProcess = CustomSummaryProcess.Calculate;
+                foreach (var h in rows) { a.RowHandle = h; a.Row = GetRow(h); a.FieldValue = GetRowCellValue(h, field); CustomSummaryCalculate(this, a); }
+                a.SummaryProcess = CustomSummaryProcess.Finalize;
+                CustomSummaryCalculate(this, a);
+                return a.TotalValue;
+            }
+            var vals = rows.Select(h => GetRowCellValue(h, field)).Where(v => v != null && !(v is DBNull)).ToList();
+            switch (it.SummaryType)
+            {
+                case SummaryItemType.Sum: return vals.Sum(v => Convert.ToDecimal(v));
+                case SummaryItemType.Average: return vals.Count == 0 ? (object)null : vals.Average(v => Convert.ToDecimal(v));
+                case SummaryItemType.Min: return vals.OrderBy(v => v).FirstOrDefault();
+                case SummaryItemType.Max: return vals.OrderBy(v => v).LastOrDefault();
+                default: return null;
+            }
+        }
+
+        // The layout file keeps each column's field, caption, place, width and visibility, and the sorted column.
         public void SaveLayoutToXml(string path) => SaveLayoutToXml(path, OptionsLayoutBase.FullLayout);
         public void SaveLayoutToXml(string path, OptionsLayoutBase options)
         {
-            if (dgv != null) foreach (DataGridViewColumn dc in dgv.Columns) if (dc.Tag is GridColumn c) c.Width = dc.Width;
-            new XElement("GridLayout", Columns.Select(c => new XElement("Column", new XAttribute("FieldName", c.FieldName), new XAttribute("Caption", c.Caption ?? ""),
-                new XAttribute("VisibleIndex", c.VisibleIndex), new XAttribute("Width", c.Width)))).Save(path);
+            if (dgv != null)
+            {
+                foreach (DataGridViewColumn dc in dgv.Columns) if (dc.Tag is GridColumn c) { c.Width = dc.Width; }
+                int i = 0;
+                binding = true;
+                try { foreach (var dc in dgv.Columns.Cast<DataGridViewColumn>().OrderBy(d => d.DisplayIndex)) if (dc.Tag is GridColumn c) c.VisibleIndex = i++; }
+                finally { binding = false; }
+                sortField = (dgv.SortedColumn?.Tag as GridColumn)?.FieldName;
+                sortDir = dgv.SortOrder == SortOrder.Descending ? ListSortDirection.Descending : ListSortDirection.Ascending;
+            }
+            var x = new XElement("GridLayout", Columns.Select(c => new XElement("Column", new XAttribute("FieldName", c.FieldName), new XAttribute("Caption", c.Caption ?? ""),
+                new XAttribute("VisibleIndex", c.VisibleIndex), new XAttribute("Width", c.Width))));
+            if (sortField != null) x.Add(new XElement("Sort", new XAttribute("FieldName", sortField), new XAttribute("Order", sortDir)));
+            x.Save(path);
         }
         public void RestoreLayoutFromXml(string path) => RestoreLayoutFromXml(path, OptionsLayoutBase.FullLayout);
         public void RestoreLayoutFromXml(string path, OptionsLayoutBase options)
@@ -579,6 +821,9 @@ namespace DevExpress.XtraGrid.Views.Grid
                     c.VisibleIndex = (int)e.Attribute("VisibleIndex");
                     c.Width = (int)e.Attribute("Width");
                 }
+                var sort = x.Element("Sort");
+                sortField = (string)sort?.Attribute("FieldName");
+                if (sort != null) sortDir = (ListSortDirection)Enum.Parse(typeof(ListSortDirection), (string)sort.Attribute("Order"));
             }
             finally { binding = false; }
             Bind();
