@@ -110,7 +110,7 @@ namespace DevExpress.XtraGrid
             return doc;
         }
         public void Print() { using (var d = MakeDocument()) d.Print(); }
-        public void ShowPrintPreview() { using (var d = MakeDocument()) using (var p = new PrintPreviewDialog { Document = d }) p.ShowDialog(FindForm()); }
+        public void ShowPrintPreview() { using (var d = MakeDocument()) using (var p = new PrintPreviewDialog { Document = d, Width = 900, Height = 700 }) p.ShowDialog(FindForm()); }
     }
 }
 
@@ -404,8 +404,18 @@ namespace DevExpress.XtraGrid.Views.Grid
         void ApplyLook()
         {
             if (dgv == null) return;
-            if (Appearance.Row.FontSet) dgv.DefaultCellStyle.Font = Appearance.Row.Font;
-            if (Appearance.HeaderPanel.FontSet) dgv.ColumnHeadersDefaultCellStyle.Font = Appearance.HeaderPanel.Font;
+            // Rows and headers grow with their fonts, as the grid draws no text taller than its cell.
+            if (Appearance.Row.FontSet && dgv.DefaultCellStyle.Font != Appearance.Row.Font)
+            {
+                dgv.DefaultCellStyle.Font = Appearance.Row.Font;
+                dgv.RowTemplate.Height = Appearance.Row.Font.Height + 7;
+                foreach (DataGridViewRow r in dgv.Rows) r.Height = dgv.RowTemplate.Height;
+            }
+            if (Appearance.HeaderPanel.FontSet)
+            {
+                dgv.ColumnHeadersDefaultCellStyle.Font = Appearance.HeaderPanel.Font;
+                dgv.ColumnHeadersHeight = Math.Max(dgv.ColumnHeadersHeight, Appearance.HeaderPanel.Font.Height + 9);
+            }
             // A see-through selection colour leaves selected rows in their own colours.
             var sel = Appearance.SelectedRow;
             if (sel.Options.UseBackColor) dgv.DefaultCellStyle.SelectionBackColor = sel.BackColor.A < 255 ? dgv.DefaultCellStyle.BackColor : sel.BackColor;
@@ -689,14 +699,15 @@ namespace DevExpress.XtraGrid.Views.Grid
                 c.Width = dc.Width;
             }
         }
-        public void PopulateColumns() { Columns.Clear(); if (GridControl?.DataSource != null) { PopulateFrom(GridControl.DataSource, GridControl.DataMember); Bind(); } }
+        public void PopulateColumns() { binding = true; try { Columns.Clear(); } finally { binding = false; } Bind(); }
         public void Focus() => dgv?.Focus();
         public void CopyToClipboard()
         {
             if (dgv == null) return;
-            dgv.ClipboardCopyMode = DataGridViewClipboardCopyMode.EnableAlwaysIncludeHeaderText;
-            var content = dgv.GetClipboardContent();
-            if (content != null) Clipboard.SetDataObject(content);
+            var cols = dgv.Columns.Cast<DataGridViewColumn>().Where(c => c.Visible && c.Tag != null).OrderBy(c => c.DisplayIndex).ToList();
+            var text = string.Join("\t", cols.Select(c => c.HeaderText)) + string.Concat(GetSelectedRows().Select(h =>
+                "\r\n" + string.Join("\t", cols.Select(c => Convert.ToString(dgv.Rows[h].Cells[c.Index].FormattedValue)))));
+            Clipboard.SetText(text);
         }
         public bool PostEditor() { CloseEditor(true); return dgv == null || dgv.EndEdit(); }
         public bool UpdateCurrentRow() => PostEditor();
