@@ -79,90 +79,62 @@ namespace DevExpress.XtraRichEdit
         public DocumentSaveOptions DocumentSaveOptions { get; } = new DocumentSaveOptions();
     }
 
-    // Reads the records of a merge data source as name/value lookups.
+    // Reads the records of a merge data source.
     internal static class MergeData
     {
         internal static IList Rows(object source, string member) => Data.ListHelper.GetList(source, member) ?? new object[0];
-        internal static string Value(object row, string field)
-        {
-            if (row == null) return "";
-            var p = TypeDescriptor.GetProperties(row).Find(field, true);
-            var v = p?.GetValue(row);
-            return v == null || v is DBNull ? "" : Convert.ToString(v);
-        }
     }
 
-    // The rich-text editor: loads and saves RTF, runs a few ribbon commands and shows merged data.
+    // The rich-text editor: its document is kept in a model of paragraphs, runs and fields (RtDoc) and shown in the
+    // RichTextBox with fields as «marks», or with the active record's values while merged data is viewed.
     public class RichEditControl : RichTextBox
     {
         readonly RichEditControlOptions options = new RichEditControlOptions();
-        string templateRtf;
+        RtDoc shown = new RtDoc();
+        bool lockedByMerge;
         public RichEditControl()
         {
-            Document = new Document(this);
-            options.MailMerge.Changed += (s, e) => ShowMerged();
+            Document = new Document(options, a => CalculateDocumentVariable?.Invoke(this, a), this);
+            options.MailMerge.Changed += (s, e) => ShowModel();
         }
         public RichEditControlOptions Options => options;
         public Document Document { get; }
         public RichEditViewType ActiveViewType { get; set; }
         public DocumentLayoutUnit LayoutUnit { get; set; }
         public object MenuManager { get; set; }
-        public string RtfText { get => Rtf; set { try { Rtf = value ?? ""; } catch (ArgumentException) { Text = value ?? ""; } } }
-        // The text as HTML: a paragraph per line, bold, italic and underlined runs kept.
+        internal bool ShowsMerged { get; private set; }
+        public string RtfText { get => Document.Model.ToRtf(); set => Document.Model = Document.Parse(value); }
         public string HtmlText
         {
-            get
-            {
-                var sb = new System.Text.StringBuilder("<html><body><p>");
-                FontStyle cur = FontStyle.Regular;
-                int keep = SelectionStart, keepLen = SelectionLength;
-                var text = Text;
-                for (int i = 0; i < text.Length; i++)
-                {
-                    Select(i, 1);
-                    var st = (SelectionFont?.Style ?? FontStyle.Regular) & (FontStyle.Bold | FontStyle.Italic | FontStyle.Underline);
-                    if (st != cur) { sb.Append(Tags(cur, true)).Append(Tags(st, false)); cur = st; }
-                    char c = text[i];
-                    sb.Append(c == '\n' ? "</p><p>" : c == '\f' ? "" : System.Net.WebUtility.HtmlEncode(c.ToString()));
-                }
-                Select(keep, keepLen);
-                return sb.Append(Tags(cur, true)).Append("</p></body></html>").ToString();
-            }
-            set => Text = System.Net.WebUtility.HtmlDecode(Regex.Replace(Regex.Replace(value ?? "", "</p>|<br\\s*/?>", "\n", RegexOptions.IgnoreCase), "<[^>]+>", ""));
+            get => Document.Model.ToHtml();
+            set => Document.Model = RtDoc.Plain(System.Net.WebUtility.HtmlDecode(Regex.Replace(Regex.Replace(value ?? "", "</p>|<br\\s*/?>", "\n", RegexOptions.IgnoreCase), "<[^>]+>", "")).TrimEnd('\n'));
         }
-        static string Tags(FontStyle s, bool close)
-        {
-            var t = new[] { (FontStyle.Bold, "b"), (FontStyle.Italic, "i"), (FontStyle.Underline, "u") }.Where(x => (s & x.Item1) != 0).Select(x => close ? "</" + x.Item2 + ">" : "<" + x.Item2 + ">");
-            return string.Concat(close ? t.Reverse() : t);
-        }
+        public override void ResetText() { if (Document == null) base.ResetText(); else Document.Model = new RtDoc(); }
         public event CalculateDocumentVariableEventHandler CalculateDocumentVariable;
         public event EventHandler DocumentLoaded;
         public event RichEditInvalidFormatExceptionEventHandler InvalidFormatException;
         public event RichEditUnhandledExceptionEventHandler UnhandledException;
         public event EventHandler EmptyDocumentCreated;
 
-        internal string OnCalculateVariable(string name, IEnumerable<string> args)
+        internal void ShowModel()
         {
-            var a = new CalculateDocumentVariableEventArgs(name, args);
-            CalculateDocumentVariable?.Invoke(this, a);
-            return a.Handled ? Convert.ToString(a.Value) : null;
-        }
-
-        void ShowMerged()
-        {
+            var d = Document.Model;
             var mm = options.MailMerge;
-            if (!mm.ViewMergedData || mm.DataSource == null) { if (templateRtf != null) { var t = templateRtf; templateRtf = null; RtfText = t; } return; }
-            var rows = MergeData.Rows(mm.DataSource, mm.DataMember);
-            if (rows.Count == 0) return;
-            if (templateRtf == null) templateRtf = Rtf;
-            var row = rows[Math.Max(0, Math.Min(mm.ActiveRecord, rows.Count - 1))];
-            RtfText = Document.MergeRecord(templateRtf, row);
+            var rows = mm.ViewMergedData && mm.DataSource != null ? MergeData.Rows(mm.DataSource, mm.DataMember) : null;
+            ShowsMerged = rows != null && rows.Count > 0;
+            if (ShowsMerged) { int a = Math.Max(0, Math.Min(mm.ActiveRecord, rows.Count - 1)); d = d.Merge(rows, a, a, false, Document.Variable); }
+            if (ShowsMerged != lockedByMerge) { ReadOnly = ShowsMerged; lockedByMerge = ShowsMerged; }
+            shown = d;
+            int sel = SelectionStart;
+            Rtf = d.ToRtf(RtDoc.TokenText);
+            Modified = false;
+            Select(Math.Min(sel, TextLength), 0);
         }
 
         public void CreateNewDocument() => CreateNewDocument(false);
         public bool CreateNewDocument(bool raiseInvalidOperation)
         {
-            templateRtf = null; Clear();
+            Document.Model = new RtDoc();
             options.DocumentSaveOptions.CurrentFileName = "";
             EmptyDocumentCreated?.Invoke(this, EventArgs.Empty);
             return true;
@@ -177,15 +149,12 @@ namespace DevExpress.XtraRichEdit
         {
             try
             {
-                templateRtf = null;
-                var text = File.ReadAllText(path);
-                if (text.TrimStart().StartsWith("{\\rtf")) RtfText = text; else Text = text;
+                Document.Load(path);
                 options.DocumentSaveOptions.CurrentFileName = path;
-                Modified = false;
                 DocumentLoaded?.Invoke(this, EventArgs.Empty);
                 return true;
             }
-            catch (Exception ex) when (ex is IOException || ex is UnauthorizedAccessException || ex is ArgumentException)
+            catch (Exception ex) when (!(ex is OutOfMemoryException))
             {
                 if (InvalidFormatException != null) InvalidFormatException(this, new RichEditInvalidFormatExceptionEventArgs(ex));
                 else if (UnhandledException != null) UnhandledException(this, new RichEditUnhandledExceptionEventArgs(ex));
@@ -196,50 +165,38 @@ namespace DevExpress.XtraRichEdit
         public void SaveDocument()
         {
             var f = options.DocumentSaveOptions.CurrentFileName;
-            if (string.IsNullOrEmpty(f)) SaveDocumentAs(); else SaveDocument(f, DocumentFormat.Rtf);
+            if (string.IsNullOrEmpty(f)) SaveDocumentAs(); else SaveDocument(f, DocumentFormat.Undefined);
         }
         public void SaveDocument(string path, DocumentFormat format)
         {
-            File.WriteAllText(path, format == DocumentFormat.PlainText ? Text : Rtf);
+            Document.Save(path, format);
             options.DocumentSaveOptions.CurrentFileName = path;
-            Modified = false;
         }
         public bool SaveDocumentAs()
         {
-            using (var d = new SaveFileDialog { Filter = "Rich Text (*.rtf)|*.rtf|All files|*.*", FileName = options.DocumentSaveOptions.DefaultFileName })
+            using (var d = new SaveFileDialog { Filter = "Rich Text (*.rtf)|*.rtf|Word (*.docx)|*.docx", FileName = options.DocumentSaveOptions.DefaultFileName })
             {
                 if (d.ShowDialog(FindForm()) != DialogResult.OK) return false;
-                SaveDocument(d.FileName, DocumentFormat.Rtf);
+                SaveDocument(d.FileName, d.FilterIndex == 2 ? DocumentFormat.OpenXml : DocumentFormat.Undefined);
                 return true;
             }
         }
 
-        PrintDocument MakePrintDocument()
+        // Prints what the editor shows; print to a file through the print dialog's option or PrinterSettings.PrintToFile.
+        internal PrintDocument CreatePrintDocument() { var m = Document.Model; return (ShowsMerged ? shown : m).Printer(RtDoc.TokenText); }
+        public void Print() => Printing(d => d.Print());
+        public void ShowPrintDialog() => Printing(d => { using (var p = new PrintDialog { Document = d, AllowPrintToFile = true, UseEXDialog = true }) if (p.ShowDialog(FindForm()) == DialogResult.OK) d.Print(); });
+        public void ShowPrintPreview() => Printing(d => { using (var p = new PrintPreviewDialog { Document = d }) p.ShowDialog(FindForm()); });
+        void Printing(Action<PrintDocument> run)
         {
-            var doc = new PrintDocument();
-            var lines = Text.Split('\n'); int at = 0;
-            doc.BeginPrint += (s, e) => at = 0;
-            doc.PrintPage += (s, e) =>
-            {
-                float y = e.MarginBounds.Top, h = Font.GetHeight(e.Graphics);
-                for (; at < lines.Length && y + h <= e.MarginBounds.Bottom; at++, y += h)
-                {
-                    if (lines[at].Contains('\f')) { at++; break; }
-                    e.Graphics.DrawString(lines[at].TrimEnd('\r'), Font, Brushes.Black, e.MarginBounds.Left, y);
-                }
-                e.HasMorePages = at < lines.Length;
-            };
-            return doc;
+            try { using (var d = CreatePrintDocument()) run(d); }
+            catch (InvalidPrinterException ex) { MessageBox.Show(FindForm(), ex.Message, "Print"); }
         }
-        public void Print() { using (var d = MakePrintDocument()) d.Print(); }
-        public void ShowPrintDialog() { using (var d = MakePrintDocument()) using (var p = new PrintDialog { Document = d }) if (p.ShowDialog(FindForm()) == DialogResult.OK) d.Print(); }
-        public void ShowPrintPreview() { using (var d = MakePrintDocument()) using (var p = new PrintPreviewDialog { Document = d }) p.ShowDialog(FindForm()); }
 
         // Runs the command a rich-text ribbon item stands for.
         internal void Execute(BarItem item)
         {
-            var n = item.GetType().Name;
-            switch (n)
+            switch (item.GetType().Name)
             {
                 case "UndoItem": Undo(); break;
                 case "RedoItem": Redo(); break;
@@ -254,38 +211,49 @@ namespace DevExpress.XtraRichEdit
                 case "ToggleFontBoldItem": ToggleStyle(FontStyle.Bold); break;
                 case "ToggleFontItalicItem": ToggleStyle(FontStyle.Italic); break;
                 case "ToggleFontUnderlineItem": ToggleStyle(FontStyle.Underline); break;
-                case "ToggleFontStrikeoutItem": ToggleStyle(FontStyle.Strikeout); break;
-                case "ToggleParagraphAlignmentLeftItem": SelectionAlignment = HorizontalAlignment.Left; break;
-                case "ToggleParagraphAlignmentCenterItem": SelectionAlignment = HorizontalAlignment.Center; break;
-                case "ToggleParagraphAlignmentRightItem": SelectionAlignment = HorizontalAlignment.Right; break;
-                case "ToggleBulletedListItem": SelectionBullet = !SelectionBullet; break;
-                case "IncreaseIndentItem": SelectionIndent += 20; break;
-                case "DecreaseIndentItem": SelectionIndent = Math.Max(0, SelectionIndent - 20); break;
+                case "ToggleParagraphAlignmentLeftItem": Align(HorizontalAlignment.Left); break;
+                case "ToggleParagraphAlignmentCenterItem": Align(HorizontalAlignment.Center); break;
+                case "ToggleParagraphAlignmentRightItem": Align(HorizontalAlignment.Right); break;
                 case "ZoomInItem": ZoomFactor = Math.Min(5f, ZoomFactor * 1.2f); break;
                 case "ZoomOutItem": ZoomFactor = Math.Max(0.2f, ZoomFactor / 1.2f); break;
-                case "InsertPageBreakItem": SelectedText = "\f"; break;
+                case "InsertPageBreakItem": Document.BreakAt(SelectionStart); break;
+                case "InsertMergeFieldItem": MergeFieldMenu(item); break;
                 case "ToggleViewMergedDataItem": options.MailMerge.ViewMergedData = ((BarCheckItem)item).Checked; break;
             }
         }
-        void ToggleStyle(FontStyle s) { var f = SelectionFont ?? Font; SelectionFont = new Font(f, f.Style ^ s); }
+        void ToggleStyle(FontStyle s) { if (ReadOnly) return; var f = SelectionFont ?? Font; SelectionFont = new Font(f, f.Style ^ s); Modified = true; }
+        void Align(HorizontalAlignment a)
+        {
+            if (ReadOnly) return;
+            var d = Document.Model;
+            d.Paras[Math.Min(GetLineFromCharIndex(SelectionStart), d.Paras.Count - 1)].Align = a;
+            ShowModel();
+        }
+        // Lists the data source's columns; the one picked goes in as a merge field at the caret.
+        void MergeFieldMenu(BarItem item)
+        {
+            var m = new ContextMenuStrip();
+            foreach (PropertyDescriptor p in Data.ListHelper.GetItemProperties(options.MailMerge.DataSource, options.MailMerge.DataMember))
+                m.Items.Add(p.Name, null, (s, e) => Document.Fields.Create(Document.CaretPosition, "MERGEFIELD " + ((ToolStripItem)s).Text));
+            if (m.Items.Count > 0) m.Show(this, PointToClient(MousePosition)); else m.Dispose();
+        }
     }
 
     // A rich-text document without a window, for merging sub-reports.
     public class RichEditDocumentServer : IDisposable
     {
-        readonly RichEditControl box = new RichEditControl();
-        public RichEditDocumentServer() { box.CalculateDocumentVariable += (s, e) => CalculateDocumentVariable?.Invoke(this, e); }
-        public Document Document => box.Document;
-        public string RtfText { get => box.RtfText; set => box.RtfText = value; }
-        public string Text { get => box.Text; set => box.Text = value; }
-        public RichEditControlOptions Options => box.Options;
+        public RichEditDocumentServer() { Document = new Document(Options, a => CalculateDocumentVariable?.Invoke(this, a), null); }
+        public Document Document { get; }
+        public RichEditControlOptions Options { get; } = new RichEditControlOptions();
+        public string RtfText { get => Document.Model.ToRtf(); set => Document.Model = Document.Parse(value); }
+        public string Text { get => Document.Text; set => Document.Model = RtDoc.Plain(value); }
         public event CalculateDocumentVariableEventHandler CalculateDocumentVariable;
-        public bool LoadDocument(string path) => box.LoadDocument(path);
-        public bool LoadDocument(string path, DocumentFormat f) => box.LoadDocument(path, f);
-        public void SaveDocument(string path, DocumentFormat f) => box.SaveDocument(path, f);
-        public void CreateNewDocument() => box.CreateNewDocument();
-        public MailMergeOptions CreateMailMergeOptions() => box.Document.CreateMailMergeOptions();
-        public void Dispose() => box.Dispose();
+        public bool LoadDocument(string path) { Document.Load(path); return true; }
+        public bool LoadDocument(string path, DocumentFormat f) => LoadDocument(path);
+        public void SaveDocument(string path, DocumentFormat f) => Document.Save(path, f);
+        public void CreateNewDocument() => Document.Model = new RtDoc();
+        public MailMergeOptions CreateMailMergeOptions() => Document.CreateMailMergeOptions();
+        public void Dispose() { }
     }
 }
 
@@ -304,96 +272,132 @@ namespace DevExpress.XtraRichEdit.API.Native
     public class DocumentPosition { public DocumentPosition(int p) { ToInt = p; } public int ToInt { get; } public override string ToString() => ToInt.ToString(); }
     public class Field
     {
-        internal Field(string code, int start) { Code = code; Start = start; }
+        internal Field(string code) { Code = code; }
         public string Code { get; }
-        public int Start { get; }
-        public void Update() { }
     }
-    public class FieldCollection : IEnumerable<Field>
+    public class FieldCollection
     {
         readonly Document doc;
-        readonly List<Field> list = new List<Field>();
         internal FieldCollection(Document d) { doc = d; }
-        // Inserts the field's result at the position (DATE and CREATEDATE give today's date in the field's format).
+        // Puts a field at a position of the shown text (the template view, where fields show as «marks»).
         public Field Create(DocumentPosition pos, string code)
         {
-            var f = new Field(code, pos.ToInt);
-            list.Add(f);
-            doc.InsertText(pos.ToInt, Document.FieldResult(code));
-            return f;
+            var d = doc.Model;
+            var (p, r) = d.Locate(pos.ToInt);
+            var runs = d.Paras[p].Runs;
+            runs.Insert(r, (runs.ElementAtOrDefault(r) ?? runs.ElementAtOrDefault(r - 1) ?? new RtRun()).With(Convert.ToString(RtDoc.Eval(code, null, null)), code));
+            doc.Model = d;
+            doc.Caret(pos.ToInt + RtDoc.Token(code).Length);
+            return new Field(code);
         }
-        public int Count => list.Count;
-        public Field this[int i] => list[i];
-        public void Update() { }
-        public IEnumerator<Field> GetEnumerator() => list.GetEnumerator();
-        IEnumerator IEnumerable.GetEnumerator() => list.GetEnumerator();
+        public int Count => doc.Model.Paras.Sum(p => p.Runs.Count(r => r.Code != null));
     }
-    public class Paragraph { public bool PageBreakBefore { get; set; } public int Index { get; internal set; } }
-    public class ParagraphCollection : IEnumerable<Paragraph>
+    public class Paragraph
     {
-        readonly RichTextBox box;
-        readonly Dictionary<int, Paragraph> made = new Dictionary<int, Paragraph>();
-        internal ParagraphCollection(RichTextBox b) { box = b; }
-        public int Count => Math.Max(1, box.Lines.Length);
-        public Paragraph this[int i] { get { if (!made.TryGetValue(i, out var p)) made[i] = p = new Paragraph { Index = i }; return p; } }
-        public IEnumerator<Paragraph> GetEnumerator() { for (int i = 0; i < Count; i++) yield return this[i]; }
-        IEnumerator IEnumerable.GetEnumerator() => GetEnumerator();
+        readonly Document doc; readonly int index;
+        internal Paragraph(Document d, int i) { doc = d; index = i; }
+        RtPara Para => doc.Model.Paras[index];
+        public bool PageBreakBefore { get => Para.Break > 0; set => Para.Break = value ? Math.Max(Para.Break, 1) : 0; }
+        public int Index => index;
+    }
+    public class ParagraphCollection
+    {
+        readonly Document doc;
+        internal ParagraphCollection(Document d) { doc = d; }
+        public int Count => doc.Model.Paras.Count;
+        public Paragraph this[int i] => i >= 0 && i < Count ? new Paragraph(doc, i) : throw new ArgumentOutOfRangeException(nameof(i));
     }
     public class Section { }
 
-    // The document of a rich-text editor.
+    // The document of a rich-text editor or document server.
     public class Document
     {
+        readonly RichEditControlOptions options;
+        readonly Action<CalculateDocumentVariableEventArgs> raise;
         readonly RichEditControl box;
-        internal Document(RichEditControl b) { box = b; Fields = new FieldCollection(this); Paragraphs = new ParagraphCollection(b); }
+        RtDoc doc = new RtDoc();
+        internal Document(RichEditControlOptions o, Action<CalculateDocumentVariableEventArgs> r, RichEditControl b)
+        {
+            options = o; raise = r; box = b;
+            Fields = new FieldCollection(this); Paragraphs = new ParagraphCollection(this);
+        }
         public FieldCollection Fields { get; }
         public ParagraphCollection Paragraphs { get; }
-        public int Length => box.TextLength;
-        public DocumentPosition CaretPosition => new DocumentPosition(box.SelectionStart);
-        public string RtfText { get => box.RtfText; set => box.RtfText = value; }
-        public string Text { get => box.Text; set => box.Text = value; }
-        public Section AppendSection() { box.AppendText("\f"); return new Section(); }
-        public void AppendText(string text) => box.AppendText(text);
-        public void AppendRtfText(string rtf) { box.Select(box.TextLength, 0); box.SelectedRtf = rtf; }
-        public void InsertText(int pos, string text) { box.Select(Math.Min(pos, box.TextLength), 0); box.SelectedText = text; }
-        public MailMergeOptions CreateMailMergeOptions() => new MailMergeOptions();
-        public void MailMerge(Document target) => MailMerge(new MailMergeOptions { DataSource = box.Options.MailMerge.DataSource, DataMember = box.Options.MailMerge.DataMember }, target);
+        public int Length => Math.Max(0, Model.Paras.Sum(p => p.Shown(RtDoc.TokenText).Length + 1) - 1);
+        public DocumentPosition CaretPosition => new DocumentPosition(box?.SelectionStart ?? Length);
+        public string RtfText { get => Model.ToRtf(); set => Model = Parse(value); }
+        public string Text => Model.Text(r => r.Text);
+        internal void Caret(int pos) => box?.Select(Math.Min(pos, box.TextLength), 0);
 
-        // One copy of this document per record into the target, merge fields and document variables filled in.
+        // The model; edits typed in the editor are read back first, keeping the alignment and breaks of the paragraphs
+        // the edit left alone (the RichTextBox keeps neither).
+        internal RtDoc Model
+        {
+            get
+            {
+                if (box != null && box.Modified && !box.ShowsMerged)
+                {
+                    // Mono's RichTextBox doubles the backslash of a character escape that follows a backslash in the same text.
+                    var nd = RtDoc.FromRtf(Regex.Replace(box.Rtf, @"\\\\('[0-9a-fA-F]{2}|u-?\d+)", @"\$1")); nd.Font = doc.Font; nd.Size = doc.Size;
+                    List<RtPara> o = doc.Paras, n = nd.Paras;
+                    bool Same(int i, int j) => o[i].Shown(RtDoc.TokenText) == n[j].Shown(RtDoc.TokenText);
+                    int pre = 0, suf = 0;
+                    while (pre < o.Count && pre < n.Count && Same(pre, pre)) pre++;
+                    while (suf < o.Count - pre && suf < n.Count - pre && Same(o.Count - 1 - suf, n.Count - 1 - suf)) suf++;
+                    for (int i = 0; i < n.Count; i++)
+                    {
+                        bool kept = i < pre || i >= n.Count - suf;
+                        var src = i < pre ? o[i] : i >= n.Count - suf ? o[i - n.Count + o.Count] : i < o.Count ? o[i] : null;
+                        if (src != null) { n[i].Align = src.Align; n[i].Break = kept ? src.Break : 0; }
+                    }
+                    doc = nd; box.Modified = false;
+                }
+                return doc;
+            }
+            set { doc = value ?? new RtDoc(); if (box != null) { box.Modified = false; box.ShowModel(); } }
+        }
+        internal static RtDoc Parse(string text) => (text ?? "").TrimStart().StartsWith("{\\rtf") ? RtDoc.FromRtf(text) : RtDoc.Plain(text);
+        internal void Load(string path)
+        {
+            using (var f = File.OpenRead(path))
+                if (f.Length >= 2 && f.ReadByte() == 'P' && f.ReadByte() == 'K') { f.Close(); Model = RtDoc.FromDocx(path); return; }
+            Model = Parse(File.ReadAllText(path));
+        }
+        internal void Save(string path, DocumentFormat format)
+        {
+            if (format == DocumentFormat.Undefined) format = path.EndsWith(".docx", StringComparison.OrdinalIgnoreCase) ? DocumentFormat.OpenXml : DocumentFormat.Rtf;
+            if (format == DocumentFormat.OpenXml) Model.SaveDocx(path);
+            else File.WriteAllText(path, format == DocumentFormat.PlainText ? Text : format == DocumentFormat.Html ? Model.ToHtml() : Model.ToRtf());
+            if (box != null) box.Modified = false;
+        }
+        internal void BreakAt(int pos)
+        {
+            var d = Model;
+            var (p, r) = d.Locate(pos);
+            var para = d.Paras[p];
+            var next = para.Copy(para.Runs.Skip(r)); next.Break = 1;
+            para.Runs.RemoveRange(r, para.Runs.Count - r);
+            d.Paras.Insert(p + 1, next);
+            Model = d;
+        }
+        internal object Variable(string name, List<string> args)
+        {
+            var a = new CalculateDocumentVariableEventArgs(name, args);
+            raise(a);
+            return a.Handled ? a.Value : null;
+        }
+
+        public Section AppendSection() { var d = Model; d.Paras.Add(new RtPara { Break = 2, Align = d.Paras.Last().Align }); Model = d; return new Section(); }
+        public MailMergeOptions CreateMailMergeOptions() => new MailMergeOptions();
+        public void MailMerge(Document target) => MailMerge(new MailMergeOptions(), target);
+
+        // One copy of this document per record into the target (its section or paragraph), merge fields filled from the
+        // record, document variables from the target's CalculateDocumentVariable handler.
         public void MailMerge(MailMergeOptions o, Document target)
         {
-            var rows = XtraRichEdit.MergeData.Rows(o.DataSource ?? box.Options.MailMerge.DataSource, o.DataMember);
-            int last = o.LastRecordIndex < 0 ? rows.Count - 1 : Math.Min(o.LastRecordIndex, rows.Count - 1);
-            var template = box.Rtf;
-            target.box.Clear();
-            for (int i = Math.Max(0, o.FirstRecordIndex); i <= last; i++)
-            {
-                if (target.box.TextLength > 0) target.box.AppendText(o.MergeMode == MergeMode.NewSection ? "\f" : "\n");
-                target.AppendRtfText(MergeRecord(template, rows[i], target.box));
-            }
-        }
-
-        static readonly Regex FieldRx = new Regex(@"\{\\field\{\\\*\\fldinst\s*\{?([^{}]*)\}?\}\s*\{\\fldrslt\s*\{?([^{}]*)\}?\}\}|«([^»]+)»|\\'ab([^\\{}]+)\\'bb", RegexOptions.Compiled);
-        internal string MergeRecord(string rtf, object row, RichEditControl raiser = null)
-        {
-            return FieldRx.Replace(rtf, m =>
-            {
-                string code = m.Groups[1].Success ? m.Groups[1].Value.Trim() : "MERGEFIELD " + (m.Groups[3].Success ? m.Groups[3].Value : m.Groups[4].Value);
-                var parts = Regex.Matches(code, "\"[^\"]*\"|\\S+").Cast<Match>().Select(x => x.Value.Trim('"')).ToList();
-                string kind = parts.Count > 0 ? parts[0].ToUpperInvariant() : "", value;
-                if (kind == "MERGEFIELD" && parts.Count > 1) value = XtraRichEdit.MergeData.Value(row, parts[1]);
-                else if (kind == "DOCVARIABLE" && parts.Count > 1) value = (raiser ?? box).OnCalculateVariable(parts[1], parts.Skip(2)) ?? box.OnCalculateVariable(parts[1], parts.Skip(2)) ?? "";
-                else if (kind == "DATE" || kind == "CREATEDATE") value = FieldResult(code);
-                else return m.Value;
-                return Escape(value);
-            });
-        }
-        static string Escape(string s) => s.Replace("\\", "\\\\").Replace("{", "\\{").Replace("}", "\\}").Replace("\r\n", "\\par ").Replace("\n", "\\par ");
-        internal static string FieldResult(string code)
-        {
-            var m = Regex.Match(code, "\\\\@\\s*\"([^\"]*)\"");
-            var kind = code.Trim().Split(' ')[0].ToUpperInvariant();
-            return kind == "DATE" || kind == "CREATEDATE" ? DateTime.Now.ToString(m.Success ? m.Groups[1].Value : "d") : "";
+            var rows = MergeData.Rows(o.DataSource ?? options.MailMerge.DataSource, o.DataSource != null ? o.DataMember : options.MailMerge.DataMember);
+            int last = o.LastRecordIndex < 0 ? rows.Count - 1 : o.LastRecordIndex;
+            target.Model = Model.Merge(rows, o.FirstRecordIndex, last, o.MergeMode == MergeMode.NewSection, target.Variable);
         }
     }
 }
