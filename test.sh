@@ -19,8 +19,8 @@ dotnet stubs/SqlServer/bin/Debug/net10.0/SqlServer.dll "$SQLPORT" "$work/test.sq
 pids=$!
 stubs/WebApi/make-cert.sh >/dev/null
 dotnet stubs/WebApi/bin/Debug/net10.0/WebApi.dll --urls "https://127.0.0.1:$WEBPORT" \
-  --Kestrel:Certificates:Default:Path=stubs/WebApi/certs/server.pem \
-  --Kestrel:Certificates:Default:KeyPath=stubs/WebApi/certs/server.key \
+  --Kestrel:Certificates:Default:Path="$PWD"/stubs/WebApi/certs/server.pem \
+  --Kestrel:Certificates:Default:KeyPath="$PWD"/stubs/WebApi/certs/server.key \
   --SqlServer=127.0.0.1,$SQLPORT --StateDir="$work/web" --SmtpPort=$((WEBPORT + 1)) >"$work/web.log" 2>&1 &
 pids="$pids $!"
 trap 'kill $pids 2>/dev/null; rm -rf "$work"' EXIT
