@@ -274,14 +274,17 @@ Partial Public Class Form1
                     If Module1.CentralApp.UserProfile.AppProfile.valroLia < 2 Then
                         Module1.ctMsgBox("You do not have access to valroLia - Contact your Project Manager to arrange access", MsgBoxStyle.ApplicationModal, "valroLia")
                         Me.Close()
-
+                        Return
                     End If
                 Else
                     Module1.ctMsgBox("You do not have access to valroLia - Contact your Project Manager to arrange access", MsgBoxStyle.ApplicationModal, "valroLia")
                     Me.Close()
-
+                    Return
                 End If
 
+                ' The workspaces' procedures, functions and views are made or brought up to date
+                ' before the settings and codes are read through them.
+                If Not Await Module1.CentralApp.PerformSystemVersionCheck() Then Module1.ShowDBErrors(Module1.CentralApp.ErrorList)
                 If Module1.CentralApp.LoadAllStandardSystemStuff() Then
 
                     ' Database errors gathered while loading are shown once and then cleared so
