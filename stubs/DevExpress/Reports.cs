@@ -1,11 +1,16 @@
-// Stands in for the DevExpress WinForms reports and printing system: a report keeps its layout file, data and bands, and its preview shows the data.
+// Stands in for the DevExpress WinForms reports and printing system: a report reads its bands and their labels from an XML
+// layout file, takes its rows from the data set and members the program sets, and its preview prints the bands through
+// WinForms printing.
 using System;
-using System.Collections;
 using System.Collections.Generic;
 using System.ComponentModel;
 using System.Data;
+using System.Drawing;
+using System.Drawing.Printing;
+using System.Globalization;
 using System.IO;
 using System.Linq;
+using System.Text.RegularExpressions;
 using System.Windows.Forms;
 using System.Xml.Linq;
 
@@ -23,18 +28,23 @@ namespace DevExpress.XtraPrinting
 
 namespace DevExpress.XtraReports.UI
 {
+    // A band keeps its layout element: its height (hundredths of an inch) and its controls.
     public class Band : Component
     {
         public string Name { get; set; } = "";
+        internal string Kind = "";
+        internal XElement Layout;
+        internal float Height => Layout == null ? 25 : ReportLayout.Num(Layout, "HeightF", 25);
     }
     public class DetailBand : Band { }
     public class DetailReportBand : Band
     {
         public string DataMember { get; set; } = "";
         public object DataSource { get; set; }
+        public List<Band> Bands { get; } = new List<Band>();
     }
 
-    // A report: its layout file names the bands; DataSource and DataMember pick the rows it shows.
+    // A report: its layout file gives the bands; DataSource and DataMember pick the rows it shows.
     public class XtraReport : Component
     {
         public List<Band> Bands { get; } = new List<Band>();
@@ -48,18 +58,184 @@ namespace DevExpress.XtraReports.UI
             Name = Path.GetFileNameWithoutExtension(path);
             XElement x;
             try { x = XElement.Load(path); } catch (System.Xml.XmlException) { return; }
-            foreach (var e in x.Descendants())
-            {
-                var type = (string)e.Attribute("ControlType") ?? e.Name.LocalName;
-                var name = (string)e.Attribute("Name");
-                if (name == null) continue;
-                if (type.EndsWith("DetailReportBand")) Bands.Add(new DetailReportBand { Name = name });
-                else if (type.EndsWith("Band")) Bands.Add(new Band { Name = name });
-            }
+            DisplayName = (string)x.Attribute("DisplayName") ?? "";
+            if (DataMember.Length == 0) DataMember = (string)x.Attribute("DataMember") ?? "";
+            Bands.AddRange(ReportLayout.ReadBands(x));
         }
     }
 
-    // Shows a report's rows (and each detail band's rows) in a preview window.
+    internal static class ReportLayout
+    {
+        internal static string Kind(XElement e) { var t = ((string)e.Attribute("ControlType") ?? e.Name.LocalName).Split(',')[0]; return t.Substring(t.LastIndexOf('.') + 1); }
+        internal static float Num(XElement e, string name, float def) => float.TryParse((string)e.Attribute(name), NumberStyles.Float, CultureInfo.InvariantCulture, out var v) ? v : def;
+        internal static PointF Pair(XElement e, string name)
+        {
+            var p = ((string)e.Attribute(name) ?? "").Split(',');
+            float.TryParse(p[0], NumberStyles.Float, CultureInfo.InvariantCulture, out var a);
+            float b = 0; if (p.Length > 1) float.TryParse(p[1], NumberStyles.Float, CultureInfo.InvariantCulture, out b);
+            return new PointF(a, b);
+        }
+        internal static IEnumerable<Band> ReadBands(XElement owner) => owner.Element("Bands")?.Elements().Select(ReadBand).ToList() ?? new List<Band>();
+        static Band ReadBand(XElement e)
+        {
+            var kind = Kind(e);
+            Band b = kind == "DetailReportBand" ? new DetailReportBand { DataMember = (string)e.Attribute("DataMember") ?? "" } : kind == "DetailBand" ? new DetailBand() : new Band();
+            b.Name = (string)e.Attribute("Name") ?? ""; b.Kind = kind; b.Layout = e;
+            if (b is DetailReportBand d) d.Bands.AddRange(ReadBands(e));
+            return b;
+        }
+    }
+
+    // Lays the report's bands out row by row (a detail band for each row, each detail report band for its child rows)
+    // and prints them, page after page, at the places the layout gives their controls.
+    internal class ReportDocument : PrintDocument
+    {
+        readonly XtraReport report;
+        readonly List<KeyValuePair<Band, DataRow>> flow = new List<KeyValuePair<Band, DataRow>>();
+        int next;
+        internal ReportDocument(XtraReport r) { report = r; DocumentName = r.DisplayName.Length > 0 ? r.DisplayName : r.Name; }
+
+        protected override void OnBeginPrint(PrintEventArgs e)
+        {
+            base.OnBeginPrint(e);
+            flow.Clear(); next = 0;
+            var ds = report.DataSource as DataSet ?? (report.DataSource as DataTable)?.DataSet;
+            var main = report.DataSource as DataTable ?? (ds == null ? null : ds.Tables.Contains(report.DataMember) ? ds.Tables[report.DataMember] : ds.Tables.Count > 0 ? ds.Tables[0] : null);
+            var bands = report.Bands.Any(b => b.Layout?.Element("Controls") != null || b is DetailReportBand) ? report.Bands : Plain(ds, main);
+            Flow(bands, main?.Rows.Cast<DataRow>().ToList() ?? new List<DataRow>(), ds);
+        }
+
+        void Flow(IEnumerable<Band> bands, List<DataRow> rows, DataSet ds)
+        {
+            var list = bands.ToList();
+            foreach (var b in list.Where(b => b.Kind == "ReportHeaderBand" || b.Kind == "PageHeaderBand" || b.Kind == "GroupHeaderBand")) flow.Add(new KeyValuePair<Band, DataRow>(b, rows.FirstOrDefault()));
+            foreach (var r in rows)
+            {
+                foreach (var b in list.Where(b => b.Kind == "DetailBand")) flow.Add(new KeyValuePair<Band, DataRow>(b, r));
+                foreach (var d in list.OfType<DetailReportBand>()) Flow(d.Bands, Children(r, d.DataMember, ds), ds);
+            }
+            foreach (var b in list.Where(b => b.Kind == "GroupFooterBand" || b.Kind == "ReportFooterBand")) flow.Add(new KeyValuePair<Band, DataRow>(b, rows.LastOrDefault()));
+        }
+
+        // "Main.Child" follows the relation named Child from the row; a plain table name takes all of that table's rows.
+        static List<DataRow> Children(DataRow r, string member, DataSet ds)
+        {
+            var rel = member.Substring(member.LastIndexOf('.') + 1);
+            if (member.Contains('.') && r.Table.ChildRelations.Contains(rel)) return r.GetChildRows(rel).ToList();
+            return ds != null && ds.Tables.Contains(member) ? ds.Tables[member].Rows.Cast<DataRow>().ToList() : new List<DataRow>();
+        }
+
+        // Without a readable layout, each table is shown as columns of its fields.
+        static List<Band> Plain(DataSet ds, DataTable main)
+        {
+            var bands = new List<Band>();
+            if (main == null) return bands;
+            bands.AddRange(Table(main, main.TableName));
+            foreach (var t in (ds?.Tables.Cast<DataTable>() ?? new DataTable[0]).Where(t => t != main))
+            {
+                var d = new DetailReportBand { Name = t.TableName, Kind = "DetailReportBand", DataMember = main.TableName + "." + t.TableName };
+                d.Bands.AddRange(Table(t, t.TableName));
+                bands.Add(d);
+            }
+            return bands;
+        }
+        static IEnumerable<Band> Table(DataTable t, string title)
+        {
+            float w = 650f / Math.Max(1, t.Columns.Count);
+            XElement Row(Func<DataColumn, XElement> cell) => new XElement("Band", new XAttribute("HeightF", 20),
+                new XElement("Controls", t.Columns.Cast<DataColumn>().Select(cell)));
+            XElement Label(DataColumn c, XObject content, string font) => new XElement("Label", new XAttribute("LocationFloat", (c.Ordinal * w).ToString(CultureInfo.InvariantCulture) + ",0"),
+                new XAttribute("SizeF", w.ToString(CultureInfo.InvariantCulture) + ",20"), new XAttribute("Font", font), content);
+            yield return new Band { Kind = "GroupHeaderBand", Layout = Row(c => Label(c, new XAttribute("Text", c.ColumnName), "Arial, 9pt, style=Bold")) };
+            yield return new DetailBand { Kind = "DetailBand", Layout = Row(c => Label(c, new XElement("ExpressionBindings", new XElement("Item1",
+                new XAttribute("PropertyName", "Text"), new XAttribute("Expression", "[" + c.ColumnName + "]"))), "Arial, 9pt")) };
+        }
+
+        protected override void OnPrintPage(PrintPageEventArgs e)
+        {
+            base.OnPrintPage(e);
+            float y = e.MarginBounds.Top;
+            for (; next < flow.Count; next++)
+            {
+                var band = flow[next].Key;
+                float h = band.Height;
+                if (y + h > e.MarginBounds.Bottom && y > e.MarginBounds.Top) { e.HasMorePages = true; return; }
+                foreach (var c in band.Layout?.Element("Controls")?.Elements() ?? Enumerable.Empty<XElement>()) Draw(e.Graphics, c, e.MarginBounds.Left, y, flow[next].Value);
+                y += h;
+            }
+        }
+
+        static void Draw(Graphics g, XElement c, float x0, float y0, DataRow row)
+        {
+            var at = ReportLayout.Pair(c, "LocationFloat"); var size = ReportLayout.Pair(c, "SizeF");
+            float x = x0 + at.X, y = y0 + at.Y;
+            switch (ReportLayout.Kind(c))
+            {
+                case "XRPanel":
+                    foreach (var k in c.Element("Controls")?.Elements() ?? Enumerable.Empty<XElement>()) Draw(g, k, x, y, row);
+                    return;
+                case "XRLine":
+                    g.DrawLine(Pens.Black, x, y + size.Y / 2, x + size.X, y + size.Y / 2);
+                    return;
+                case "XRTable":
+                    var rows = c.Element("Rows")?.Elements().ToList() ?? new List<XElement>();
+                    foreach (var r in rows)
+                    {
+                        float rh = ReportLayout.Num(r, "HeightF", size.Y / rows.Count), cx = x;
+                        var cells = r.Element("Cells")?.Elements().ToList() ?? new List<XElement>();
+                        float total = cells.Sum(k => ReportLayout.Num(k, "Weight", 1));
+                        foreach (var k in cells) { float cw = size.X * ReportLayout.Num(k, "Weight", 1) / total; Text(g, k, new RectangleF(cx, y, cw, rh), row); cx += cw; }
+                        y += rh;
+                    }
+                    return;
+                default:
+                    Text(g, c, new RectangleF(x, y, size.X, size.Y), row);
+                    return;
+            }
+        }
+
+        static void Text(Graphics g, XElement c, RectangleF at, DataRow row)
+        {
+            using (var font = Font((string)c.Attribute("Font")))
+            using (var f = new StringFormat { Trimming = StringTrimming.EllipsisCharacter })
+            {
+                var align = (string)c.Attribute("TextAlignment") ?? "";
+                f.Alignment = align.EndsWith("Right") ? StringAlignment.Far : align.EndsWith("Center") ? StringAlignment.Center : StringAlignment.Near;
+                g.DrawString(Value(c, row), font, Brushes.Black, at, f);
+            }
+        }
+
+        // A control's text: its bound field (expression binding or older data binding) in its format string, or its own text.
+        static string Value(XElement c, DataRow row)
+        {
+            var expr = (string)c.Element("ExpressionBindings")?.Elements().FirstOrDefault(b => (string)b.Attribute("PropertyName") == "Text")?.Attribute("Expression");
+            var old = c.Element("DataBindings")?.Elements().FirstOrDefault(b => (string)b.Attribute("PropertyName") == "Text");
+            var fmt = (string)c.Attribute("TextFormatString") ?? (string)old?.Attribute("FormatString");
+            object v;
+            if (old != null) v = Field(row, (string)old.Attribute("DataMember"));
+            else if (expr == null) return (string)c.Attribute("Text") ?? "";
+            else
+            {
+                var m = Regex.Match(expr.Trim(), @"^\[([^\]]+)\]$");
+                v = m.Success ? Field(row, m.Groups[1].Value) : Regex.Replace(expr, @"\[([^\]]+)\]", k => Convert.ToString(Field(row, k.Groups[1].Value))).Replace("'", "").Replace(" + ", "");
+            }
+            try { return string.IsNullOrEmpty(fmt) ? Convert.ToString(v) : string.Format(fmt, v); } catch (FormatException) { return Convert.ToString(v); }
+        }
+        static object Field(DataRow row, string name)
+        {
+            name = name?.Substring(name.LastIndexOf('.') + 1);
+            return row != null && name != null && row.Table.Columns.Contains(name) ? row[name] : null;
+        }
+        static Font Font(string spec)
+        {
+            var p = (spec ?? "").Split(',').Select(s => s.Trim()).ToArray();
+            float.TryParse(p.Length > 1 ? p[1].Replace("pt", "") : "", NumberStyles.Float, CultureInfo.InvariantCulture, out var size);
+            var st = (p.Length > 2 && p[2].Contains("Bold") ? FontStyle.Bold : 0) | (p.Length > 2 && p[2].Contains("Italic") ? FontStyle.Italic : 0) | (p.Length > 2 && p[2].Contains("Underline") ? FontStyle.Underline : 0);
+            try { return new Font(p[0].Length > 0 ? p[0] : "Arial", size > 0 ? size : 9.75f, st); } catch (ArgumentException) { return new Font(SystemFonts.DefaultFont, st); }
+        }
+    }
+
+    // Shows a report in a print preview window, from which it can be printed.
     public class ReportPrintTool : IDisposable
     {
         readonly XtraReport report;
@@ -69,25 +245,11 @@ namespace DevExpress.XtraReports.UI
         public void ShowRibbonPreviewDialog() => ShowPreviewDialog();
         public void ShowPreviewDialog()
         {
-            using (var f = new Form { Text = report.DisplayName.Length > 0 ? report.DisplayName : report.Name, Width = 900, Height = 650, StartPosition = FormStartPosition.CenterParent })
-            {
-                var tabs = new TabControl { Dock = DockStyle.Fill };
-                tabs.TabPages.Add(Page(report.Name, report.DataSource, report.DataMember));
-                foreach (var b in report.Bands.OfType<DetailReportBand>().Where(b => b.DataMember.Length > 0))
-                    tabs.TabPages.Add(Page(b.Name, report.DataSource, b.DataMember.Contains('.') ? b.DataMember.Substring(b.DataMember.LastIndexOf('.') + 1) : b.DataMember));
-                f.Controls.Add(tabs);
-                f.ShowDialog();
-            }
+            using (var d = new ReportDocument(report))
+            using (var p = new PrintPreviewDialog { Document = d, Width = 1000, Height = 750, Text = d.DocumentName, StartPosition = FormStartPosition.CenterParent })
+                p.ShowDialog();
         }
-        static TabPage Page(string title, object source, string member)
-        {
-            var p = new TabPage(title);
-            var g = new DataGridView { Dock = DockStyle.Fill, ReadOnly = true, AllowUserToAddRows = false };
-            if (source is DataSet ds && ds.Tables.Contains(member)) g.DataSource = ds.Tables[member];
-            else { g.DataSource = source; if (!string.IsNullOrEmpty(member)) g.DataMember = member; }
-            p.Controls.Add(g);
-            return p;
-        }
+        public void Print() { using (var d = new ReportDocument(report)) d.Print(); }
         public void Dispose() { }
     }
 }
