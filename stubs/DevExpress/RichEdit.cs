@@ -116,6 +116,8 @@ namespace DevExpress.XtraRichEdit
         public event RichEditUnhandledExceptionEventHandler UnhandledException;
         public event EventHandler EmptyDocumentCreated;
 
+        // Mono's RichTextBox drops the formatting when its window is made: show the document again.
+        protected override void OnHandleCreated(EventArgs e) { base.OnHandleCreated(e); ShowModel(); }
         internal void ShowModel()
         {
             var d = Document.Model;
@@ -375,6 +377,7 @@ namespace DevExpress.XtraRichEdit.API.Native
             var d = Model;
             var (p, r) = d.Locate(pos);
             var para = d.Paras[p];
+            if (r == 0) { para.Break = Math.Max(para.Break, 1); Model = d; return; }
             var next = para.Copy(para.Runs.Skip(r)); next.Break = 1;
             para.Runs.RemoveRange(r, para.Runs.Count - r);
             d.Paras.Insert(p + 1, next);

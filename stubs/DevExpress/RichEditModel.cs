@@ -457,7 +457,9 @@ namespace DevExpress.XtraRichEdit
             doc.BeginPrint += (s, e) => { pages = null; at = 0; };
             doc.PrintPage += (s, e) =>
             {
-                var g = e.Graphics; var m = e.MarginBounds;
+                // Points throughout: Mono's printing surface draws text in points whatever the page unit.
+                var g = e.Graphics; g.PageUnit = GraphicsUnit.Point;
+                var m = new RectangleF(e.MarginBounds.X * 0.72f, e.MarginBounds.Y * 0.72f, e.MarginBounds.Width * 0.72f, e.MarginBounds.Height * 0.72f);
                 if (pages == null)
                 {
                     pages = new List<List<(string, Font, float, float)>> { new List<(string, Font, float, float)>() };
