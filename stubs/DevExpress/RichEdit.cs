@@ -120,6 +120,7 @@ namespace DevExpress.XtraRichEdit
         protected override void OnHandleCreated(EventArgs e) { base.OnHandleCreated(e); ShowModel(); }
         internal void ShowModel()
         {
+            if (Document == null) return;
             var d = Document.Model;
             var mm = options.MailMerge;
             var rows = mm.ViewMergedData && mm.DataSource != null ? MergeData.Rows(mm.DataSource, mm.DataMember) : null;

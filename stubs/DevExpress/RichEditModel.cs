@@ -41,7 +41,7 @@ namespace DevExpress.XtraRichEdit
         public static RtDoc Plain(string text) => new RtDoc { Paras = (text ?? "").Replace("\r\n", "\n").Split('\n').Select(l => new RtPara { Runs = { new RtRun { Text = l } } }).ToList() };
 
         // A field as shown in the template: «Name» for a merge field, «code» for any other.
-        static readonly string[] Kinds = { "MERGEFIELD", "DOCVARIABLE", "DATE", "CREATEDATE", "TIME", "SAVEDATE", "PRINTDATE", "PAGE", "NUMPAGES" };
+        static readonly string[] Kinds = { "MERGEFIELD", "DOCVARIABLE", "DATE", "CREATEDATE", "TIME", "SAVEDATE", "PRINTDATE" };
         public static string Token(string code)
         {
             var a = Args(code);
@@ -49,7 +49,8 @@ namespace DevExpress.XtraRichEdit
         }
         public static string Untoken(string inner) => Kinds.Contains(inner.Trim().Split(' ')[0].ToUpperInvariant()) ? inner.Trim() : "MERGEFIELD " + inner.Trim();
         public static List<string> Args(string code) => Regex.Matches(code ?? "", "«[^«»]*»|\"[^\"]*\"|\\S+").Cast<Match>().Select(m => m.Value.Length > 1 && m.Value[0] == '"' ? m.Value.Trim('"') : m.Value).ToList();
-        public static string TokenText(RtRun r) => Token(r.Code);
+        // Fields of other kinds (hyperlinks, page numbers) show their result.
+        public static string TokenText(RtRun r) => Kinds.Contains(Args(r.Code).FirstOrDefault()?.ToUpperInvariant()) ? Token(r.Code) : r.Text;
 
         // Splits «...» marks in plain runs into field runs (the template view's way of showing fields).
         public RtDoc Tokenize()
@@ -198,7 +199,7 @@ namespace DevExpress.XtraRichEdit
         class St { public bool B, I, U, Skip, Inst, Rslt, FontTbl; public int Size, Uc = 1; public Fld F; public St Copy() => (St)MemberwiseClone(); }
         class Fld { public StringBuilder Code = new StringBuilder(), Res = new StringBuilder(); public St At; }
         static readonly string[] Skipped = { "fonttbl", "colortbl", "stylesheet", "info", "pict", "header", "footer", "headerl", "headerr", "headerf", "footerl", "footerr", "footerf", "listtable", "listoverridetable", "object", "themedata", "colorschememapping", "latentstyles", "datastore", "xmlnstbl", "rsidtbl", "generator", "footnote", "annotation", "shp", "nonshppict" };
-        static readonly Dictionary<string, string> Specials = new Dictionary<string, string> { ["tab"] = "\t", ["lquote"] = "‘", ["rquote"] = "’", ["ldblquote"] = "“", ["rdblquote"] = "”", ["emdash"] = "—", ["endash"] = "–", ["bullet"] = "•", ["~"] = "\u00a0", ["_"] = "-" };
+        static readonly Dictionary<string, string> Specials = new Dictionary<string, string> { ["tab"] = "\t", ["lquote"] = "‘", ["rquote"] = "’", ["ldblquote"] = "“", ["rdblquote"] = "”", ["emdash"] = "—", ["endash"] = "–", ["bullet"] = "•", ["cell"] = "\t", ["~"] = "\u00a0", ["_"] = "-" };
 
         public static RtDoc FromRtf(string s)
         {
@@ -272,7 +273,7 @@ namespace DevExpress.XtraRichEdit
                             case "fs": st.Size = arg ?? 0; if (d.Paras.Count == 1 && para.Runs.Count == 0 && stack.Count == 1) d.Size = st.Size; break;
                             case "uc": st.Uc = arg ?? 1; break;
                             case "u": skip = 0; Text(((char)(arg < 0 ? arg + 65536 : arg ?? 63)).ToString()); skip = st.Uc; break;
-                            case "par": case "line": NewPara(0); break;
+                            case "par": case "line": case "row": NewPara(0); break;
                             case "page": NewPara(1); break;
                             case "sect": NewPara(2); break;
                             case "pard": if (!st.Skip && st.F == null) { para.Align = HorizontalAlignment.Left; if (para.Break == 1) para.Break = 0; } break;
