@@ -272,7 +272,7 @@ namespace DevExpress.XtraEditors
             EditorLook.Follow(this, p, () =>
             {
                 if (DataSource == p.DataSource) return;
-                DisplayMember = p.DisplayMember; ValueMember = p.ValueMember ?? p.KeyMember ?? "";
+                DisplayMember = p.DisplayMember; ValueMember = p.ValueMember ?? "";
                 DataSource = p.DataSource;
             });
         }

@@ -46,7 +46,20 @@ namespace DevExpress.XtraGrid
     // The grid control: shows its main view's rows in a DataGridView.
     public class GridControl : Panel, ISupportInitialize
     {
-        internal readonly DataGridView Grid = new DataGridView
+        // Ctrl+click adds a row to the selection or takes it out (Mono's grid would clear the others).
+        internal sealed class RowGrid : DataGridView
+        {
+            protected override void OnMouseDown(MouseEventArgs e)
+            {
+                var hit = HitTest(e.X, e.Y);
+                if (!MultiSelect || (ModifierKeys & Keys.Control) == 0 || hit.RowIndex < 0) { base.OnMouseDown(e); return; }
+                var keep = SelectedRows.Cast<DataGridViewRow>().Select(r => r.Index).ToList();
+                base.OnMouseDown(e);
+                foreach (var i in keep) Rows[i].Selected = true;
+                Rows[hit.RowIndex].Selected = !keep.Contains(hit.RowIndex);
+            }
+        }
+        internal readonly DataGridView Grid = new RowGrid
         {
             Dock = DockStyle.Fill, AutoGenerateColumns = false, AllowUserToAddRows = false, AllowUserToDeleteRows = false,
             SelectionMode = DataGridViewSelectionMode.FullRowSelect, RowHeadersWidth = 24, BackgroundColor = SystemColors.Window
@@ -662,8 +675,9 @@ namespace DevExpress.XtraGrid.Views.Grid
             CloseEditor(true);
             var cm = dgv.DataSource == null ? null : dgv.BindingContext?[dgv.DataSource, dgv.DataMember] as CurrencyManager;
             if (cm == null && GridControl.DataSource != null) { Bind(); return; }
+            var sel = dgv.SelectedRows.Cast<DataGridViewRow>().Select(r => r.Index).ToList();
             binding = true;
-            try { cm?.Refresh(); } catch (Exception) { } finally { binding = false; }
+            try { cm?.Refresh(); foreach (var i in sel.Where(i => i < dgv.Rows.Count)) dgv.Rows[i].Selected = true; } catch (Exception) { } finally { binding = false; }
             dgv.Invalidate();
             ShowChecks();
             ApplyFilter();
