@@ -130,6 +130,7 @@ namespace DevExpress.XtraRichEdit
             shown = d;
             int sel = SelectionStart;
             Rtf = d.ToRtf(RtDoc.TokenText);
+            ClearUndo(); // undo reaches back to the last showing only
             Modified = false;
             Select(Math.Min(sel, TextLength), 0);
         }
@@ -201,11 +202,11 @@ namespace DevExpress.XtraRichEdit
         {
             switch (item.GetType().Name)
             {
-                case "UndoItem": Undo(); break;
-                case "RedoItem": Redo(); break;
-                case "CutItem": Cut(); break;
+                case "UndoItem": Undo(); Modified = true; break;
+                case "RedoItem": Redo(); Modified = true; break;
+                case "CutItem": Cut(); Modified = true; break;
                 case "CopyItem": Copy(); break;
-                case "PasteItem": Paste(); break;
+                case "PasteItem": Paste(); Modified = true; break;
                 case "FileNewItem": CreateNewDocument(); break;
                 case "FileOpenItem": LoadDocument(); break;
                 case "PrintItem": ShowPrintDialog(); break;
