@@ -24,12 +24,12 @@ Partial Public Class Form1
 
     Private Sub GridView3_RowCellStyle(sender As Object, e As RowCellStyleEventArgs) Handles GridView3.RowCellStyle
         Try
-            ' For Oops and QuickBooksOL, a line is only flagged when its Detail is empty. Every
+            ' For Oops and QuickBooksOL, a line is only flagged when its Details are empty. Every
             ' other accounts application also needs a Nominal code and a numeric Department.
             Select Case InvSettings.AccountsApplication
                 Case AppType.Oops
                     Select Case e.Column.FieldName
-                        Case "Detail"
+                        Case "Details"
                             ' GetDataSourceRowIndex maps the grid's visual row handle to an index
                             ' in ActiveInvoice.Lines, so the right line is checked even after the
                             ' grid is sorted or filtered.
@@ -43,7 +43,7 @@ Partial Public Class Form1
                     End Select
                 Case AppType.QuickBooksOL
                     Select Case e.Column.FieldName
-                        Case "Detail"
+                        Case "Details"
                             If String.IsNullOrWhiteSpace(ActiveInvoice.Lines(GridView3.GetDataSourceRowIndex(e.RowHandle)).Details) Then
                                 If CentralApp.IsDarkMode Then
                                     e.Appearance.BackColor = InvalidInvColor
@@ -54,7 +54,7 @@ Partial Public Class Form1
                     End Select
                 Case Else
                     Select Case e.Column.FieldName
-                        Case "Detail"
+                        Case "Details"
                             If String.IsNullOrWhiteSpace(ActiveInvoice.Lines(GridView3.GetDataSourceRowIndex(e.RowHandle)).Details) Then
                                 If CentralApp.IsDarkMode Then
                                     e.Appearance.BackColor = InvalidInvColor
@@ -238,6 +238,8 @@ Partial Public Class Form1
                     ' "retry" or an empty result gives up.
                     If stat = "retry" Then
                         If Await ctxQB.RefreshTokens Then
+                            Await SaveQBSettings(New QuickBooksSettings With {.ProjectRealm = ctxQB.ProjectRealm, .ProjectBaseUrl = qboConfig.CompanyURL,
+                                                 .ProjectToken = ctxQB.ProjectToken, .ProjectRefreshToken = ctxQB.ProjectRefreshToken})
                             ctxQB.PrepareForUse()
                             stat = ctxQB.ConnectToProjectCompany()
                             If String.IsNullOrEmpty(stat) Then
@@ -327,6 +329,8 @@ Partial Public Class Form1
                     Dim stat = ctxQB.ConnectToProjectCompany()
                     If stat = "retry" Then
                         If Await ctxQB.RefreshTokens Then
+                            Await SaveQBSettings(New QuickBooksSettings With {.ProjectRealm = ctxQB.ProjectRealm, .ProjectBaseUrl = qboConfig.CompanyURL,
+                                                 .ProjectToken = ctxQB.ProjectToken, .ProjectRefreshToken = ctxQB.ProjectRefreshToken})
                             ctxQB.PrepareForUse()
                             stat = ctxQB.ConnectToProjectCompany()
                             If String.IsNullOrEmpty(stat) Then

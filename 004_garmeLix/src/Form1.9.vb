@@ -145,10 +145,12 @@ Partial Public Class Form1
             End If
 
 
+            ' AddNewCustomers drops the created customers from CustomersToAdd, so a copy is kept.
+            Dim Queued As List(Of Customer) = galretiaQB.CustomersToAdd?.ToList()
             galretiaQB.AddNewCustomers()
-            If galretiaQB.CustomersToAdd Is Nothing Then
+            If Queued Is Nothing Then
             Else
-                For Each Cust In galretiaQB.CustomersToAdd
+                For Each Cust In Queued
                     ' Customers that came back without a link reference are not written to the
                     ' store.
                     If String.IsNullOrEmpty(Cust.LinkedRef) Then Continue For
@@ -221,8 +223,8 @@ Partial Public Class Form1
                 If Inv.ctStatus >= 50 Then Continue For
                 If Inv.InvoiceStatus >= 3 Then Continue For
                 If (Inv.CompanyId <> galretiaQB.ActiveCompanyId) Then Continue For
-                ' Types above 2 are posted as credit memos. Types 1 and 2 are posted as invoices.
-                If Inv.InvoiceType > 2 Then
+                ' Credit notes (type 2 and above) are posted as credit memos, the rest as invoices.
+                If Inv.InvoiceType >= 2 Then
                     Inv.InvoiceRef = galretiaQB.PostOneCreditMemo(Inv)
                 Else
                     Inv.InvoiceRef = galretiaQB.PostOneInvoice(Inv)

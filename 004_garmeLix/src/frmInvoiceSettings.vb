@@ -306,6 +306,8 @@ Public Class frmInvoiceSettings
                             ' Only one retry is made.
                             bRes = Await tQb.RefreshTokens()
                             If bRes Then
+                                Await SaveQBSettings(New QuickBooksSettings With {.ProjectRealm = tQb.ProjectRealm, .ProjectBaseUrl = qboConfig.CompanyURL,
+                                                     .ProjectToken = tQb.ProjectToken, .ProjectRefreshToken = tQb.ProjectRefreshToken})
                                 tQb.PrepareForUse()
                                 sOK = tQb.ConnectToProjectCompany()
                                 If sOK = "retry" Then

@@ -399,9 +399,13 @@ Public Class galretiaQuickBooks
       If CustomersToAdd Is Nothing Then Return 0
 
       ' Each call catches its own failures into ErrorList, so one rejected customer does not stop
-      ' the rest. The list itself is not emptied here.
+      ' the rest. Created customers leave the list; the ones that failed stay for another try.
       For ib = CustomersToAdd.Count - 1 To 0 Step -1
         afs = AddOneCustomer(CustomersToAdd(ib))
+        If afs <> "" Then
+          rval += 1
+          CustomersToAdd.RemoveAt(ib)
+        End If
       Next
 
       Return rval
@@ -426,7 +430,11 @@ Public Class galretiaQuickBooks
               ' twice.
               If Not CheckNotInCustomerToAddListAlready(vin.AccRef) Then
                 afs = CheckCustomer(vin.AccName)
-                If afs = "" Then ' If Still Not Present
+                If afs = "retry" Then ' refused (401): neither linked nor queued
+                  AddError("Unauthorized-401 in CheckCustomer")
+                  vin.HasValidCustomer = False
+                  rval += 1
+                ElseIf afs = "" Then ' If Still Not Present
                   ' ADD the Customer
                   If CustomersToAdd Is Nothing Then CustomersToAdd = New List(Of Customer)
                   CustomersToAdd.Add(vin.Customer)
@@ -485,7 +493,7 @@ Public Class galretiaQuickBooks
       End If
       Return rval
     Catch ex As Exception
-      ' A 401 returns the text "retry" instead of an Id, so callers must test for it before using
+      ' A 401 returns the text "retry" instead of an Id, which CheckInvoices tests for before using
       ' the result as a customer reference. Other failures return "" like a missing customer, with
       ' the message left in Oops.
       If ex.Message = "Unauthorized-401" Then Return "retry"
@@ -537,6 +545,7 @@ Public Class galretiaQuickBooks
       _CompanyInfo = companyInfoQs.ExecuteIdsQuery("Select * from CompanyInfo").FirstOrDefault
       If _CompanyInfo IsNot Nothing Then
         rval = _CompanyInfo.CompanyName
+        CompanyName = rval
         Connected = True
       Else
         rval = "No Company Found"

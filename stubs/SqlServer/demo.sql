@@ -36,7 +36,9 @@ INSERT INTO ctCodes (ctCode, ctStyle, ctRules, ctMatch, ctIcon, ctParent, ctType
 ('5', '', '', '', 0, 26, 0, '', NEWID(), GETDATE(), GETDATE(), 0, 'DEMO', 2, '', 0, 0, 0),
 ('0', '', '', '', 0, 26, 0, '', NEWID(), GETDATE(), GETDATE(), 0, 'DEMO', 3, '', 0, 0, 0),
 ('4000', '', '', '', 0, 24, 0, '', NEWID(), GETDATE(), GETDATE(), 0, 'DEMO', 1, '', 0, 0, 0),
+('4010', '', '', '', 0, 24, 0, '', NEWID(), GETDATE(), GETDATE(), 0, 'DEMO', 2, '', 0, 0, 0),
 ('TRANS', '', '', '', 0, 25, 0, '', NEWID(), GETDATE(), GETDATE(), 0, 'DEMO', 1, '', 0, 0, 0),
+('DAR', '', '', '', 0, 25, 0, '', NEWID(), GETDATE(), GETDATE(), 0, 'DEMO', 2, '', 0, 0, 0),
 ('Minibus', '', '', '', 0, 90, 0, '', NEWID(), GETDATE(), GETDATE(), 0, 'DEMO', 1, '', 0, 0, 0)
 INSERT INTO ctxOperators (OperatorName) VALUES ('Valley Community Transport')
 INSERT INTO ctxDrivers (PersonId, PlaceId, UserId, Team, DriverType) VALUES (4, 4, 0, 'Day', 'Volunteer')
