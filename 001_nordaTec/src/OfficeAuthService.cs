@@ -1,6 +1,7 @@
 using ctxCore.Models;
 using Microsoft.Graph;
 using Microsoft.Identity.Client;
+using Microsoft.Identity.Client.Desktop;
 using Microsoft.Kiota.Abstractions.Authentication;
 
 namespace nordaTec
@@ -13,6 +14,8 @@ namespace nordaTec
     public class OfficeAuthService
     {
         public string Instance { get; set; } = "https://login.microsoftonline.com/";
+        /// <summary>Microsoft Graph's address: the appSettings key "ctxGraphBaseUrl" when the config file has one.</summary>
+        public static string GraphBaseUrl { get; set; } = ctxAPIMappings.ReadSetting("ctxGraphBaseUrl", "https://graph.microsoft.com/v1.0");
         private readonly string clientId;
         private readonly string tenant;
         private readonly string[] scopes;
@@ -31,7 +34,7 @@ namespace nordaTec
         public async Task<GraphServiceClient> GetServiceClient()
         {
             var pca = PublicClientApplicationBuilder.Create(clientId).WithHttpClientFactory(new galretiaClientFactory(proxy))
-                .WithAuthority(Instance + tenant).WithRedirectUri("http://localhost").Build();
+                .WithAuthority(Instance + tenant).WithInstanceDiscovery(false).WithWindowsEmbeddedBrowserSupport().WithRedirectUri("http://localhost").Build();
             new TokenCacheHelper(cacheFile).EnableSerialization(pca.UserTokenCache);
             var accounts = await pca.GetAccountsAsync();
             AuthenticationResult ar;
@@ -45,7 +48,8 @@ namespace nordaTec
             }
             if (ar == null) return null;
             var tp = new OfficeTokenProvider { OfficeToken = ar.AccessToken };
-            return new GraphServiceClient(new BaseBearerTokenAuthenticationProvider(tp));
+            // Through the project's own client: Graph's default handler on .NET Framework (WinHTTP) is not there under Mono.
+            return new GraphServiceClient(new galretiaClientFactory(proxy).GetHttpClient(), new BaseBearerTokenAuthenticationProvider(tp), GraphBaseUrl);
         }
     }
 }

@@ -30,7 +30,7 @@ namespace nordaTec
 
         public ctxCore.Models.ctxProxy AppProxy { get; set; }
 
-        public string OfficeInstance { get; set; } = "https://login.microsoftonline.com/";
+        public string OfficeInstance { get; set; } = ctxAPIMappings.ReadSetting("ctxOfficeInstance", "https://login.microsoftonline.com/");
       
         /// <summary>
         /// Null until a send fails. Each send batch resets it to null first, so it holds the
@@ -88,7 +88,7 @@ namespace nordaTec
             {
                 var file = this.CachePath + @"\ctxOffice.msalcache.bin3";
                 bool ok = true;
-                OfficeAuthService aut = new OfficeAuthService(this.OfficeClientId, this.OfficeTennant, this.OfficeScopes, file, this.AppProxy);
+                OfficeAuthService aut = new OfficeAuthService(this.OfficeClientId, this.OfficeTennant, this.OfficeScopes, file, this.AppProxy) { Instance = this.OfficeInstance };
                 this.GraphClient = await aut.GetServiceClient();
                 if (this.GraphClient == null)  ok = false; 
 

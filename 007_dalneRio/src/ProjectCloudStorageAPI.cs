@@ -169,7 +169,7 @@ namespace dalneRio
                 {
                     var contentStream = new StreamContent(new FileStream(fname, FileMode.Open, FileAccess.Read));
                     contentStream.Headers.Add("Content-Type", "application/octet-stream");
-                    contentStream.Headers.Add("content-disposition", "attachment;filename=" + nf);
+                    contentStream.Headers.TryAddWithoutValidation("content-disposition", "attachment;filename=" + nf);
                     var response = await this.Client.PostAsync(url, contentStream);
                     if (response.IsSuccessStatusCode)
                     {

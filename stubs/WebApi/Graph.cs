@@ -5,6 +5,7 @@
 // /drives (the files of the state's "drive" folder, seeded from drive/ beside the program).
 using System.Text;
 using System.Text.Json.Nodes;
+using Microsoft.AspNetCore.StaticFiles;
 
 namespace WebApi
 {
@@ -57,6 +58,7 @@ namespace WebApi
                 return Http.Json(new JsonObject
                 {
                     ["id"] = Path.GetFileName(file), ["name"] = Path.GetFileName(file), ["size"] = new FileInfo(file).Length,
+                    ["file"] = new JsonObject { ["mimeType"] = new FileExtensionContentTypeProvider().TryGetContentType(file, out var mime) ? mime : "application/octet-stream" },
                     ["parentReference"] = new JsonObject { ["driveId"] = "stand-in-drive" }
                 });
             });
