@@ -104,7 +104,7 @@ namespace DevExpress.XtraGrid
             {
                 var f = Grid.DefaultCellStyle.Font ?? Font;
                 float y = e.MarginBounds.Top, x;
-                var cols = Grid.Columns.Cast<DataGridViewColumn>().Where(c => c.Visible).OrderBy(c => c.DisplayIndex).ToList();
+                var cols = Grid.Columns.Cast<DataGridViewColumn>().Where(c => c.Visible && c.Tag != null).OrderBy(c => c.DisplayIndex).ToList();
                 float w = cols.Count == 0 ? 0 : e.MarginBounds.Width / (float)cols.Count, h = f.GetHeight(e.Graphics) + 4;
                 using (var bold = new Font(f, FontStyle.Bold))
                 {
