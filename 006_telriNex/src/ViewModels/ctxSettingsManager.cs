@@ -420,8 +420,8 @@ namespace telriNex.ViewModels
                             rec.CtId = Convert.ToString(r["CtId"]);
                         if (!Convert.IsDBNull(r["UserOptions"]))
                             rec.UserOptions = Convert.ToString(r["UserOptions"]);
-                        if (!Convert.IsDBNull(r["ctxType"]))
-                            rec.PrefType = (ctxConstants.AppPreferencesTypes)Convert.ToInt32(r["ctxType"]);
+                        if (!Convert.IsDBNull(r["galretiaType"]))
+                            rec.PrefType = (ctxConstants.AppPreferencesTypes)Convert.ToInt32(r["galretiaType"]);
                         AppPrefs.Add(rec);
                     }
                     ans = true;
