@@ -369,7 +369,7 @@ namespace DevExpress.XtraGrid.Views.Grid
             if (GridControl == null || dgv == GridControl.Grid) return;
             dgv = GridControl.Grid;
             dgv.AllowUserToOrderColumns = true;
-            dgv.CurrentCellChanged += (s, e) => { if (!binding && !filtering) CheckFocus(); };
+            dgv.CurrentCellChanged += (s, e) => { if (!binding && !filtering) { CheckRow(); CheckFocus(); } };
             dgv.SelectionChanged += (s, e) => { if (!binding && !CheckMode) SelectionChanged?.Invoke(this, EventArgs.Empty); };
             dgv.DoubleClick += (s, e) => DoubleClick?.Invoke(this, e);
             // Rows go only through the view's own delete calls, as the program handles the Delete key itself.
@@ -382,14 +382,6 @@ namespace DevExpress.XtraGrid.Views.Grid
                 dgv.InvalidateRow(e.RowIndex);
             };
             dgv.CellParsing += Parse;
-            dgv.RowValidating += (s, e) =>
-            {
-                if (binding || ValidateRow == null || e.RowIndex < 0 || !(dgv.IsCurrentRowDirty || dirtyRow == e.RowIndex)) return;
-                var a = new ValidateRowEventArgs(e.RowIndex, GetRow(e.RowIndex));
-                ValidateRow(this, a);
-                if (!a.Valid) { e.Cancel = true; if (!string.IsNullOrEmpty(a.ErrorText)) MessageBox.Show(a.ErrorText); }
-                else dirtyRow = -1;
-            };
             dgv.CellFormatting += Format;
             // The grid makes its rows only once it is on a form: the filter, check marks and best fit wait for that.
             dgv.DataBindingComplete += (s, e) => { if (binding || filtering) return; ShowChecks(); ApplyFilter(); CheckFocus(); if (fitPending) BestFitColumns(); };
@@ -550,6 +542,21 @@ namespace DevExpress.XtraGrid.Views.Grid
             finally { filtering = false; GridControl.Footer.Invalidate(); }
         }
 
+        // A changed row is validated when the focus leaves it; an invalid one takes the focus back unless the user gives up.
+        void CheckRow()
+        {
+            int row = dirtyRow;
+            if (row < 0 || row == FocusedRowHandle || ValidateRow == null || !Valid(row)) return;
+            var a = new ValidateRowEventArgs(row, GetRow(row));
+            ValidateRow(this, a);
+            if (a.Valid) { dirtyRow = -1; return; }
+            dgv.BeginInvoke((Action)(() =>
+            {
+                if (MessageBox.Show(a.ErrorText + "\n\nDo you want to correct the value?", "Error", MessageBoxButtons.YesNo, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1) == DialogResult.Yes) { FocusedRowHandle = row; dgv.Focus(); }
+                else dirtyRow = -1;
+            }));
+        }
+
         void CheckFocus()
         {
             int now = FocusedRowHandle;
@@ -652,6 +659,7 @@ namespace DevExpress.XtraGrid.Views.Grid
         public void DeleteSelectedRows()
         {
             CloseEditor(false);
+            dirtyRow = -1;
             var list = ListHelper.GetList(GridControl?.DataSource, GridControl?.DataMember);
             foreach (var h in GetSelectedRows().OrderByDescending(i => i))
             {
