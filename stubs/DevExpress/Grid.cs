@@ -369,13 +369,15 @@ namespace DevExpress.XtraGrid.Views.Grid
             if (GridControl == null || dgv == GridControl.Grid) return;
             dgv = GridControl.Grid;
             dgv.AllowUserToOrderColumns = true;
-            dgv.CurrentCellChanged += (s, e) => { if (!binding && !filtering) { CheckRow(); CheckFocus(); } };
-            dgv.SelectionChanged += (s, e) => { if (!binding && !CheckMode) SelectionChanged?.Invoke(this, EventArgs.Empty); };
-            dgv.DoubleClick += (s, e) => DoubleClick?.Invoke(this, e);
+            // Views of the control other than its main view keep out of the shown rows.
+            dgv.CurrentCellChanged += (s, e) => { if (!IsMain) return; if (!binding && !filtering) { CheckRow(); CheckFocus(); } };
+            dgv.SelectionChanged += (s, e) => { if (!IsMain) return; if (!binding && !CheckMode) SelectionChanged?.Invoke(this, EventArgs.Empty); };
+            dgv.DoubleClick += (s, e) => { if (IsMain) DoubleClick?.Invoke(this, e); };
             // Rows go only through the view's own delete calls, as the program handles the Delete key itself.
-            dgv.KeyDown += (s, e) => KeyDown?.Invoke(this, e);
+            dgv.KeyDown += (s, e) => { if (IsMain) KeyDown?.Invoke(this, e); };
             dgv.CellValueChanged += (s, e) =>
             {
+                if (!IsMain) return;
                 if (binding || e.RowIndex < 0 || ColumnOf(e.ColumnIndex) == null) return;
                 dirtyRow = e.RowIndex;
                 CellValueChanged?.Invoke(this, new CellValueChangedEventArgs(e.RowIndex, ColumnOf(e.ColumnIndex), dgv.Rows[e.RowIndex].Cells[e.ColumnIndex].Value));
@@ -384,31 +386,33 @@ namespace DevExpress.XtraGrid.Views.Grid
             dgv.CellParsing += Parse;
             dgv.CellFormatting += Format;
             // The grid makes its rows only once it is on a form: the filter, check marks and best fit wait for that.
-            dgv.DataBindingComplete += (s, e) => { if (binding || filtering) return; ShowChecks(); ApplyFilter(); CheckFocus(); if (fitPending) BestFitColumns(); };
-            dgv.CellBeginEdit += (s, e) => { var c = ColumnOf(e.ColumnIndex); if (c?.ColumnEdit != null) { e.Cancel = true; ShowEditor(e.RowIndex, e.ColumnIndex); } };
-            dgv.CellClick += (s, e) => { if (e.RowIndex >= 0 && ColumnOf(e.ColumnIndex)?.ColumnEdit != null && !dgv.Rows[e.RowIndex].Cells[e.ColumnIndex].ReadOnly) ShowEditor(e.RowIndex, e.ColumnIndex); };
+            dgv.DataBindingComplete += (s, e) => { if (!IsMain) return; if (binding || filtering) return; ShowChecks(); ApplyFilter(); CheckFocus(); if (fitPending) BestFitColumns(); };
+            dgv.CellBeginEdit += (s, e) => { if (!IsMain) return; var c = ColumnOf(e.ColumnIndex); if (c?.ColumnEdit != null) { e.Cancel = true; ShowEditor(e.RowIndex, e.ColumnIndex); } };
+            dgv.CellClick += (s, e) => { if (!IsMain) return; if (e.RowIndex >= 0 && ColumnOf(e.ColumnIndex)?.ColumnEdit != null && !dgv.Rows[e.RowIndex].Cells[e.ColumnIndex].ReadOnly) ShowEditor(e.RowIndex, e.ColumnIndex); };
             dgv.CellMouseClick += (s, e) =>
             {
+                if (!IsMain) return;
                 if (e.ColumnIndex < 0 || dgv.Columns[e.ColumnIndex].Name != CheckName) return;
                 if (e.RowIndex >= 0) SetChecked(e.RowIndex, !IsChecked(e.RowIndex));
                 else if (OptionsSelection.ShowCheckBoxSelectorInColumnHeader != DefaultBoolean.False) { if (SelectedRowsCount == RowCount) ClearSelection(); else SelectAll(); }
             };
-            dgv.Scroll += (s, e) => { CloseEditor(true); GridControl.Footer.Invalidate(); };
-            dgv.ColumnWidthChanged += (s, e) => { CloseEditor(true); GridControl.Footer.Invalidate(); };
-            dgv.Paint += (s, e) => { if (GridControl.Footer.Visible) GridControl.Footer.Invalidate(); };
+            dgv.Scroll += (s, e) => { if (!IsMain) return; CloseEditor(true); GridControl.Footer.Invalidate(); };
+            dgv.ColumnWidthChanged += (s, e) => { if (!IsMain) return; CloseEditor(true); GridControl.Footer.Invalidate(); };
+            dgv.Paint += (s, e) => { if (!IsMain) return; if (GridControl.Footer.Visible) GridControl.Footer.Invalidate(); };
             GridControl.Footer.Paint += PaintFooter;
-            GridControl.NewRow.Click += (s, e) => AddNewRow();
+            GridControl.NewRow.Click += (s, e) => { if (IsMain) AddNewRow(); };
             foreach (var a in new[] { Appearance.Row, Appearance.HeaderPanel, Appearance.SelectedRow, Appearance.FooterPanel }) a.Changed += (s, e) => ApplyLook();
             GridControl.Bind();
         }
 
+        bool IsMain => GridControl?.MainView == this;
         GridColumn ColumnOf(int dgvIndex) => dgvIndex < 0 ? null : dgv.Columns[dgvIndex].Tag as GridColumn;
         bool CheckMode => OptionsSelection.MultiSelect && OptionsSelection.MultiSelectMode == GridMultiSelectMode.CheckBoxRowSelect;
         bool Editable => OptionsBehavior.Editable && !OptionsBehavior.ReadOnly;
 
         void ApplyLook()
         {
-            if (dgv == null) return;
+            if (dgv == null || !IsMain) return;
             // Rows and headers grow with their fonts, as the grid draws no text taller than its cell.
             if (Appearance.Row.FontSet && dgv.DefaultCellStyle.Font != Appearance.Row.Font)
             {
@@ -434,7 +438,7 @@ namespace DevExpress.XtraGrid.Views.Grid
         // Follows the options the program changes while rows are shown: editing, the new-item row, footer and column widths.
         void ApplyOptions()
         {
-            if (dgv == null || binding) return;
+            if (dgv == null || binding || !IsMain) return;
             bool editable = Editable;
             var props = ListHelper.GetItemProperties(GridControl.DataSource, GridControl.DataMember);
             foreach (DataGridViewColumn dc in dgv.Columns)
@@ -452,6 +456,7 @@ namespace DevExpress.XtraGrid.Views.Grid
 
         void Format(object s, DataGridViewCellFormattingEventArgs e)
         {
+            if (!IsMain) return;
             if (e.RowIndex < 0 || e.ColumnIndex < 0 || dgv.Rows[e.RowIndex].IsNewRow) return;
             var col = ColumnOf(e.ColumnIndex);
             if (col == null) return;
@@ -470,6 +475,7 @@ namespace DevExpress.XtraGrid.Views.Grid
         // Typed text is read back whatever display format (currency, percent) the cell was shown in.
         void Parse(object s, DataGridViewCellParsingEventArgs e)
         {
+            if (!IsMain) return;
             var t = Nullable.GetUnderlyingType(e.DesiredType) ?? e.DesiredType;
             var text = Convert.ToString(e.Value)?.Trim();
             if (string.IsNullOrEmpty(text) || !(t == typeof(decimal) || t == typeof(double) || t == typeof(float) || t == typeof(int) || t == typeof(long) || t == typeof(short))) return;
@@ -777,6 +783,7 @@ namespace DevExpress.XtraGrid.Views.Grid
         // The footer shows each column's summaries; custom ones come from CustomSummaryCalculate.
         void PaintFooter(object s, PaintEventArgs e)
         {
+            if (!IsMain) return;
             if (dgv == null) return;
             var f = GridControl.Footer;
             var fore = Appearance.FooterPanel.Options.UseForeColor ? Appearance.FooterPanel.ForeColor : SystemColors.ControlText;
