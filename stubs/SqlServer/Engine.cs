@@ -307,6 +307,22 @@ public partial class Engine
     public void ResetSession(Session s)
     {
         if (s.TranCount > 0) { s.TranCount = 0; try { Run("ROLLBACK"); } catch (SqlError) { } }
+        if (tranOwner == s) { tranOwner = null; Monitor.PulseAll(this); }
+    }
+
+    // One SQLite connection serves every session, so an open transaction holds the whole database:
+    // the other sessions' requests wait for its end (as SQL Server's locks make them wait), at
+    // most 30 seconds idle, or else they fail as a lock timeout.
+    Session? tranOwner;
+    public void Serve(Session s, TdsWriter w, Action request)
+    {
+        lock (this)
+        {
+            while (tranOwner != null && tranOwner != s)
+                if (!Monitor.Wait(this, 30000)) { w.Message(true, 1222, 16, "Lock request time out period exceeded."); w.Done(0xFD, TdsWriter.Error, 0); return; }
+            try { request(); }
+            finally { tranOwner = s.TranCount > 0 ? s : null; Monitor.PulseAll(this); }
+        }
     }
 
     // ---------- entry points ----------

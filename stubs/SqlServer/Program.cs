@@ -49,9 +49,9 @@ public class Session
                 {
                     case 0x12: PreLogin(w); break;
                     case 0x10: Login(w); break;
-                    case 0x01: lock (engine) engine.Batch(this, SqlText(data), w); break;
-                    case 0x03: lock (engine) Rpc(data, w); break;
-                    case 0x0E: lock (engine) Tm(data, w); break;
+                    case 0x01: engine.Serve(this, w, () => engine.Batch(this, SqlText(data), w)); break;
+                    case 0x03: engine.Serve(this, w, () => Rpc(data, w)); break;
+                    case 0x0E: engine.Serve(this, w, () => Tm(data, w)); break;
                     case 0x06: w.Done(0xFD, TdsWriter.Attn, 0); break;
                     default: w.Message(true, 40000, 16, $"Unsupported TDS packet type {type}"); w.Done(0xFD, TdsWriter.Error, 0); break;
                 }
