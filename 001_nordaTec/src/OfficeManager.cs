@@ -365,9 +365,9 @@ namespace nordaTec
         }
         /// <summary>
         /// Sends each message separately from the signed-in user's mailbox and returns how many
-        /// succeeded. A ServiceException is recorded per message in FailedMail and the loop goes
-        /// on. Any other exception ends the batch and returns 0, even if some messages had already
-        /// gone out.
+        /// succeeded. A Graph error (ODataError) is recorded per message in FailedMail and the loop
+        /// goes on. Any other exception ends the batch and returns 0, even if some messages had
+        /// already gone out.
         /// </summary>
         public async Task<long> SendEmails(List<MailMessage> mails, bool SaveToSent)
         {
@@ -390,7 +390,7 @@ namespace nordaTec
                         await this.GraphClient.Me.SendMail.PostAsync(requestBody);
                         sent++;
                     }
-                    catch (Microsoft.Graph.ServiceException e )
+                    catch (Microsoft.Graph.Models.ODataErrors.ODataError)
                     {
                         if (this.FailedMail == null) this.FailedMail = new List<MailMessage>();   
                         this.FailedMail.Add(m);
@@ -432,7 +432,7 @@ namespace nordaTec
                         await this.GraphClient.Users[sharedEmail].SendMail.PostAsync(requestBody);
                         sent++;
                     }
-                    catch (Microsoft.Graph.ServiceException e)
+                    catch (Microsoft.Graph.Models.ODataErrors.ODataError)
                     {
                         if (this.FailedMail == null) this.FailedMail = new List<MailMessage>();
                         this.FailedMail.Add(m);

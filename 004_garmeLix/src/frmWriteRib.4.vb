@@ -312,7 +312,7 @@ Partial Public Class frmWriteRib
     ''' discard ReviewMails right after the call. An exception part way through aborts the whole
     ''' batch before anything is queued for sending.
     ''' </summary>
-    Private Sub BuildAndSendTheEmails(ByRef lst As List(Of ctxMailMessage))
+    Private Async Sub BuildAndSendTheEmails(lst As List(Of ctxMailMessage))
         Try
             If lst Is Nothing Then
                 Beep()
@@ -325,7 +325,7 @@ Partial Public Class frmWriteRib
             ' An existing emailer is reused, and its previous batch is cleared so those mails are
             ' not sent again.
             If bulk Is Nothing Then
-                PrepareEmail()
+                If Await PrepareEmail() = 0 Then Exit Sub
             Else
                 bulk.Mails = Nothing
             End If
@@ -379,7 +379,7 @@ Partial Public Class frmWriteRib
                 WaitForm.Show()
                 ' RunWorkerAsync throws if the worker is still busy with an earlier batch. The
                 ' exception is reported by the Catch.
-                bw.RunWorkerAsync()
+                bw.RunWorkerAsync(btnSaveToSentItems.Down)
             Else
                 ctMsgBox("No emails were selected or sent")
 
