@@ -191,6 +191,8 @@ Public Class frmWizQBConfig
                 ' UseShellExecute must be True on .NET 8 to open a URL in the default browser,
                 ' because its default there is False.
                 Dim psi As New ProcessStartInfo(URL) With {.UseShellExecute = True}
+                ' Mono's shell execute finds no handler for a URL: there the desktop's opener takes it.
+                If Type.GetType("Mono.Runtime") IsNot Nothing Then psi = New ProcessStartInfo("xdg-open", $"""{URL}""")
                 Process.Start(psi)
 
                 TheyClickedTheButton = True
