@@ -83,7 +83,7 @@ namespace WebApi
             {
                 var (project, msg) = await Message(st, ctx);
                 if (msg == null) return Results.StatusCode(403);
-                var to = (string)msg["ToUserRef"];
+                var to = (string)msg["touserref"];
                 var target = string.IsNullOrEmpty(to) ? hub.Clients.Group("p:" + project) : hub.Clients.Groups("u:" + to, $"g:{project}:{to}");
                 await target.SendAsync("newMessage", msg);
                 return Http.Json(msg);
@@ -126,7 +126,7 @@ namespace WebApi
             {
                 if (!Member(st, ctx, ProjectId)) return Results.StatusCode(403);
                 lock (gate)
-                    return Http.Json(new JsonArray(history.Where(m => (string)m["ProjectId"] == ProjectId && (DateTime)m["Sent"] >= StartDate)
+                    return Http.Json(new JsonArray(history.Where(m => (string)m["projectid"] == ProjectId && (DateTime)m["sent"] >= StartDate)
                         .Select(m => m.DeepClone()).ToArray()));
             });
 
@@ -134,7 +134,7 @@ namespace WebApi
             {
                 if (!Member(st, ctx, ProjectId)) return Results.StatusCode(403);
                 lock (gate)
-                    return Http.Json(new JsonArray(cache.Where(c => (string)c.Msg["ProjectId"] == ProjectId && (GroupName == null || c.Group == GroupName))
+                    return Http.Json(new JsonArray(cache.Where(c => (string)c.Msg["projectid"] == ProjectId && (GroupName == null || c.Group == GroupName))
                         .Select(c => c.Msg.DeepClone()).ToArray()));
             });
 
@@ -142,8 +142,8 @@ namespace WebApi
             {
                 if (!Member(st, ctx, ProjectId)) return Results.StatusCode(403);
                 lock (gate)
-                    cache.RemoveAll(c => (string)c.Msg["ProjectId"] == ProjectId && c.Group == GroupName
-                                         && (MessageName == null || (string)c.Msg["Messagename"] == MessageName));
+                    cache.RemoveAll(c => (string)c.Msg["projectid"] == ProjectId && c.Group == GroupName
+                                         && (MessageName == null || (string)c.Msg["messagename"] == MessageName));
                 return Results.Ok();
             });
         }
@@ -153,17 +153,17 @@ namespace WebApi
         static bool Member(State st, HttpContext ctx, string project) =>
             !string.IsNullOrEmpty(project) && ctx.User()["Profiles"].AsArray().Any(p => (string)p["ProjectId"] == project && !((bool?)p["Pending"] ?? false));
 
-        /// <summary>The posted message, stamped with its sender, project and time and kept in the history;
+        /// <summary>The posted message, stamped with its sender, project and time (the library's lower-case wire names) and kept in the history;
         /// null when the caller is no member of the project.</summary>
         static async Task<(string, JsonObject)> Message(State st, HttpContext ctx)
         {
             var project = Header(ctx, "ProjectId");
             var msg = (await JsonNode.ParseAsync(ctx.Request.Body))?.AsObject();
             if (msg == null || !Member(st, ctx, project)) return (project, null);
-            msg["ProjectId"] = project;
-            msg["FromUserRef"] = (string)ctx.User()["UserRef"];
-            msg["FromName"] = (string)ctx.User()["DisplayName"];
-            msg["Sent"] = DateTime.UtcNow;
+            msg["projectid"] = project;
+            msg["fromuserref"] = (string)ctx.User()["UserRef"];
+            msg["fromname"] = (string)ctx.User()["DisplayName"];
+            msg["sent"] = DateTime.UtcNow;
             lock (gate) history.Add(msg);
             return (project, msg);
         }
