@@ -370,15 +370,14 @@ namespace DevExpress.XtraGrid.Views.Grid
             dgv = GridControl.Grid;
             dgv.AllowUserToOrderColumns = true;
             // Views of the control other than its main view keep out of the shown rows.
-            dgv.CurrentCellChanged += (s, e) => { if (!IsMain) return; if (!binding && !filtering) { CheckRow(); CheckFocus(); } };
-            dgv.SelectionChanged += (s, e) => { if (!IsMain) return; if (!binding && !CheckMode) SelectionChanged?.Invoke(this, EventArgs.Empty); };
+            dgv.CurrentCellChanged += (s, e) => { if (IsMain && !binding && !filtering) { CheckRow(); CheckFocus(); } };
+            dgv.SelectionChanged += (s, e) => { if (IsMain && !binding && !CheckMode) SelectionChanged?.Invoke(this, EventArgs.Empty); };
             dgv.DoubleClick += (s, e) => { if (IsMain) DoubleClick?.Invoke(this, e); };
             // Rows go only through the view's own delete calls, as the program handles the Delete key itself.
             dgv.KeyDown += (s, e) => { if (IsMain) KeyDown?.Invoke(this, e); };
             dgv.CellValueChanged += (s, e) =>
             {
-                if (!IsMain) return;
-                if (binding || e.RowIndex < 0 || ColumnOf(e.ColumnIndex) == null) return;
+                if (!IsMain || binding || e.RowIndex < 0 || ColumnOf(e.ColumnIndex) == null) return;
                 dirtyRow = e.RowIndex;
                 CellValueChanged?.Invoke(this, new CellValueChangedEventArgs(e.RowIndex, ColumnOf(e.ColumnIndex), dgv.Rows[e.RowIndex].Cells[e.ColumnIndex].Value));
                 dgv.InvalidateRow(e.RowIndex);
@@ -386,19 +385,18 @@ namespace DevExpress.XtraGrid.Views.Grid
             dgv.CellParsing += Parse;
             dgv.CellFormatting += Format;
             // The grid makes its rows only once it is on a form: the filter, check marks and best fit wait for that.
-            dgv.DataBindingComplete += (s, e) => { if (!IsMain) return; if (binding || filtering) return; ShowChecks(); ApplyFilter(); CheckFocus(); if (fitPending) BestFitColumns(); };
-            dgv.CellBeginEdit += (s, e) => { if (!IsMain) return; var c = ColumnOf(e.ColumnIndex); if (c?.ColumnEdit != null) { e.Cancel = true; ShowEditor(e.RowIndex, e.ColumnIndex); } };
-            dgv.CellClick += (s, e) => { if (!IsMain) return; if (e.RowIndex >= 0 && ColumnOf(e.ColumnIndex)?.ColumnEdit != null && !dgv.Rows[e.RowIndex].Cells[e.ColumnIndex].ReadOnly) ShowEditor(e.RowIndex, e.ColumnIndex); };
+            dgv.DataBindingComplete += (s, e) => { if (!IsMain || binding || filtering) return; ShowChecks(); ApplyFilter(); CheckFocus(); if (fitPending) BestFitColumns(); };
+            dgv.CellBeginEdit += (s, e) => { if (IsMain && ColumnOf(e.ColumnIndex)?.ColumnEdit != null) { e.Cancel = true; ShowEditor(e.RowIndex, e.ColumnIndex); } };
+            dgv.CellClick += (s, e) => { if (IsMain && e.RowIndex >= 0 && ColumnOf(e.ColumnIndex)?.ColumnEdit != null && !dgv.Rows[e.RowIndex].Cells[e.ColumnIndex].ReadOnly) ShowEditor(e.RowIndex, e.ColumnIndex); };
             dgv.CellMouseClick += (s, e) =>
             {
-                if (!IsMain) return;
-                if (e.ColumnIndex < 0 || dgv.Columns[e.ColumnIndex].Name != CheckName) return;
+                if (!IsMain || e.ColumnIndex < 0 || dgv.Columns[e.ColumnIndex].Name != CheckName) return;
                 if (e.RowIndex >= 0) SetChecked(e.RowIndex, !IsChecked(e.RowIndex));
                 else if (OptionsSelection.ShowCheckBoxSelectorInColumnHeader != DefaultBoolean.False) { if (SelectedRowsCount == RowCount) ClearSelection(); else SelectAll(); }
             };
             dgv.Scroll += (s, e) => { if (!IsMain) return; CloseEditor(true); GridControl.Footer.Invalidate(); };
             dgv.ColumnWidthChanged += (s, e) => { if (!IsMain) return; CloseEditor(true); GridControl.Footer.Invalidate(); };
-            dgv.Paint += (s, e) => { if (!IsMain) return; if (GridControl.Footer.Visible) GridControl.Footer.Invalidate(); };
+            dgv.Paint += (s, e) => { if (IsMain && GridControl.Footer.Visible) GridControl.Footer.Invalidate(); };
             GridControl.Footer.Paint += PaintFooter;
             GridControl.NewRow.Click += (s, e) => { if (IsMain) AddNewRow(); };
             foreach (var a in new[] { Appearance.Row, Appearance.HeaderPanel, Appearance.SelectedRow, Appearance.FooterPanel }) a.Changed += (s, e) => ApplyLook();
