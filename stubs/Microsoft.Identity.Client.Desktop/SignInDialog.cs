@@ -101,7 +101,7 @@ namespace Microsoft.Identity.Client.Desktop
             }
             if (boxes.Count == 0 && hidden.Count == 0)
                 panel.Controls.Add(new Label { Text = Regex.Replace(html, "<[^>]+>", " ").Trim(), AutoSize = true, MaximumSize = new Size(400, 0) });
-            var buttons = new FlowLayoutPanel { AutoSize = true };
+            var buttons = new FlowLayoutPanel { AutoSize = true, WrapContents = false };
             foreach (Match m in Regex.Matches(html, "<button ([^>]*)>(.*?)</button>", RegexOptions.Singleline))
             {
                 var a = Attributes(m.Groups[1].Value);
