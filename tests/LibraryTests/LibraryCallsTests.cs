@@ -15,7 +15,7 @@ public class LibraryCallsTests
 {
     static readonly string Web = Environment.GetEnvironmentVariable("VALROLIA_TEST_WEB") ?? "https://127.0.0.1:5445/";
     const string Pid = "950897ba-ea7a-487a-87ff-769d0ed52552";
-    static readonly string Dir = Path.Combine(Path.GetTempPath(), "LibraryCallsTests" + Guid.NewGuid().ToString("N"));
+    static readonly string Dir = Path.Combine(Path.GetTempPath(), "LibraryCallsTests");
     static readonly Lazy<Task<ctxAuthManager>> SignedIn = new Lazy<Task<ctxAuthManager>>(SignIn);
 
     /// <summary>The sign-in page answered as a user would, without a window.</summary>
@@ -40,6 +40,7 @@ public class LibraryCallsTests
         ctxAPIMappings.BaseUrl = ctxReporting.BaseUrl = ProjectCloudStorageAPI.DataRootURL = Web + "api/";
         UserBuilder.AzureADB2CHostname = new Uri(Web).Authority;
         OfficeAuthService.GraphBaseUrl = Web + "v1.0";
+        if (Directory.Exists(Dir)) Directory.Delete(Dir, true);
         Directory.CreateDirectory(Dir);
         var auth = new ctxAuthManager(null, Dir, "b2c") { AppKey = "YOUR-APP-KEY" };
         Assert.True(await auth.PrepareAuth());
