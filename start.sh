@@ -17,8 +17,8 @@ web=stubs/WebApi/bin/Release/net10.0/WebApi.dll
 [ -f $web ] || dotnet build -c Release stubs/WebApi/WebApi.csproj -nologo -v q -clp:ErrorsOnly
 mkdir -p "$state"
 
-sed -i -E -e "s#(key=\"(ctxApiBaseUrl|ctxReportingBaseUrl|ctxCloudStorageUrl)\" value=\")[^\"]*#\1https://127.0.0.1:$WEBPORT/api/#" \
-  -e "s#(key=\"ctxB2CHostname\" value=\")[^\"]*#\1127.0.0.1:$WEBPORT#" $app/garmeLix.exe.config
+# Every address in the config file's appSettings names the web stand-in: its port is set here.
+sed -i -E "/<add key=\"ctx/ s#127\.0\.0\.1:[0-9]+#127.0.0.1:$WEBPORT#" $app/garmeLix.exe.config
 
 dotnet $sql "$SQLPORT" "$state/ctxDemo.sqlite" >"$state/sql.log" 2>&1 &
 pids=$!
