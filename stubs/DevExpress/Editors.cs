@@ -124,7 +124,13 @@ namespace DevExpress.XtraEditors
             p.Items.Changed += ItemsChanged;
             Disposed += (s, e) => p.Items.Changed -= ItemsChanged;
             ItemsChanged(null, null);
-            EditorLook.Follow(this, p, () => { EditorLook.Apply(this, p.Appearance); Enabled = p.Enabled; });
+            EditorLook.Follow(this, p, () =>
+            {
+                EditorLook.Apply(this, p.Appearance); Enabled = p.Enabled;
+                // Without its text editor the combo only picks from its items.
+                var style = p.TextEditStyle == TextEditStyles.Standard ? ComboBoxStyle.DropDown : ComboBoxStyle.DropDownList;
+                if (DropDownStyle != style) { setting = true; try { DropDownStyle = style; } finally { setting = false; } }
+            });
         }
         // Follows the item list without raising selection events, as a list change is no user choice.
         void ItemsChanged(object s, EventArgs e)

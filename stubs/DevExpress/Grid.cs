@@ -90,6 +90,8 @@ namespace DevExpress.XtraGrid
         internal void Bind() { if (update == 0) (main as GridView)?.Bind(); }
         public void BeginUpdate() => update++;
         public void EndUpdate() { if (update > 0 && --update == 0) Bind(); }
+        // Between BeginUpdate and EndUpdate the rows shown may be a source the program has let go.
+        internal bool Updating => update > 0;
         public void ForceInitialize() => Bind();
         public void RefreshDataSource() => main?.RefreshData();
         public void BeginInit() => update++;
@@ -460,7 +462,7 @@ namespace DevExpress.XtraGrid.Views.Grid
             if (col == null) return;
             if (!string.IsNullOrEmpty(col.DisplayFormat.FormatString) && e.Value != null && !(e.Value is DBNull))
             { e.Value = col.DisplayFormat.Format(e.Value); e.FormattingApplied = true; }
-            if (RowStyle == null && RowCellStyle == null) return;
+            if (RowStyle == null && RowCellStyle == null || GridControl.Updating) return;
             var look = new AppearanceObject();
             RowStyle?.Invoke(this, new RowStyleEventArgs(e.RowIndex, look));
             RowCellStyle?.Invoke(this, new RowCellStyleEventArgs(e.RowIndex, col, look) { CellValue = dgv.Rows[e.RowIndex].Cells[e.ColumnIndex].Value });
@@ -602,7 +604,8 @@ namespace DevExpress.XtraGrid.Views.Grid
             if (p == null) return;
             var t = Nullable.GetUnderlyingType(p.PropertyType) ?? p.PropertyType;
             if (value is DBNull || (value == null && t.IsValueType)) value = p.PropertyType == typeof(object) || !t.IsValueType ? value : Activator.CreateInstance(t);
-            else if (value is IConvertible && !t.IsInstanceOfType(value) && typeof(IConvertible).IsAssignableFrom(t)) value = Convert.ChangeType(value, t);
+            else if (value is IConvertible && !t.IsInstanceOfType(value) && typeof(IConvertible).IsAssignableFrom(t))
+                try { value = Convert.ChangeType(value, t); } catch (FormatException) { return; }
             p.SetValue(row, value);
             dirtyRow = handle;
             CellValueChanged?.Invoke(this, new CellValueChangedEventArgs(handle, Columns.ColumnByFieldName(field), value));
