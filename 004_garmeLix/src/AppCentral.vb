@@ -453,13 +453,12 @@ Public Class AppCentral
 
     ''' <summary>
     ''' All statements are queued and run together by ExecuteBatchAsOneAsync. A record whose SQL
-    ''' could not be built is skipped without stopping the others.
+    ''' could not be built is skipped without stopping the others. False when the batch fails.
     ''' </summary>
     Public Async Function SaveCompanies(Comps As List(Of ctxCompany)) As Task(Of Boolean)
         Try
             Dim sqlResp As Integer
             Dim sSQL As String
-            Dim hasInserts As Boolean = False
             For Each rcd As ctxCompany In Comps
                 sSQL = BuildCompanySaveSQL(rcd)
                 If Not String.IsNullOrWhiteSpace(sSQL) Then
@@ -468,7 +467,7 @@ Public Class AppCentral
 
             Next
             sqlResp = Await MyDataFactory.ExecuteBatchAsOneAsync
-            Return hasInserts
+            Return sqlResp >= 0
         Catch ex As Exception
             AddError($"{ex.Message} in SaveCompanies")
             Return False

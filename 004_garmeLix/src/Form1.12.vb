@@ -38,15 +38,15 @@ Partial Public Class Form1
                         If dtpSD.Tag = aParam.ParamName Then
                             tDt = bedtpSD.EditValue
                         Else
-                            tDt = bedtpSD.EditValue
+                            tDt = bedtpFD.EditValue
                         End If
                         aParam.ParamValue = tDt
                     Case "CN", "CD", "SV", "SN", "ZN", "VE", "VR", "VN", "CO" 'combo box option 1
                         Dim myOption1 As cboValuItem
-                        ' The Tag on cboOpt1 says which parameter code that combo supplies. Any
+                        ' The Tag on becboOpt1 says which parameter code that combo supplies. Any
                         ' other code in this group is read from the second combo.
-                        If cboOpt1.Tag = aParam.ParamName Then
-                            myOption1 = becboOpt1.EditValue
+                        If becboOpt1.Tag = aParam.ParamName Then
+                            myOption1 = AsValuItem(becboOpt1.EditValue)
                             If aParam.ParamName = "CN" Then
                                 aParam.ParamValue = myOption1.ctIndex
                                 ' CN always takes the item's index, and the type switch below is
@@ -54,7 +54,7 @@ Partial Public Class Form1
                                 Continue For
                             End If
                         Else
-                            myOption1 = becboOpt2.EditValue
+                            myOption1 = AsValuItem(becboOpt2.EditValue)
                             If aParam.ParamName = "CN" Then
                                 aParam.ParamValue = myOption1.ctIndex
                                 Continue For
@@ -115,6 +115,21 @@ Partial Public Class Form1
         End Try
     End Function
 
+
+    ''' <summary>
+    ''' The option combos hold codes (AppCode) or companies; the parameters read them as a
+    ''' cboValuItem: the code or company name as Text, its value or company id as IntValue.
+    ''' </summary>
+    Private Shared Function AsValuItem(item As Object) As cboValuItem
+        If TypeOf item Is telriNex.Models.AppCode Then
+            Dim ac As telriNex.Models.AppCode = item
+            Return New cboValuItem With {.Text = ac.ctCode, .Value = ac.Value, .IntValue = CInt(Val(ac.Value)), .ctIndex = ac.ctIndex}
+        ElseIf TypeOf item Is ctxCompany Then
+            Dim co As ctxCompany = item
+            Return New cboValuItem With {.Text = co.CompanyName, .Value = CStr(co.CompanyId), .IntValue = co.CompanyId}
+        End If
+        Return item
+    End Function
 
     ''' <summary>
     ''' Saves every line of WorkingInvoice, one stored procedure call per line, and returns how many

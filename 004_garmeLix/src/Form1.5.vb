@@ -204,10 +204,11 @@ Partial Public Class Form1
                 If i.CompanyId = c.CompanyId Then
                     If i.InvoiceType = 0 Then
                         c.InvCounter += 1
+                        i.InvoiceNumber = c.InvCounter
                     Else
                         c.CredCounter += 1
+                        i.InvoiceNumber = c.CredCounter
                     End If
-                    i.InvoiceNumber = c.InvCounter
                     i.Batch = batch
                     i.BatchDate = Now
                     ' nb is set only when this company has at least one invoice and a new batch is

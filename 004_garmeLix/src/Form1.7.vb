@@ -327,8 +327,9 @@ Partial Public Class Form1
 
     Private Sub GridView1_CustomRowFilter(sender As Object, e As RowFilterEventArgs) Handles GridView1.CustomRowFilter
         ' While the company group box is shown, only invoices for the company picked in the combo
-        ' stay visible. Setting Handled stops the grid's own filter from bringing those rows back.
-        If gbCompanies.Visible AndAlso Ins(e.ListSourceRow).CompanyId <> cboCompanies.EditValue.CompanyId Then
+        ' stay visible ("No Company", id 0, shows all). Setting Handled stops the grid's own filter
+        ' from bringing those rows back.
+        If gbCompanies.Visible AndAlso cboCompanies.EditValue.CompanyId <> 0 AndAlso Ins(e.ListSourceRow).CompanyId <> cboCompanies.EditValue.CompanyId Then
             e.Visible = False
             e.Handled = True
         End If

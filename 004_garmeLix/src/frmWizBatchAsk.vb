@@ -55,7 +55,7 @@ Public Class frmWizBatchAsk
                 Dim selbtch As cboBatchItem = cboBtches.SelectedValue
                 ' Rebuilt on every page change, so it names the currently selected batch.
                 lbConfirm.Text = "The invoices will be added to batch " &
-                        selbtch.Batch & " with the other " & selbtch.CompanyId &
+                        selbtch.Batch & " with the other " & selbtch.Counter &
                         " Invoices created on " & selbtch.DateCreated.ToString("ddd dd/MM/yyyy")
 
 
