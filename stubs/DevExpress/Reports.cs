@@ -52,12 +52,14 @@ namespace DevExpress.XtraReports.UI
         public string DataMember { get; set; } = "";
         public string Name { get; set; } = "";
         public string DisplayName { get; set; } = "";
+        internal XElement Layout;
         public void LoadLayout(string path)
         {
-            Bands.Clear();
+            Bands.Clear(); Layout = null;
             Name = Path.GetFileNameWithoutExtension(path);
             XElement x;
             try { x = XElement.Load(path); } catch (System.Xml.XmlException) { return; }
+            Layout = x;
             DisplayName = (string)x.Attribute("DisplayName") ?? "";
             if (DataMember.Length == 0) DataMember = (string)x.Attribute("DataMember") ?? "";
             Bands.AddRange(ReportLayout.ReadBands(x));
@@ -93,7 +95,14 @@ namespace DevExpress.XtraReports.UI
         readonly XtraReport report;
         readonly List<KeyValuePair<Band, DataRow>> flow = new List<KeyValuePair<Band, DataRow>>();
         int next;
-        internal ReportDocument(XtraReport r) { report = r; DocumentName = r.DisplayName.Length > 0 ? r.DisplayName : r.Name; }
+        List<Band> pageHeaders = new List<Band>(), pageFooters = new List<Band>();
+        internal ReportDocument(XtraReport r)
+        {
+            report = r; DocumentName = r.DisplayName.Length > 0 ? r.DisplayName : r.Name;
+            // Margins as the layout gives them (hundredths of an inch, as WinForms printing counts).
+            var m = ((string)r.Layout?.Attribute("Margins") ?? "").Split(',').Select(v => int.TryParse(v.Trim(), out var n) ? n : -1).ToArray();
+            if (m.Length == 4 && m.All(n => n >= 0)) DefaultPageSettings.Margins = new Margins(m[0], m[1], m[2], m[3]);
+        }
 
         protected override void OnBeginPrint(PrintEventArgs e)
         {
@@ -102,13 +111,15 @@ namespace DevExpress.XtraReports.UI
             var ds = report.DataSource as DataSet ?? (report.DataSource as DataTable)?.DataSet;
             var main = report.DataSource as DataTable ?? (ds == null ? null : ds.Tables.Contains(report.DataMember) ? ds.Tables[report.DataMember] : ds.Tables.Count > 0 ? ds.Tables[0] : null);
             var bands = report.Bands.Any(b => b.Layout?.Element("Controls") != null || b is DetailReportBand) ? report.Bands : Plain(ds, main);
-            Flow(bands, main?.Rows.Cast<DataRow>().ToList() ?? new List<DataRow>(), ds);
+            pageHeaders = bands.Where(b => b.Kind == "PageHeaderBand").ToList();
+            pageFooters = bands.Where(b => b.Kind == "PageFooterBand").ToList();
+            Flow(bands.Except(pageHeaders), main?.Rows.Cast<DataRow>().ToList() ?? new List<DataRow>(), ds);
         }
 
         void Flow(IEnumerable<Band> bands, List<DataRow> rows, DataSet ds)
         {
             var list = bands.ToList();
-            foreach (var b in list.Where(b => b.Kind == "ReportHeaderBand" || b.Kind == "PageHeaderBand" || b.Kind == "GroupHeaderBand")) flow.Add(new KeyValuePair<Band, DataRow>(b, rows.FirstOrDefault()));
+            foreach (var b in list.Where(b => b.Kind == "ReportHeaderBand" || b.Kind == "GroupHeaderBand")) flow.Add(new KeyValuePair<Band, DataRow>(b, rows.FirstOrDefault()));
             foreach (var r in rows)
             {
                 foreach (var b in list.Where(b => b.Kind == "DetailBand")) flow.Add(new KeyValuePair<Band, DataRow>(b, r));
@@ -154,15 +165,25 @@ namespace DevExpress.XtraReports.UI
         protected override void OnPrintPage(PrintPageEventArgs e)
         {
             base.OnPrintPage(e);
-            float y = e.MarginBounds.Top;
+            // Page headers and footers are printed on every page, around as many bands as fit.
+            var row = next < flow.Count ? flow[next].Value : null;
+            float y = e.MarginBounds.Top, top, bottom = e.MarginBounds.Bottom - pageFooters.Sum(b => b.Height);
+            foreach (var b in pageHeaders) { DrawBand(e.Graphics, b, e.MarginBounds.Left, y, row); y += b.Height; }
+            top = y;
             for (; next < flow.Count; next++)
             {
                 var band = flow[next].Key;
-                float h = band.Height;
-                if (y + h > e.MarginBounds.Bottom && y > e.MarginBounds.Top) { e.HasMorePages = true; return; }
-                foreach (var c in band.Layout?.Element("Controls")?.Elements() ?? Enumerable.Empty<XElement>()) Draw(e.Graphics, c, e.MarginBounds.Left, y, flow[next].Value);
-                y += h;
+                if (y + band.Height > bottom && y > top) { e.HasMorePages = true; break; }
+                DrawBand(e.Graphics, band, e.MarginBounds.Left, y, flow[next].Value);
+                y += band.Height;
             }
+            y = bottom;
+            foreach (var b in pageFooters) { DrawBand(e.Graphics, b, e.MarginBounds.Left, y, row); y += b.Height; }
+        }
+
+        static void DrawBand(Graphics g, Band b, float x, float y, DataRow row)
+        {
+            foreach (var c in b.Layout?.Element("Controls")?.Elements() ?? Enumerable.Empty<XElement>()) Draw(g, c, x, y, row);
         }
 
         static void Draw(Graphics g, XElement c, float x0, float y0, DataRow row)
