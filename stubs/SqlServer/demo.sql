@@ -1,5 +1,6 @@
 -- Demo data for one project of the SQL Server stand-in: companies, customers with places and
--- people, journeys to invoice, VAT codes, services, zones, charge rates, staff and settings.
+-- people, journeys to invoice (one in October booked without an account), VAT codes, services,
+-- zones, charge rates, staff and settings.
 INSERT INTO Companies (CompanyName, InvCounter, CredCounter, BatchCounter, ctRules, ctIcon, CtId, LastEdit, DateCreated, ctStatus, ctStaff, ctReason, Score, CompanyPath, DescMode) VALUES
 ('Valley Community Transport', 1000, 500, 10, '', 0, NEWID(), GETDATE(), GETDATE(), 0, 'DEMO', '', 0, '', 0),
 ('Valley Dial-a-Ride', 2000, 800, 5, '', 0, NEWID(), GETDATE(), GETDATE(), 0, 'DEMO', '', 0, '', 0)
@@ -47,7 +48,14 @@ INSERT INTO ctxVehicles (RegNo, DiaryDescription, VehSeating, VehType, DiaryCate
 INSERT INTO ctxStaff (UserName, ctPassword, PersonId, ServiceId, ctLevel, StaffGroup, ctRules, ctIcon, CtId, LastEdit, DateCreated, ctStatus, ctStaff, ctReason, Score, ActiveUser, DefOpId, Email, galretiaLiveEnabled, LiveRef, UserRef) VALUES
 ('demo', '', 0, 0, 10, 'ctxUsers', '', 0, NEWID(), GETDATE(), GETDATE(), 0, 'DEMO', '', 0, 1, 1, 'demo@example.org', 0, '', 'demo-user')
 INSERT INTO ctxUserSettings (SettingsType, StaffGroup, SettingValue, ctRules, ctOwner, CtId, LastEdit, DateCreated, ctStatus, ctStaff, ctReason, Score, StaffId) VALUES
-(1, 'ctxUsers', '12', '', '', NEWID(), GETDATE(), GETDATE(), 0, 'DEMO', '', 0, 0)
+(1, 'ctxUsers', '12', '', '', NEWID(), GETDATE(), GETDATE(), 0, 'DEMO', '', 0, 0),
+(23, 'ctxUsers', '127.0.0.1', '', '', NEWID(), GETDATE(), GETDATE(), 0, 'DEMO', '', 0, 0),
+(24, 'ctxUsers', '2525', '', '', NEWID(), GETDATE(), GETDATE(), 0, 'DEMO', '', 0, 0),
+(25, 'ctxUsers', 'office@demo-transport.test', '', '', NEWID(), GETDATE(), GETDATE(), 0, 'DEMO', '', 0, 0),
+(147, 'ctxUsers', 'office', '', '', NEWID(), GETDATE(), GETDATE(), 0, 'DEMO', '', 0, 0),
+(148, 'ctxUsers', 'LhKjoPKLaIEZDFnJN/ME33GChya08UwRFXeQcAgYF9A=', '', '', NEWID(), GETDATE(), GETDATE(), 0, 'DEMO', '', 0, 0),
+(200, 'ctxUsers', 'demotransport.example', '', '', NEWID(), GETDATE(), GETDATE(), 0, 'DEMO', '', 0, 0),
+(201, 'ctxUsers', 'aDKPEkf4OFTQ57FyGnOlpbBRi9gmwIIPjPyRP00wSD4gIQs7r5pPc8N9ITWsvJquZrw9MfZLlALUYNyke0lv6Q==', '', '', NEWID(), GETDATE(), GETDATE(), 0, 'DEMO', '', 0, 0)
 INSERT INTO Requests (UserName, UserId, UserType, ServiceId, AccRef, Regular, RegularStartDate, RegularFinishDate, ScheduleType, ctStatus) VALUES
 ('Ann Baker', 1, 0, 1, 'BAKER01', 0, NULL, NULL, 0, 0),
 ('Tom Clark', 2, 0, 1, 'CLARK01', 1, '2026-01-01', '2026-12-31', 0, 0),
@@ -57,5 +65,6 @@ INSERT INTO Trips (RequestId, Parent, PuName, PuAddress, PuTime, DoName, DoAddre
 (1, 0, 'Valleyford Surgery', 'Church Lane', '2026-11-03 11:00', 'Home', '12 High Street', '2026-11-03 11:30', 12.50, 'BAKER01', '', '', 4, 0, 1, 1, 0, '0000000', 0, 0, '', 1, 0, 0),
 (2, 0, 'Mill Cottage', '3 Mill Lane', '2026-11-10 10:00', 'Town Market', 'Market Square', '2026-11-10 10:20', 8.00, 'CLARK01', '', '', 4, 0, 1, 1, 0, '0010100', 0, 0, '', 1, 0, 0),
 (3, 0, 'Riverside Day Centre', 'River Road', '2026-11-12 14:00', 'Leisure Centre', 'Park Road', '2026-11-12 14:30', 45.00, 'RIVER01', '', '', 4, 0, 1, 8, 2, '1111100', 0, 0, '', 2, 0, 0),
-(3, 0, 'Leisure Centre', 'Park Road', '2026-11-12 16:00', 'Riverside Day Centre', 'River Road', '2026-11-12 16:30', 45.00, 'RIVER01', '', '', 4, 0, 1, 8, 2, '1111100', 0, 0, '', 2, 0, 0)
+(3, 0, 'Leisure Centre', 'Park Road', '2026-11-12 16:00', 'Riverside Day Centre', 'River Road', '2026-11-12 16:30', 45.00, 'RIVER01', '', '', 4, 0, 1, 8, 2, '1111100', 0, 0, '', 2, 0, 0),
+(1, 0, 'Home', '12 High Street', '2026-10-20 09:00', 'Valleyford Library', 'Market Square', '2026-10-20 09:20', 6.00, '', '', '', 4, 0, 1, 1, 0, '0000000', 0, 0, '', 1, 0, 0)
 INSERT INTO ctxProviders (JourneyId, DriverId, Start, Finish, ctStatus) VALUES (3, 4, '2026-11-10 10:00', '2026-11-10 10:20', 0)
