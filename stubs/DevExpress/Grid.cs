@@ -69,7 +69,7 @@ namespace DevExpress.XtraGrid
         sealed class FooterPanel : Panel { public FooterPanel() { DoubleBuffered = true; ResizeRedraw = true; } }
         // Stands for the new-item row: a click adds a row to the data source.
         internal readonly Label NewRow = new Label { Dock = DockStyle.Bottom, Height = 20, Text = "Click here to add a new row", TextAlign = ContentAlignment.MiddleLeft, ForeColor = SystemColors.GrayText, BorderStyle = BorderStyle.FixedSingle, Visible = false };
-        object source; string member = ""; BaseView main; int update;
+        object source; string member = ""; BaseView main; int update, init;
         public GridControl()
         {
             Controls.Add(Grid);
@@ -87,15 +87,16 @@ namespace DevExpress.XtraGrid
         public bool ShowOnlyPredefinedDetails { get; set; }
         public bool UseEmbeddedNavigator { get; set; }
         public bool IsPrintingAvailable => true;
-        internal void Bind() { if (update == 0) (main as GridView)?.Bind(); }
+        // A new source is shown at once (rows of a source the program has let go are never shown); only the designer's
+        // initialisation waits. BeginUpdate/EndUpdate hold back the row styles and refresh at the end.
+        internal void Bind() { if (init == 0) (main as GridView)?.Bind(); }
         public void BeginUpdate() => update++;
-        public void EndUpdate() { if (update > 0 && --update == 0) Bind(); }
-        // Between BeginUpdate and EndUpdate the rows shown may be a source the program has let go.
+        public void EndUpdate() { if (update > 0 && --update == 0) main?.RefreshData(); }
         internal bool Updating => update > 0;
         public void ForceInitialize() => Bind();
         public void RefreshDataSource() => main?.RefreshData();
-        public void BeginInit() => update++;
-        public void EndInit() { if (update > 0) update--; Bind(); }
+        public void BeginInit() => init++;
+        public void EndInit() { if (init > 0) init--; Bind(); }
 
         PrintDocument MakeDocument()
         {
