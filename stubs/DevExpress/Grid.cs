@@ -108,18 +108,19 @@ namespace DevExpress.XtraGrid
                 var f = Grid.DefaultCellStyle.Font ?? Font;
                 float y = e.MarginBounds.Top, x;
                 var cols = Grid.Columns.Cast<DataGridViewColumn>().Where(c => c.Visible && c.Tag != null).OrderBy(c => c.DisplayIndex).ToList();
-                float w = cols.Count == 0 ? 0 : e.MarginBounds.Width / (float)cols.Count, h = f.GetHeight(e.Graphics) + 4;
+                // Columns keep their shown widths, narrowed together when they would not fit the page.
+                float scale = Math.Min(1f, e.MarginBounds.Width / Math.Max(1f, cols.Sum(c => c.Width))), h = f.GetHeight(e.Graphics) + 4;
                 using (var bold = new Font(f, FontStyle.Bold))
                 {
                     x = e.MarginBounds.Left;
-                    foreach (var c in cols) { e.Graphics.DrawString(c.HeaderText, bold, Brushes.Black, new RectangleF(x, y, w, h)); x += w; }
+                    foreach (var c in cols) { e.Graphics.DrawString(c.HeaderText, bold, Brushes.Black, new RectangleF(x, y, c.Width * scale, h)); x += c.Width * scale; }
                 }
                 y += h;
                 for (; row < Grid.Rows.Count && y + h <= e.MarginBounds.Bottom; row++, y += h)
                 {
                     if (!Grid.Rows[row].Visible) { y -= h; continue; }
                     x = e.MarginBounds.Left;
-                    foreach (var c in cols) { e.Graphics.DrawString(Convert.ToString(Grid.Rows[row].Cells[c.Index].FormattedValue), f, Brushes.Black, new RectangleF(x, y, w, h)); x += w; }
+                    foreach (var c in cols) { e.Graphics.DrawString(Convert.ToString(Grid.Rows[row].Cells[c.Index].FormattedValue), f, Brushes.Black, new RectangleF(x, y, c.Width * scale, h)); x += c.Width * scale; }
                 }
                 e.HasMorePages = row < Grid.Rows.Count;
             };
