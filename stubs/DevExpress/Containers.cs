@@ -215,7 +215,13 @@ namespace DevExpress.XtraWizard
         {
             if (selected == null) return;
             int i = Pages.IndexOf(selected);
-            if (selected is CompletionWizardPage || i == Pages.Count - 1) { FinishClick?.Invoke(this, new CancelEventArgs()); return; }
+            if (selected is CompletionWizardPage || i == Pages.Count - 1)
+            {
+                var f = new CancelEventArgs();
+                FinishClick?.Invoke(this, f);
+                if (!f.Cancel) CloseModal(DialogResult.OK);
+                return;
+            }
             var a = new WizardCommandButtonClickEventArgs(selected);
             NextClick?.Invoke(this, a);
             if (!a.Handled && selected == Pages[i]) Go(Pages[i + 1], Direction.Forward);
@@ -228,7 +234,17 @@ namespace DevExpress.XtraWizard
             PrevClick?.Invoke(this, a);
             if (!a.Handled && i > 0 && selected == Pages[i]) Go(Pages[i - 1], Direction.Backward);
         }
-        public void Cancel() => CancelClick?.Invoke(this, new CancelEventArgs());
+        public void Cancel()
+        {
+            CancelClick?.Invoke(this, new CancelEventArgs());
+            CloseModal(DialogResult.Cancel);
+        }
+        // On a form shown as a dialog, Finish (unless the handler cancels it) and Cancel close the form.
+        void CloseModal(DialogResult result)
+        {
+            var form = FindForm();
+            if (form != null && form.Modal) form.DialogResult = result;
+        }
         public void BeginInit() { }
         public void EndInit() => PagesChanged();
     }
