@@ -46,6 +46,10 @@ FROM Invoices LEFT OUTER JOIN ctxCustomers ON Invoices.AccRef = ctxCustomers.Acc
 WHERE (Invoices.Batch = @ID) AND (Invoices.ctStatus < 50)
 ORDER BY Invoices.InvoiceNumber
 GO
+-- The success procedure of the batch letters: once their printing is confirmed, the batch's invoices are issued.
+CREATE PROCEDURE dbo.InvoiceBatchIssued @ID bigint AS
+UPDATE Invoices SET IssuedDate = GETDATE() WHERE (Batch = @ID) AND (ctStatus < 50) AND (IssuedDate IS NULL)
+GO
 CREATE PROCEDURE dbo.QRInvoicesInPeriod @SD date, @FD date AS
 SET NOCOUNT ON
 SELECT Invoices.InvoiceNumber, Invoices.InvoiceDate, Invoices.AccRef, ctxCustomers.AccName, Invoices.Batch,
@@ -82,7 +86,7 @@ INSERT INTO ctxReports (ReportName, ReportFileName, RecordReportName, WorkspaceN
   WorkingTableName, ProcName, SuccessProcName, ReportParams, SuccessParams, CtId, ctStatus, DateCreated, LastEdit, ctStaff, ReportNotes) VALUES
 ('Journeys To Invoice', '', '', '', 35, 'Journeys', '', 0, 'BuildLines', 'dbo.BuildInvoicesFromTrips', 'dbo.BuildInvoicesSuccess', 'SD,0,Start Date|FD,0,Finish Date', 'SD,0,Start Date|FD,0,Finish Date', NEWID(), 0, GETDATE(), GETDATE(), 'DEMO', 'One invoice line per priced journey'),
 ('Invoice Letter', 'Invoice.docx', 'Invoice', '', 39, 'Invoice', '', 0, 'InvoiceLetter', 'dbo.InvoiceLetter', '', 'ID,0,Invoice', '', NEWID(), 0, GETDATE(), GETDATE(), 'DEMO', ''),
-('Invoice Batch Letters', 'InvoiceBatch.docx', 'InvoiceBatch', '', 39, 'Invoice Batch', '', 0, 'InvoiceBatch', 'dbo.InvoiceBatchLetters', '', 'ID,0,Batch', '', NEWID(), 0, GETDATE(), GETDATE(), 'DEMO', ''),
+('Invoice Batch Letters', 'InvoiceBatch.docx', 'InvoiceBatch', '', 39, 'Invoice Batch', '', 0, 'InvoiceBatch', 'dbo.InvoiceBatchLetters', 'dbo.InvoiceBatchIssued', 'ID,0,Batch', 'ID,0,Batch', NEWID(), 0, GETDATE(), GETDATE(), 'DEMO', ''),
 ('Invoices In Period', '', '', 'valroLia', 30, 'Invoices', '', 0, 'QRInvoices', 'dbo.QRInvoicesInPeriod', '', 'SD,0,Start Date|FD,0,Finish Date', '', NEWID(), 0, GETDATE(), GETDATE(), 'DEMO', ''),
 ('Journeys Not Invoiced', '', '', 'valroLia', 30, 'Journeys', '', 0, 'QRTrips', 'dbo.QRUninvoicedTrips', '', 'SD,0,Start Date|FD,0,Finish Date', '', NEWID(), 0, GETDATE(), GETDATE(), 'DEMO', ''),
 ('Customer Letters', 'CustomerLetter.docx', '', 'valroLia', 31, 'Customers', '', 0, 'Mailing', 'dbo.CustomerMailing', '', '', '', NEWID(), 0, GETDATE(), GETDATE(), 'DEMO', ''),

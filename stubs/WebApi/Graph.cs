@@ -88,7 +88,7 @@ namespace WebApi
             var saved = msg.DeepClone().AsObject();
             saved["sentBy"] = from;
             saved["sentDateTime"] = DateTime.UtcNow;
-            saved["saveToSentItems"] = body["saveToSentItems"]?.DeepClone();
+            saved["saveToSentItems"] = (body["saveToSentItems"] ?? body["SaveToSentItems"])?.DeepClone();
             File.WriteAllText(Path.Combine(mailDir, $"{DateTime.UtcNow:yyyyMMddHHmmssfff}-{Guid.NewGuid():N}.json"), saved.ToJsonString());
             return Results.StatusCode(202);
         }
