@@ -168,6 +168,10 @@ namespace DevExpress.XtraReports.UI
             // Page headers and footers are printed on every page, around as many bands as fit.
             var row = next < flow.Count ? flow[next].Value : null;
             float y = e.MarginBounds.Top, top, bottom = e.MarginBounds.Bottom - pageFooters.Sum(b => b.Height);
+            // The report header comes first on the first page, above the page header.
+            if (next == 0)
+                for (; next < flow.Count && flow[next].Key.Kind == "ReportHeaderBand"; y += flow[next++].Key.Height)
+                    DrawBand(e.Graphics, flow[next].Key, e.MarginBounds.Left, y, flow[next].Value);
             foreach (var b in pageHeaders) { DrawBand(e.Graphics, b, e.MarginBounds.Left, y, row); y += b.Height; }
             top = y;
             for (; next < flow.Count; next++)
