@@ -500,6 +500,7 @@ Partial Class frmQReport
         Me.RibbonPageGroup6.ItemLinks.Add(Me.btnOpenLayout)
         Me.RibbonPageGroup6.ItemLinks.Add(Me.btnDeleteLayout)
         Me.RibbonPageGroup6.ItemLinks.Add(Me.btnSaveLayoutAs)
+        Me.RibbonPageGroup6.ItemLinks.Add(Me.bendFont)
         Me.RibbonPageGroup6.Name = "RibbonPageGroup6"
         Me.RibbonPageGroup6.Text = "Layouts"
         '

@@ -55,7 +55,8 @@ INSERT INTO ctxUserSettings (SettingsType, StaffGroup, SettingValue, ctRules, ct
 (147, 'ctxUsers', 'office', '', '', NEWID(), GETDATE(), GETDATE(), 0, 'DEMO', '', 0, 0),
 (148, 'ctxUsers', 'LhKjoPKLaIEZDFnJN/ME33GChya08UwRFXeQcAgYF9A=', '', '', NEWID(), GETDATE(), GETDATE(), 0, 'DEMO', '', 0, 0),
 (200, 'ctxUsers', 'demotransport.example', '', '', NEWID(), GETDATE(), GETDATE(), 0, 'DEMO', '', 0, 0),
-(201, 'ctxUsers', 'aDKPEkf4OFTQ57FyGnOlpbBRi9gmwIIPjPyRP00wSD4gIQs7r5pPc8N9ITWsvJquZrw9MfZLlALUYNyke0lv6Q==', '', '', NEWID(), GETDATE(), GETDATE(), 0, 'DEMO', '', 0, 0)
+(201, 'ctxUsers', 'aDKPEkf4OFTQ57FyGnOlpbBRi9gmwIIPjPyRP00wSD4gIQs7r5pPc8N9ITWsvJquZrw9MfZLlALUYNyke0lv6Q==', '', '', NEWID(), GETDATE(), GETDATE(), 0, 'DEMO', '', 0, 0),
+(203, 'ctxUsers', 'YES', '', '', NEWID(), GETDATE(), GETDATE(), 0, 'DEMO', '', 0, 0)
 INSERT INTO Requests (UserName, UserId, UserType, ServiceId, AccRef, Regular, RegularStartDate, RegularFinishDate, ScheduleType, ctStatus) VALUES
 ('Ann Baker', 1, 0, 1, 'BAKER01', 0, NULL, NULL, 0, 0),
 ('Tom Clark', 2, 0, 1, 'CLARK01', 1, '2026-01-01', '2026-12-31', 0, 0),
