@@ -191,6 +191,8 @@ namespace DevExpress.XtraRichEdit
             foreach (char c in s)
                 if (c == '\\' || c == '{' || c == '}') sb.Append('\\').Append(c);
                 else if (c == '\t') sb.Append("\\tab ");
+                else if (c == '\n') sb.Append("\\line ");
+                else if (c == '\r') { }
                 else if (c > 127) sb.Append("\\u").Append((short)c).Append('?');
                 else sb.Append(c);
             return sb.ToString();
@@ -485,6 +487,7 @@ namespace DevExpress.XtraRichEdit
                                 float wd = g.MeasureString(w.Value, f, PointF.Empty, fmt).Width;
                                 if (x + wd > m.Width && line.Count > 0) Flush();
                                 line.Add((w.Value, f, wd)); x += wd;
+                                if (w.Value.Contains('\n')) Flush();
                             }
                         }
                         Flush();
