@@ -20,4 +20,6 @@ if command -v cert-sync >/dev/null 2>&1; then
   cert-sync --quiet --user ca.pem >/dev/null
   cert-sync --quiet --user ca.pem >/dev/null
 fi
+# The browser that opens the QuickBooks consent page (dillo) trusts the authority too.
+mkdir -p ~/.dillo/certs && cp ca.pem ~/.dillo/certs/"$(openssl x509 -hash -noout -in ca.pem)".0
 echo "$dir/ca.pem"
