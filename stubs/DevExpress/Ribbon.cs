@@ -183,8 +183,9 @@ namespace DevExpress.XtraBars.Ribbon
 
         static Control EditView(BarEditItem be)
         {
-            var p = new FlowLayoutPanel { AutoSize = true, AutoSizeMode = AutoSizeMode.GrowAndShrink, WrapContents = false, Margin = new Padding(2) };
-            var lbl = new Label { AutoSize = true, Padding = new Padding(0, 6, 0, 0) };
+            // Slim margins let three edit items stack in a group without scrolling the page.
+            var p = new FlowLayoutPanel { AutoSize = true, AutoSizeMode = AutoSizeMode.GrowAndShrink, WrapContents = false, Margin = new Padding(1) };
+            var lbl = new Label { AutoSize = true, Padding = new Padding(0, 6, 0, 0), Margin = new Padding(1, 1, 3, 1) };
             p.Controls.Add(lbl);
             Control ed = null; XtraEditors.Repository.RepositoryItem shownEdit = null; bool busy = false;
             Action build = () =>
@@ -194,6 +195,7 @@ namespace DevExpress.XtraBars.Ribbon
                 shownEdit = be.Edit;
                 ed = be.Edit?.CreateEditor() ?? new TextEdit();
                 ed.Width = be.EditWidth > 0 ? be.EditWidth : 100;
+                ed.Margin = new Padding(1);
                 var bed = (BaseEdit)ed;
                 bed.EditValue = be.EditValue;
                 bed.EditValueChanged += (s, e) => { if (busy) return; busy = true; try { be.EditValue = bed.EditValue; } finally { busy = false; } };
