@@ -38,6 +38,8 @@ done
 
 cd $app
 export MONO_IOMAP=all
+# The program works in pounds and day-first dates: a bare C locale gets en-GB.
+case "${LC_ALL:-$LANG}" in ""|C|C.*|POSIX) export LC_ALL=en_GB.UTF-8 ;; esac
 if [ -n "$DISPLAY" ]; then
   mono garmeLix.exe "$@"
 else
