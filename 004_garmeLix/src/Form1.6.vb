@@ -241,9 +241,10 @@ Partial Public Class Form1
           If codes.Count > 0 Then
             VatRates = New List(Of Double)
             For Each cd In codes
-              ' Codes whose value is not numeric are left out.
-              If IsNumeric(cd.Value) Then
-                VatRates.Add(CDbl(cd.Value))
+              ' A VAT code is its rate ("20"); the system codes are loaded without a Value. Codes
+              ' that are not numeric are left out.
+              If IsNumeric(cd.ctCode) Then
+                VatRates.Add(CDbl(cd.ctCode))
               End If
             Next
           End If

@@ -164,6 +164,13 @@ Public Class InvoicingTests
     End Function
 
     <Fact>
+    Public Sub LineEditing_RatesOfferedAreTheProjectsVatCodes()
+        SetF("cboVatRates", New RepositoryItemComboBox())
+        Run("SortCodes")
+        Assert.Equal({20.0, 5.0, 0.0}, CType(GetF("cboVatRates"), RepositoryItemComboBox).Items.Cast(Of Double)().ToArray())
+    End Sub
+
+    <Fact>
     Public Async Function CommitToNewBatch_NumbersFromTheCompany_MarksTheJourneys_AndTheBatchLoads() As Task
         Await Generate(Journeys(), #4/1/2031#, #4/30/2031#)
         SetF("PostToExistingBatch", -1)
