@@ -1,5 +1,5 @@
 #!/usr/bin/env bash
-# The start command: builds what has not been built, starts the SQL Server stand-in and the web
+# The start command: builds (incrementally) the program and the stand-ins, starts the SQL Server stand-in and the web
 # stand-in, points the program's config file (garmeLix.exe.config) at them, runs valroLia under
 # Mono with MONO_IOMAP=all (under xvfb-run when there is no display) and stops the stand-ins when
 # the program exits. The database file and the web stand-in's state are kept in VALROLIA_STATE
@@ -12,9 +12,9 @@ state=${VALROLIA_STATE:-$HOME/.local/share/valroLia}
 app=004_garmeLix/src/bin/Debug/net48
 sql=stubs/SqlServer/bin/Release/net10.0/SqlServer.dll
 web=stubs/WebApi/bin/Release/net10.0/WebApi.dll
-[ -f $app/garmeLix.exe ] || dotnet build 004_garmeLix/src/garmeLix.vbproj -nologo -v q -clp:ErrorsOnly
-[ -f $sql ] || dotnet build -c Release stubs/SqlServer/SqlServer.csproj -nologo -v q -clp:ErrorsOnly
-[ -f $web ] || dotnet build -c Release stubs/WebApi/WebApi.csproj -nologo -v q -clp:ErrorsOnly
+dotnet build 004_garmeLix/src/garmeLix.vbproj -nologo -v q -clp:ErrorsOnly
+dotnet build -c Release stubs/SqlServer/SqlServer.csproj -nologo -v q -clp:ErrorsOnly
+dotnet build -c Release stubs/WebApi/WebApi.csproj -nologo -v q -clp:ErrorsOnly
 mkdir -p "$state"
 
 # Every address in the config file's appSettings names the web stand-in: its port is set here.
