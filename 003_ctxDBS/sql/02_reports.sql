@@ -3,12 +3,16 @@
 -- Parameters named in ReportParams (SD, FD, ID ...) reach the procedures as @SD, @FD, @ID.
 CREATE PROCEDURE dbo.BuildInvoicesFromTrips @SD date, @FD date AS
 SET NOCOUNT ON
+-- QuickBooks Online (accounts application setting 83 = 5) takes classes and tax codes by name; Sage
+-- takes department and tax code numbers (department 0, tax code T1 at 20%).
+DECLARE @QB int = CASE WHEN EXISTS (SELECT 1 FROM ctxUserSettings WHERE SettingsType = 83 AND SettingValue = '5') THEN 1 ELSE 0 END
 SELECT 'Journey on ' + CONVERT(varchar(10), Trips.PuTime, 103) + ' from ' + Trips.PuName + ' to ' + Trips.DoName AS Details,
   Trips.AccRef, CAST(Trips.ExternalPrice AS money) AS Net, CAST(ROUND(Trips.ExternalPrice * 0.2, 2) AS money) AS VAT,
   CAST(Trips.ExternalPrice + ROUND(Trips.ExternalPrice * 0.2, 2) AS money) AS Gross, CAST(1 AS money) AS Quantity,
-  ISNULL(ctxCustomers.Objective, '') AS Nominal, ISNULL(ctxCustomers.Subjective, '') AS Department,
+  ISNULL(ctxCustomers.Objective, '') AS Nominal,
+  CASE WHEN @QB = 1 THEN ISNULL(ctxCustomers.Subjective, '') ELSE '0' END AS Department,
   ISNULL(Trips.Objective, '') AS Objective, ISNULL(Trips.Subjective, '') AS Subjective, CAST(20 AS float) AS VATRate,
-  'Standard' AS VATDesc, Trips.JourneyId AS ExternalLink1, Trips.RequestId AS ExternalLink2, CAST(0 AS bigint) AS ExternalLink3,
+  CASE WHEN @QB = 1 THEN 'Standard' ELSE '1' END AS VATDesc, Trips.JourneyId AS ExternalLink1, Trips.RequestId AS ExternalLink2, CAST(0 AS bigint) AS ExternalLink3,
   ISNULL(ctxCustomers.CompanyId, 0) AS CompanyId, Trips.PuTime AS LineDate, ctxCustomers.AccName AS CustName,
   Requests.UserId, Requests.UserName
 FROM Trips INNER JOIN Requests ON Trips.RequestId = Requests.RequestId
@@ -73,11 +77,12 @@ FROM ctxCustomers LEFT OUTER JOIN ctxPeople ON ctxCustomers.PersonId = ctxPeople
 WHERE ctxCustomers.ctStatus < 50
 ORDER BY ctxCustomers.AccRef
 GO
-CREATE PROCEDURE dbo.XRCustomerBalances AS
+CREATE PROCEDURE dbo.XRCustomerBalances @SD date, @FD date AS
 SET NOCOUNT ON
 SELECT ctxCustomers.AccRef, ctxCustomers.AccName, COUNT(Invoices.InvoiceKey) AS Invoices,
   CAST(ISNULL(SUM(Invoices.InvoiceGross), 0) AS money) AS Gross
 FROM ctxCustomers LEFT OUTER JOIN Invoices ON Invoices.AccRef = ctxCustomers.AccRef AND Invoices.ctStatus < 50
+  AND Invoices.InvoiceDate >= @SD AND Invoices.InvoiceDate < DATEADD(day, 1, @FD)
 WHERE ctxCustomers.ctStatus < 50
 GROUP BY ctxCustomers.AccRef, ctxCustomers.AccName
 ORDER BY ctxCustomers.AccRef
@@ -90,5 +95,5 @@ INSERT INTO ctxReports (ReportName, ReportFileName, RecordReportName, WorkspaceN
 ('Invoices In Period', '', '', 'valroLia', 30, 'Invoices', '', 0, 'QRInvoices', 'dbo.QRInvoicesInPeriod', '', 'SD,0,Start Date|FD,0,Finish Date', '', NEWID(), 0, GETDATE(), GETDATE(), 'DEMO', ''),
 ('Journeys Not Invoiced', '', '', 'valroLia', 30, 'Journeys', '', 0, 'QRTrips', 'dbo.QRUninvoicedTrips', '', 'SD,0,Start Date|FD,0,Finish Date', '', NEWID(), 0, GETDATE(), GETDATE(), 'DEMO', ''),
 ('Customer Letters', 'CustomerLetter.docx', '', 'valroLia', 31, 'Customers', '', 0, 'Mailing', 'dbo.CustomerMailing', '', '', '', NEWID(), 0, GETDATE(), GETDATE(), 'DEMO', ''),
-('Customer Balances', 'CustomerBalances.repx', '', 'valroLia', 32, 'Customers', '', 0, 'Balances', 'dbo.XRCustomerBalances', '', '', '', NEWID(), 0, GETDATE(), GETDATE(), 'DEMO', '')
+('Customer Balances', 'CustomerBalances.repx', '', 'valroLia', 32, 'Customers', '', 0, 'Balances', 'dbo.XRCustomerBalances', '', 'SD,0,Start Date|FD,0,Finish Date', '', NEWID(), 0, GETDATE(), GETDATE(), 'DEMO', '')
 GO

@@ -106,21 +106,26 @@ namespace DevExpress.XtraGrid
             doc.PrintPage += (s, e) =>
             {
                 var f = Grid.DefaultCellStyle.Font ?? Font;
-                float y = e.MarginBounds.Top, x;
+                // Points throughout, text not clipped to its cell: Mono's printing surface takes its units as points whatever
+                // the page unit, and its preview clips text laid out in rectangles of points away.
+                var g = e.Graphics; g.PageUnit = GraphicsUnit.Point;
+                var m = new RectangleF(e.MarginBounds.X * 0.72f, e.MarginBounds.Y * 0.72f, e.MarginBounds.Width * 0.72f, e.MarginBounds.Height * 0.72f);
+                var sf = new StringFormat(StringFormatFlags.NoClip | StringFormatFlags.NoWrap);
+                float y = m.Top, x;
                 var cols = Grid.Columns.Cast<DataGridViewColumn>().Where(c => c.Visible && c.Tag != null).OrderBy(c => c.DisplayIndex).ToList();
                 // Columns keep their shown widths, narrowed together when they would not fit the page.
-                float scale = Math.Min(1f, e.MarginBounds.Width / Math.Max(1f, cols.Sum(c => c.Width))), h = f.GetHeight(e.Graphics) + 4;
+                float scale = Math.Min(0.75f, m.Width / Math.Max(1f, cols.Sum(c => c.Width))), h = f.GetHeight(g) + 3;
                 using (var bold = new Font(f, FontStyle.Bold))
                 {
-                    x = e.MarginBounds.Left;
-                    foreach (var c in cols) { e.Graphics.DrawString(c.HeaderText, bold, Brushes.Black, new RectangleF(x, y, c.Width * scale, h)); x += c.Width * scale; }
+                    x = m.Left;
+                    foreach (var c in cols) { g.DrawString(c.HeaderText, bold, Brushes.Black, new RectangleF(x, y, c.Width * scale, h), sf); x += c.Width * scale; }
                 }
                 y += h;
-                for (; row < Grid.Rows.Count && y + h <= e.MarginBounds.Bottom; row++, y += h)
+                for (; row < Grid.Rows.Count && y + h <= m.Bottom; row++, y += h)
                 {
                     if (!Grid.Rows[row].Visible) { y -= h; continue; }
-                    x = e.MarginBounds.Left;
-                    foreach (var c in cols) { e.Graphics.DrawString(Convert.ToString(Grid.Rows[row].Cells[c.Index].FormattedValue), f, Brushes.Black, new RectangleF(x, y, c.Width * scale, h)); x += c.Width * scale; }
+                    x = m.Left;
+                    foreach (var c in cols) { g.DrawString(Convert.ToString(Grid.Rows[row].Cells[c.Index].FormattedValue), f, Brushes.Black, new RectangleF(x, y, c.Width * scale, h), sf); x += c.Width * scale; }
                 }
                 e.HasMorePages = row < Grid.Rows.Count;
             };
@@ -738,7 +743,7 @@ namespace DevExpress.XtraGrid.Views.Grid
             var cols = dgv.Columns.Cast<DataGridViewColumn>().Where(c => c.Visible && c.Tag != null).OrderBy(c => c.DisplayIndex).ToList();
             var text = string.Join("\t", cols.Select(c => c.HeaderText)) + string.Concat(GetSelectedRows().Select(h =>
                 "\r\n" + string.Join("\t", cols.Select(c => Convert.ToString(dgv.Rows[h].Cells[c.Index].FormattedValue)))));
-            Clipboard.SetText(text);
+            if (text.Length > 0) Clipboard.SetText(text); // an empty grid copies nothing
         }
         public bool PostEditor() { CloseEditor(true); return dgv == null || dgv.EndEdit(); }
         public bool UpdateCurrentRow() => PostEditor();
