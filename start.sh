@@ -39,9 +39,10 @@ done
 cd $app
 export MONO_IOMAP=all
 # The program works in pounds and day-first dates: a bare C locale gets en-GB.
-case "${LC_ALL:-$LANG}" in ""|C|C.*|POSIX) export LC_ALL=en_GB.UTF-8 ;; esac
+loc=${LC_ALL:-$LANG}
+case "$loc" in ""|C|C.*|POSIX) loc=en_GB.UTF-8 ;; esac
 if [ -n "$DISPLAY" ]; then
-  mono garmeLix.exe "$@"
+  LC_ALL=$loc mono garmeLix.exe "$@"
 else
-  xvfb-run -a -s "-screen 0 1600x1000x24" mono garmeLix.exe "$@"
+  LC_ALL=$loc xvfb-run -a -s "-screen 0 1600x1000x24" mono garmeLix.exe "$@"
 fi

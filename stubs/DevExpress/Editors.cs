@@ -184,38 +184,42 @@ namespace DevExpress.XtraEditors
         public string ToolTip { get; set; }
     }
 
-    public class DateEdit : DateTimePicker, BaseEdit
+    // A text box holding dd/MM/yyyy: a typed date is taken when Enter is pressed or the editor is left
+    // (Mono's DateTimePicker takes no typing into a blank value); text that is no date puts the last value back.
+    public class DateEdit : TextBox, BaseEdit
     {
         readonly RepositoryItemDateEdit props;
-        bool has;
+        object value;
         public DateEdit() : this(new RepositoryItemDateEdit()) { }
         internal DateEdit(RepositoryItemDateEdit p)
         {
             props = p;
-            Format = DateTimePickerFormat.Custom;
-            Show(false);
             EditorLook.Follow(this, p, () => EditorLook.Apply(this, p.Appearance));
         }
-        void Show(bool value) { has = value; CustomFormat = value ? "dd/MM/yyyy" : " "; }
         public RepositoryItemDateEdit Properties => props;
         public object EditValue
         {
-            get => has ? (object)Value : null;
+            get => value;
             set
             {
-                if (value == null || value is DBNull) Show(false);
-                else
-                {
-                    var d = Convert.ToDateTime(value);
-                    if (d < MinDate || d > MaxDate) Show(false); else { Show(true); Value = d; }
-                }
+                this.value = value == null || value is DBNull ? null : (object)Convert.ToDateTime(value);
+                Text = this.value == null ? "" : ((DateTime)this.value).ToString("dd/MM/yyyy");
                 RaiseChanged();
             }
         }
-        public DateTime DateTime { get => has ? Value : DateTime.MinValue; set => EditValue = value; }
+        public DateTime DateTime { get => value is DateTime d ? d : DateTime.MinValue; set => EditValue = value; }
+        void Take()
+        {
+            var t = Text.Trim();
+            if (t == "") { if (value != null) EditValue = null; }
+            else if (DateTime.TryParseExact(t, new[] { "dd/MM/yyyy", "d/M/yyyy", "d/M/yy", "yyyy-MM-dd" }, null, System.Globalization.DateTimeStyles.None, out var d)
+                     || DateTime.TryParse(t, out d)) { if (!Equals(value, d)) EditValue = d; }
+            else EditValue = value;
+        }
+        protected override void OnKeyDown(KeyEventArgs e) { base.OnKeyDown(e); if (e.KeyCode == Keys.Enter) Take(); }
+        protected override void OnValidating(System.ComponentModel.CancelEventArgs e) { Take(); base.OnValidating(e); }
         public event EventHandler EditValueChanged;
         void RaiseChanged() { EditValueChanged?.Invoke(this, EventArgs.Empty); props.RaiseEditValueChanged(this); }
-        protected override void OnValueChanged(EventArgs e) { base.OnValueChanged(e); if (!has) Show(true); RaiseChanged(); }
         public object MenuManager { get; set; }
         public string ToolTip { get; set; }
     }
