@@ -129,8 +129,7 @@ Partial Public Class Form1
             ' On .NET 8, UseShellExecute defaults to False. A URL then can't be started as a
             ' process, so it must be True for the default browser to open the page.
             psi.UseShellExecute = True
-            ' Mono on Linux no longer hands a URL to the system's opener itself, so xdg-open is
-            ' given it there.
+            ' Under Mono on Linux, xdg-open is given the URL.
             If Environment.OSVersion.Platform = PlatformID.Unix Then psi = New ProcessStartInfo("xdg-open", psi.FileName)
             Process.Start(psi)
         Catch ex As Exception

@@ -352,7 +352,7 @@ Public Class SG29
 
         Catch ex As Exception
             ' This exact message is returned without showing an error box. Any other exception is
-            ' shown to the user and its message is returned as well.
+            ' shown to the user and gives "".
             If ex.Message = "Username is already in use" Then
                 LogOnAccounts = ex.Message
                 Exit Function

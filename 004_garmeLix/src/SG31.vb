@@ -326,9 +326,8 @@ Partial Public Class SG31
         End Try
     End Function
     ''' <summary>
-    ''' Returns the company name on success and "" when the path is empty or Connect fails. On an
-    ''' exception it returns the exception message, so callers must tell these cases apart by
-    ''' content.
+    ''' Returns the company name on success and "" when the path is empty, Connect fails or an
+    ''' exception occurs, but for "Username is already in use", which is returned as it is.
     ''' </summary>
     Public Overrides Function LogOnAccounts(User As String, Pwd As String) As String
         Dim res As String = ""

@@ -308,9 +308,9 @@ Partial Public Class frmWriteRib
     End Sub
 
     ''' <summary>
-    ''' All MailMessage objects are built here, before the background send starts. This lets callers
-    ''' discard ReviewMails right after the call. An exception part way through aborts the whole
-    ''' batch before anything is queued for sending.
+    ''' All MailMessage objects are built here, before the background send starts. lst is taken
+    ''' ByVal, so callers may discard ReviewMails right after the call. An exception part way
+    ''' through aborts the whole batch before anything is queued for sending.
     ''' </summary>
     Private Async Sub BuildAndSendTheEmails(lst As List(Of ctxMailMessage))
         Try
@@ -425,7 +425,7 @@ Partial Public Class frmWriteRib
                 End If
             End If
             BuildAndSendTheEmails(ReviewMails)
-            ' Safe to drop the list here because the messages were already built synchronously.
+            ' Safe to drop the list here: the call holds its own reference to it.
             ' The review options are then closed.
             ReviewMails = Nothing
             ManageEmailOptions(False)

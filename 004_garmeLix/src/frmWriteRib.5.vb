@@ -353,7 +353,7 @@ Partial Public Class frmWriteRib
                 If IsFile Then
                     If Not File.Exists(FullPath) Then
                         ' Blocking on Result is acceptable only because this runs on the
-                        ' worker thread. The returned code is ignored, and the second pass
+                        ' worker thread. The returned path is ignored, and the second pass
                         ' below decides success.
                         Dim downloadResult As String = DownloadSpecificFile(FullPath).Result
                     End If

@@ -384,7 +384,7 @@ Public Class SG30
             Return z
         Catch ex As Exception
             ' A username already in use is returned without showing a box. Every other exception
-            ' is shown as well.
+            ' is shown and gives "".
             If ex.Message = "Username is already in use" Then
                 Return ex.Message
             Else
