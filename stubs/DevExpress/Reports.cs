@@ -165,6 +165,9 @@ namespace DevExpress.XtraReports.UI
         protected override void OnPrintPage(PrintPageEventArgs e)
         {
             base.OnPrintPage(e);
+            // A printed page is drawn in points (the layout's hundredths of an inch times 0.72): Mono's printing surface takes its
+            // units as points whatever the page unit. The preview keeps the layout's units.
+            if (!PrintController.IsPreview) e.Graphics.PageUnit = GraphicsUnit.Point;
             // Page headers and footers are printed on every page, around as many bands as fit.
             var row = next < flow.Count ? flow[next].Value : null;
             float y = e.MarginBounds.Top, top, bottom = e.MarginBounds.Bottom - pageFooters.Sum(b => b.Height);
@@ -185,6 +188,7 @@ namespace DevExpress.XtraReports.UI
             foreach (var b in pageFooters) { DrawBand(e.Graphics, b, e.MarginBounds.Left, y, row); y += b.Height; }
         }
 
+        static float Scale(Graphics g) => g.PageUnit == GraphicsUnit.Point ? 0.72f : 1f;
         static void DrawBand(Graphics g, Band b, float x, float y, DataRow row)
         {
             foreach (var c in b.Layout?.Element("Controls")?.Elements() ?? Enumerable.Empty<XElement>()) Draw(g, c, x, y, row);
@@ -200,7 +204,7 @@ namespace DevExpress.XtraReports.UI
                     foreach (var k in c.Element("Controls")?.Elements() ?? Enumerable.Empty<XElement>()) Draw(g, k, x, y, row);
                     return;
                 case "XRLine":
-                    g.DrawLine(Pens.Black, x, y + size.Y / 2, x + size.X, y + size.Y / 2);
+                    var u = Scale(g); g.DrawLine(Pens.Black, x * u, (y + size.Y / 2) * u, (x + size.X) * u, (y + size.Y / 2) * u);
                     return;
                 case "XRTable":
                     var rows = c.Element("Rows")?.Elements().ToList() ?? new List<XElement>();
@@ -224,9 +228,9 @@ namespace DevExpress.XtraReports.UI
             using (var font = Font((string)c.Attribute("Font")))
             using (var f = new StringFormat { Trimming = StringTrimming.EllipsisCharacter })
             {
-                var align = (string)c.Attribute("TextAlignment") ?? "";
+                var align = (string)c.Attribute("TextAlignment") ?? ""; var k = Scale(g);
                 f.Alignment = align.EndsWith("Right") ? StringAlignment.Far : align.EndsWith("Center") ? StringAlignment.Center : StringAlignment.Near;
-                g.DrawString(Value(c, row), font, Brushes.Black, at, f);
+                g.DrawString(Value(c, row), font, Brushes.Black, new RectangleF(at.X * k, at.Y * k, at.Width * k, at.Height * k), f);
             }
         }
 
