@@ -106,26 +106,32 @@ namespace DevExpress.XtraGrid
             doc.PrintPage += (s, e) =>
             {
                 var f = Grid.DefaultCellStyle.Font ?? Font;
-                // Points throughout, text not clipped to its cell: Mono's printing surface takes its units as points whatever
-                // the page unit, and its preview clips text laid out in rectangles of points away.
-                var g = e.Graphics; g.PageUnit = GraphicsUnit.Point;
-                var m = new RectangleF(e.MarginBounds.X * 0.72f, e.MarginBounds.Y * 0.72f, e.MarginBounds.Width * 0.72f, e.MarginBounds.Height * 0.72f);
+                // A printed page in points, text not clipped to its cell: Mono's printing surface takes its units as points
+                // whatever the page unit, and clips text laid out in rectangles of points away. The preview keeps its units.
+                var g = e.Graphics; float k = doc.PrintController.IsPreview ? 1f : 0.72f;
+                if (k < 1) g.PageUnit = GraphicsUnit.Point;
+                var m = new RectangleF(e.MarginBounds.X * k, e.MarginBounds.Y * k, e.MarginBounds.Width * k, e.MarginBounds.Height * k);
                 var sf = new StringFormat(StringFormatFlags.NoClip | StringFormatFlags.NoWrap);
                 float y = m.Top, x;
                 var cols = Grid.Columns.Cast<DataGridViewColumn>().Where(c => c.Visible && c.Tag != null).OrderBy(c => c.DisplayIndex).ToList();
-                // Columns keep their shown widths, narrowed together when they would not fit the page.
-                float scale = Math.Min(0.75f, m.Width / Math.Max(1f, cols.Sum(c => c.Width))), h = f.GetHeight(g) + 3;
+                // Columns keep their shown widths, widened to their printed text; a table wider than the page is printed smaller, text and all.
+                float dpi; using (var sg = Grid.CreateGraphics()) dpi = sg.DpiX; // shown widths are in the screen's pixels
+                float h = f.GetHeight(g) + 3;
                 using (var bold = new Font(f, FontStyle.Bold))
                 {
-                    x = m.Left;
-                    foreach (var c in cols) { g.DrawString(c.HeaderText, bold, Brushes.Black, new RectangleF(x, y, c.Width * scale, h), sf); x += c.Width * scale; }
-                }
-                y += h;
-                for (; row < Grid.Rows.Count && y + h <= m.Bottom; row++, y += h)
-                {
-                    if (!Grid.Rows[row].Visible) { y -= h; continue; }
-                    x = m.Left;
-                    foreach (var c in cols) { g.DrawString(Convert.ToString(Grid.Rows[row].Cells[c.Index].FormattedValue), f, Brushes.Black, new RectangleF(x, y, c.Width * scale, h), sf); x += c.Width * scale; }
+                    var w = cols.Select(c => Math.Max(c.Width * k * 100f / dpi, Grid.Rows.Cast<DataGridViewRow>().Select(r => g.MeasureString(Convert.ToString(r.Cells[c.Index].FormattedValue), f).Width)
+                        .Concat(new[] { g.MeasureString(c.HeaderText, bold).Width }).Max() + 4)).ToList();
+                    float scale = Math.Min(1f, m.Width / Math.Max(1f, w.Sum())), left = m.Left / scale, bottom = m.Bottom / scale;
+                    g.ScaleTransform(scale, scale); y /= scale;
+                    x = left;
+                    for (int i = 0; i < cols.Count; i++) { g.DrawString(cols[i].HeaderText, bold, Brushes.Black, new RectangleF(x, y, w[i], h), sf); x += w[i]; }
+                    y += h;
+                    for (; row < Grid.Rows.Count && y + h <= bottom; row++, y += h)
+                    {
+                        if (!Grid.Rows[row].Visible) { y -= h; continue; }
+                        x = left;
+                        for (int i = 0; i < cols.Count; i++) { g.DrawString(Convert.ToString(Grid.Rows[row].Cells[cols[i].Index].FormattedValue), f, Brushes.Black, new RectangleF(x, y, w[i], h), sf); x += w[i]; }
+                    }
                 }
                 e.HasMorePages = row < Grid.Rows.Count;
             };
