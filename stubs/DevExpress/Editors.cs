@@ -496,16 +496,7 @@ namespace DevExpress.XtraEditors.Controls
         public bool Visible { get; set; } = true;
         public object Tag { get; set; }
     }
-    public class EditorButtonCollection : IEnumerable<EditorButton>
-    {
-        readonly List<EditorButton> list = new List<EditorButton>();
-        public void Add(EditorButton b) => list.Add(b);
-        public void AddRange(EditorButton[] bs) => list.AddRange(bs);
-        public int Count => list.Count;
-        public EditorButton this[int i] => list[i];
-        public IEnumerator<EditorButton> GetEnumerator() => list.GetEnumerator();
-        IEnumerator IEnumerable.GetEnumerator() => list.GetEnumerator();
-    }
+    public class EditorButtonCollection : List<EditorButton> { }
     public class ButtonPressedEventArgs : EventArgs
     {
         public ButtonPressedEventArgs(EditorButton b) { Button = b; }

@@ -33,15 +33,7 @@ namespace DevExpress.XtraGrid
         public GridColumnSummaryItem(SummaryItemType type, string field, string format) : base(type, field, format) { }
     }
 
-    public class ViewCollection : IEnumerable<BaseView>
-    {
-        readonly List<BaseView> list = new List<BaseView>();
-        public void Add(BaseView v) => list.Add(v);
-        public void AddRange(BaseView[] vs) => list.AddRange(vs);
-        public int Count => list.Count;
-        public IEnumerator<BaseView> GetEnumerator() => list.GetEnumerator();
-        IEnumerator IEnumerable.GetEnumerator() => list.GetEnumerator();
-    }
+    public class ViewCollection : List<BaseView> { }
 
     // The grid control: shows its main view's rows in a DataGridView.
     public class GridControl : Panel, ISupportInitialize
@@ -152,16 +144,7 @@ namespace DevExpress.XtraGrid.Columns
         public bool AllowSort { get; set; } = true;
         public bool FixedWidth { get; set; }
     }
-    public class GridColumnSummaryItemCollection : IEnumerable<GridSummaryItem>
-    {
-        readonly List<GridSummaryItem> list = new List<GridSummaryItem>();
-        public void Add(GridSummaryItem i) => list.Add(i);
-        public void AddRange(GridSummaryItem[] items) => list.AddRange(items);
-        public int Count => list.Count;
-        public GridSummaryItem this[int i] => list[i];
-        public IEnumerator<GridSummaryItem> GetEnumerator() => list.GetEnumerator();
-        IEnumerator IEnumerable.GetEnumerator() => list.GetEnumerator();
-    }
+    public class GridColumnSummaryItemCollection : List<GridSummaryItem> { }
 
     public class GridColumn : Component
     {
@@ -884,13 +867,5 @@ namespace DevExpress.XtraGrid.Views.Grid
         }
     }
 
-    public class GridSummaryItemCollection : IEnumerable<GridSummaryItem>
-    {
-        readonly List<GridSummaryItem> list = new List<GridSummaryItem>();
-        public void Add(GridSummaryItem i) => list.Add(i);
-        public void AddRange(GridSummaryItem[] items) => list.AddRange(items);
-        public int Count => list.Count;
-        public IEnumerator<GridSummaryItem> GetEnumerator() => list.GetEnumerator();
-        IEnumerator IEnumerable.GetEnumerator() => list.GetEnumerator();
-    }
+    public class GridSummaryItemCollection : List<GridSummaryItem> { }
 }

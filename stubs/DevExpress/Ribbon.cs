@@ -117,26 +117,9 @@ namespace DevExpress.XtraBars.Ribbon
         IEnumerator IEnumerable.GetEnumerator() => list.GetEnumerator();
     }
 
-    public class BarItemCollection : IEnumerable<BarItem>
-    {
-        readonly List<BarItem> list = new List<BarItem>();
-        public void Add(BarItem i) => list.Add(i);
-        public void AddRange(BarItem[] items) => list.AddRange(items);
-        public int Count => list.Count;
-        public BarItem this[int i] => list[i];
-        public IEnumerator<BarItem> GetEnumerator() => list.GetEnumerator();
-        IEnumerator IEnumerable.GetEnumerator() => list.GetEnumerator();
-    }
+    public class BarItemCollection : List<BarItem> { }
 
-    public class RepositoryItemCollection : IEnumerable<XtraEditors.Repository.RepositoryItem>
-    {
-        readonly List<XtraEditors.Repository.RepositoryItem> list = new List<XtraEditors.Repository.RepositoryItem>();
-        public void Add(XtraEditors.Repository.RepositoryItem i) => list.Add(i);
-        public void AddRange(XtraEditors.Repository.RepositoryItem[] items) => list.AddRange(items);
-        public int Count => list.Count;
-        public IEnumerator<XtraEditors.Repository.RepositoryItem> GetEnumerator() => list.GetEnumerator();
-        IEnumerator IEnumerable.GetEnumerator() => list.GetEnumerator();
-    }
+    public class RepositoryItemCollection : List<XtraEditors.Repository.RepositoryItem> { }
 
     // Builds the WinForms control that shows one item link and keeps it in step with the item.
     internal static class BarItemViews
