@@ -20,10 +20,11 @@ mkdir -p "$state"
 # Every address in the config file's appSettings names the web stand-in: its port is set here.
 sed -i -E "/<add key=\"ctx/ s#127\.0\.0\.1:[0-9]+#127.0.0.1:$WEBPORT#" $app/garmeLix.exe.config
 
-# Printing under Mono needs a printer: a PDF queue (cups-pdf, output in ~/PDF) when none is set up.
-if command -v lpadmin >/dev/null && ! lpstat -d 2>/dev/null | grep -q "default destination"; then
+# Printing under Mono needs a printer: a PDF queue (cups-pdf, output in ~/PDF), made the default when none is set up.
+if command -v lpadmin >/dev/null && ! lpstat -d 2>/dev/null | grep -q "^system default destination"; then
   pgrep -x cupsd >/dev/null || cupsd || true
-  lpstat -p PDF >/dev/null 2>&1 || { lpadmin -p PDF -v cups-pdf:/ -E -m lsb/usr/cups-pdf/CUPS-PDF_opt.ppd && lpadmin -d PDF; } || true
+  lpstat -d 2>/dev/null | grep -q "^system default destination" ||
+    { lpstat -p PDF >/dev/null 2>&1 || lpadmin -p PDF -v cups-pdf:/ -E -m lsb/usr/cups-pdf/CUPS-PDF_opt.ppd; lpadmin -d PDF; } || true
 fi
 
 dotnet $sql "$SQLPORT" "$state/ctxDemo.sqlite" >"$state/sql.log" 2>&1 &

@@ -109,6 +109,22 @@ namespace DevExpress.Utils
         public void BeginInit() { }
         public void EndInit() { }
     }
+
+    // A print preview window whose print button prints the shown document to the default printer: Mono's own button does
+    // nothing, and the preview leaves the document a print controller that sends nothing to the printer.
+    internal class PrintPreviewWindow : PrintPreviewDialog
+    {
+        public PrintPreviewWindow()
+        {
+            var bar = Controls.OfType<ToolBar>().First();
+            bar.ButtonClick += (s, e) =>
+            {
+                if (bar.Buttons.IndexOf(e.Button) != 0) return;
+                Document.PrintController = new System.Drawing.Printing.StandardPrintController();
+                Document.Print();
+            };
+        }
+    }
 }
 
 namespace DevExpress.Utils.Svg

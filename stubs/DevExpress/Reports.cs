@@ -275,7 +275,7 @@ namespace DevExpress.XtraReports.UI
         public void ShowPreviewDialog()
         {
             using (var d = new ReportDocument(report))
-            using (var p = new PrintPreviewDialog { Document = d, Width = 1000, Height = 750, Text = d.DocumentName, StartPosition = FormStartPosition.CenterParent })
+            using (var p = new Utils.PrintPreviewWindow { Document = d, Width = 1000, Height = 750, Text = d.DocumentName, StartPosition = FormStartPosition.CenterParent })
                 p.ShowDialog();
         }
         public void Print() { using (var d = new ReportDocument(report)) d.Print(); }
