@@ -15,4 +15,12 @@ Public Class frmWait
         ClientSize = New Size(300, 90)
     End Sub
 
+    ''' <summary>
+    ''' Mono takes no Close (WM_CLOSE) of a form while another, modal form such as the letters
+    ''' window is the active one, so the wait window is disposed, which closes it.
+    ''' </summary>
+    Public Shadows Sub Close()
+        Dispose()
+    End Sub
+
 End Class

@@ -130,7 +130,7 @@ namespace DevExpress.XtraGrid
             return doc;
         }
         public void Print() { using (var d = MakeDocument()) d.Print(); }
-        public void ShowPrintPreview() { using (var d = MakeDocument()) using (var p = new PrintPreviewDialog { Document = d, Width = 900, Height = 700 }) p.ShowDialog(FindForm()); }
+        public void ShowPrintPreview() { using (var d = MakeDocument()) using (var p = new PrintPreviewWindow { Document = d, Width = 900, Height = 700 }) p.ShowDialog(FindForm()); }
     }
 }
 
@@ -454,6 +454,8 @@ namespace DevExpress.XtraGrid.Views.Grid
         {
             if (!IsMain) return;
             if (e.RowIndex < 0 || e.ColumnIndex < 0 || dgv.Rows[e.RowIndex].IsNewRow) return;
+            // A tick shows the row's mark as it is now, also for a row added to the bound list after binding.
+            if (dgv.Columns[e.ColumnIndex].Name == CheckName) { e.Value = IsChecked(e.RowIndex); e.FormattingApplied = true; return; }
             var col = ColumnOf(e.ColumnIndex);
             if (col == null) return;
             if (!string.IsNullOrEmpty(col.DisplayFormat.FormatString) && e.Value != null && !(e.Value is DBNull))
