@@ -40,7 +40,6 @@ namespace DevExpress.XtraBars
         public object Tag { get; set; }
         public ImageOptions ImageOptions { get; } = new ImageOptions();
         public Image Glyph { get => ImageOptions.Image; set => ImageOptions.Image = value; }
-        public Image LargeGlyph { get => ImageOptions.LargeImage; set => ImageOptions.LargeImage = value; }
         public Ribbon.RibbonItemStyles RibbonStyle { get; set; }
         public BarItemLinkAlignment Alignment { get; set; }
         public BarItemPaintStyle PaintStyle { get; set; }
@@ -68,8 +67,6 @@ namespace DevExpress.XtraBars
         public PopupMenu DropDownControl { get; set; }
         public bool ActAsDropDown { get; set; }
         public bool DropDownEnabled { get; set; } = true;
-        public bool AllowAllUp { get; set; }
-        public int GroupIndex { get; set; }
         public event ItemClickEventHandler DownChanged;
         protected internal override void OnClick(BarItemLink link)
         {
@@ -99,9 +96,7 @@ namespace DevExpress.XtraBars
         public RepositoryItem Edit { get => edit; set { edit = value; OnChanged(); } }
         public object EditValue { get => value; set { if (Equals(this.value, value)) return; this.value = value; OnChanged(); EditValueChanged?.Invoke(this, EventArgs.Empty); } }
         public int EditWidth { get; set; } = 100;
-        public int EditHeight { get; set; }
         public event EventHandler EditValueChanged;
-        public event EventHandler ShownEditor;
     }
 
     // A menu entry that opens its own links.

@@ -26,7 +26,6 @@ namespace DevExpress.Utils
     public class TextOptions
     {
         public HorzAlignment HAlignment { get; set; }
-        public VertAlignment VAlignment { get; set; }
     }
 
     // Look of a part; Changed lets the owning control follow the values.
@@ -116,7 +115,6 @@ namespace DevExpress.Utils.Svg
     public class SvgImage
     {
         public string Uri { get; set; }
-        public static SvgImage FromFile(string path) => new SvgImage { Uri = path };
     }
 }
 
@@ -133,7 +131,6 @@ namespace DevExpress.LookAndFeel
         public string SkinName { get; set; } = "";
         public string PaletteName { get; set; } = "";
         public bool UseWindowsXPTheme { get; set; }
-        public bool UseDefaultLookAndFeel { get; set; } = true;
         public void SetSkinStyle(string skin, string palette) { SkinName = skin; PaletteName = palette; }
         public void SetSkinStyle(string skin) { SkinName = skin; }
     }
@@ -153,14 +150,12 @@ namespace DevExpress.Data
     public class CustomSummaryEventArgs : EventArgs
     {
         public bool IsTotalSummary { get; set; } = true;
-        public bool IsGroupSummary => !IsTotalSummary;
         public object Item { get; set; }
         public object Row { get; set; }
         public int RowHandle { get; set; }
         public object FieldValue { get; set; }
         public CustomSummaryProcess SummaryProcess { get; set; }
         public object TotalValue { get; set; }
-        public bool TotalValueReady { get; set; }
     }
     public class RowDeletingEventArgs : CancelEventArgs
     {

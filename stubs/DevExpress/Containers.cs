@@ -22,7 +22,6 @@ namespace DevExpress.XtraTab
     {
         XtraTabPage last, wanted;
         public XtraTabPage SelectedTabPage { get => SelectedTab as XtraTabPage; set { wanted = value; if (value != null && TabPages.Contains(value)) SelectedTab = value; } }
-        public int SelectedTabPageIndex { get => SelectedIndex; set => SelectedIndex = value; }
         public event TabPageChangedEventHandler SelectedPageChanged;
         protected override void OnSelectedIndexChanged(EventArgs e)
         {
@@ -59,7 +58,6 @@ namespace DevExpress.XtraTab
                 else if (!Owner.TabPages.Contains(this)) Owner.TabPages.Add(this);
             }
         }
-        public bool PageEnabled { get => Enabled; set => Enabled = value; }
         public AppearanceObject Appearance { get; } = new AppearanceObject();
     }
 }
@@ -83,7 +81,6 @@ namespace DevExpress.XtraWaitForm
         public ContentAlignment ContentAlignment { get; set; }
         public AppearanceObject Appearance { get; } = new AppearanceObject();
         public bool ShowCaption { get => caption.Visible; set => caption.Visible = value; }
-        public bool ShowDescription { get => description.Visible; set => description.Visible = value; }
     }
 }
 
@@ -102,11 +99,9 @@ namespace DevExpress.XtraWizard
     }
     public class WizardPage : BaseWizardPage
     {
-        public string DescriptionText { get; set; } = "";
     }
     public class WelcomeWizardPage : BaseWizardPage
     {
-        public string IntroductionText { get; set; } = "";
         public string ProceedText { get; set; } = "";
     }
     public class CompletionWizardPage : BaseWizardPage
@@ -173,7 +168,6 @@ namespace DevExpress.XtraWizard
         public WizardStyle WizardStyle { get; set; }
         public string CancelText { get => cancel.Text; set => cancel.Text = value; }
         public string NextText { get; set; } = "Next >";
-        public string PreviousText { get => back.Text; set => back.Text = value; }
         public string FinishText { get; set; } = "Finish";
         public event WizardCommandButtonClickEventHandler NextClick, PrevClick;
         public event CancelEventHandler FinishClick, CancelClick;
@@ -181,7 +175,6 @@ namespace DevExpress.XtraWizard
         public event WizardPageChangedEventHandler SelectedPageChanged;
 
         public BaseWizardPage SelectedPage { get => selected; set => Go(value, Pages.IndexOf(value) >= Pages.IndexOf(selected) ? Direction.Forward : Direction.Backward); }
-        public int SelectedPageIndex { get => Pages.IndexOf(selected); set { if (value >= 0 && value < Pages.Count) SelectedPage = Pages[value]; } }
 
         internal void PagesChanged() { if (selected == null && Pages.Count > 0) Show(Pages[0]); else Refresh2(); }
         void Go(BaseWizardPage page, Direction d)

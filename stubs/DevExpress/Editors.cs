@@ -26,7 +26,6 @@ namespace DevExpress.XtraEditors
         public static void SetDPIAware() { }
         public static void SetPerMonitorDpiAware() { }
         public static void ForceDirectXPaint() { }
-        public static void EnableFormSkins() { }
     }
 
     // What every editor offers: a value and its change event.
@@ -70,14 +69,6 @@ namespace DevExpress.XtraEditors
         public FormIconOptions IconOptions { get; }
         public LookAndFeel.UserLookAndFeel LookAndFeel { get; } = new LookAndFeel.UserLookAndFeel();
         public AppearanceObject Appearance { get; } = new AppearanceObject();
-    }
-
-    public static class XtraMessageBox
-    {
-        public static DialogResult Show(string text) => MessageBox.Show(text);
-        public static DialogResult Show(string text, string caption) => MessageBox.Show(text, caption);
-        public static DialogResult Show(string text, string caption, MessageBoxButtons b) => MessageBox.Show(text, caption, b);
-        public static DialogResult Show(string text, string caption, MessageBoxButtons b, MessageBoxIcon i) => MessageBox.Show(text, caption, b, i);
     }
 
     public class TextEdit : TextBox, BaseEdit
@@ -358,7 +349,6 @@ namespace DevExpress.XtraEditors
         public LabelAutoSizeMode AutoSizeMode { get => mode; set { mode = value; AutoSize = value != LabelAutoSizeMode.None && value != LabelAutoSizeMode.Vertical; } }
         public ImageAlignToText ImageAlignToText { get; set; }
         public ImageOptions ImageOptions { get; } = new ImageOptions();
-        public bool AllowHtmlString { get; set; }
         public string ToolTip { get; set; }
     }
 
@@ -598,7 +588,6 @@ namespace DevExpress.XtraEditors.Mask
     {
         public string EditMask { get; set; } = "";
         public MaskType MaskType { get; set; }
-        public bool UseMaskAsDisplayFormat { get; set; }
     }
 }
 
@@ -618,11 +607,6 @@ namespace DevExpress.XtraEditors.Repository
         public string NullValuePrompt { get; set; } = "";
         public AppearanceObject Appearance { get; } = new AppearanceObject();
         public AppearanceObject AppearanceDropDown { get; } = new AppearanceObject();
-        public AppearanceObject AppearanceFocused { get; } = new AppearanceObject();
-        public AppearanceObject AppearanceReadOnly { get; } = new AppearanceObject();
-        public AppearanceObject AppearanceDisabled { get; } = new AppearanceObject();
-        public FormatInfo DisplayFormat { get; } = new FormatInfo();
-        public FormatInfo EditFormat { get; } = new FormatInfo();
         public event EventHandler EditValueChanged;
         internal event EventHandler PropertiesChanged;
         protected internal void OnPropertiesChanged() => PropertiesChanged?.Invoke(this, EventArgs.Empty);
@@ -649,7 +633,6 @@ namespace DevExpress.XtraEditors.Repository
     {
         public ComboBoxItemCollection Items { get; } = new ComboBoxItemCollection();
         public bool UseCtrlScroll { get; set; }
-        public int DropDownRows { get; set; } = 7;
         public bool Sorted { get; set; }
         public void BeginUpdate() => Items.BeginUpdate();
         public void EndUpdate() => Items.EndUpdate();
@@ -668,7 +651,6 @@ namespace DevExpress.XtraEditors.Repository
         public bool IsFloatValue { get; set; } = true;
         public decimal MaxValue { get; set; }
         public decimal MinValue { get; set; }
-        public decimal Increment { get; set; } = 1;
         public override Control CreateEditor() => new SpinEdit(this);
     }
     public class RepositoryItemColorEdit : RepositoryItemButtonEdit

@@ -77,7 +77,6 @@ namespace DevExpress.XtraGrid
         public string DataMember { get => member; set { member = value ?? ""; Bind(); } }
         public object MenuManager { get; set; }
         public bool ShowOnlyPredefinedDetails { get; set; }
-        public bool UseEmbeddedNavigator { get; set; }
         public bool IsPrintingAvailable => true;
         // A new source is shown at once (rows of a source the program has let go are never shown); only the designer's
         // initialisation waits. BeginUpdate/EndUpdate hold back the row styles and refresh at the end.
@@ -142,7 +141,6 @@ namespace DevExpress.XtraGrid.Columns
         public bool ReadOnly { get; set; }
         public bool AllowFocus { get; set; } = true;
         public bool AllowSort { get; set; } = true;
-        public bool FixedWidth { get; set; }
     }
     public class GridColumnSummaryItemCollection : List<GridSummaryItem> { }
 
@@ -159,11 +157,8 @@ namespace DevExpress.XtraGrid.Columns
         public OptionsColumn OptionsColumn { get; } = new OptionsColumn();
         public GridColumnSummaryItemCollection Summary { get; } = new GridColumnSummaryItemCollection();
         public XtraEditors.Repository.RepositoryItem ColumnEdit { get; set; }
-        public AppearanceObject AppearanceCell { get; } = new AppearanceObject();
-        public AppearanceObject AppearanceHeader { get; } = new AppearanceObject();
         public object Tag { get; set; }
         public GridView View { get; internal set; }
-        public int AbsoluteIndex => View == null ? -1 : View.Columns.IndexOf(this);
         public string GetCaption() => string.IsNullOrEmpty(Caption) ? FieldName : Caption;
     }
 
@@ -181,7 +176,6 @@ namespace DevExpress.XtraGrid.Columns
         public int IndexOf(GridColumn c) => list.IndexOf(c);
         public int Count => list.Count;
         public GridColumn ColumnByFieldName(string f) => list.FirstOrDefault(c => string.Equals(c.FieldName, f, StringComparison.OrdinalIgnoreCase));
-        public GridColumn ColumnByName(string n) => list.FirstOrDefault(c => c.Name == n);
         public GridColumn this[int i] => list[i];
         public GridColumn this[string field] => ColumnByFieldName(field);
         public IEnumerator<GridColumn> GetEnumerator() => list.GetEnumerator();
@@ -254,7 +248,6 @@ namespace DevExpress.XtraGrid.Views.Grid
         public RowStyleEventArgs(int handle, AppearanceObject a) { RowHandle = handle; Appearance = a; }
         public int RowHandle { get; }
         public AppearanceObject Appearance { get; }
-        public bool HighPriority { get; set; }
     }
     public class RowCellStyleEventArgs : EventArgs
     {
@@ -276,9 +269,6 @@ namespace DevExpress.XtraGrid.Views.Grid
         public AppearanceObject GroupRow { get; } = new AppearanceObject();
         public AppearanceObject GroupPanel { get; } = new AppearanceObject();
         public AppearanceObject SelectedRow { get; } = new AppearanceObject();
-        public AppearanceObject FocusedRow { get; } = new AppearanceObject();
-        public AppearanceObject EvenRow { get; } = new AppearanceObject();
-        public AppearanceObject OddRow { get; } = new AppearanceObject();
     }
     // Options the shown grid follows at once (Changed) are those the program changes while rows are shown.
     public class GridOptionsBehavior
@@ -318,7 +308,6 @@ namespace DevExpress.XtraGrid.Views.Grid
         public bool ShowFooter { get => footer; set { footer = value; Changed?.Invoke(); } }
         public bool ShowGroupPanel { get; set; } = true;
         public bool ShowGroupedColumns { get; set; }
-        public bool ShowIndicator { get; set; } = true;
     }
 
     // Rows are shown in the grid control's DataGridView; a row handle is the shown row's index.
@@ -347,7 +336,6 @@ namespace DevExpress.XtraGrid.Views.Grid
         public string ActiveFilterString { get; set; } = "";
         public DrawFocusRectStyle FocusRectStyle { get; set; }
         public string PreviewFieldName { get; set; } = "";
-        public GridSummaryItemCollection GroupSummary { get; } = new GridSummaryItemCollection();
 
         public event FocusedRowChangedEventHandler FocusedRowChanged;
         public event EventHandler DoubleClick;
@@ -579,11 +567,8 @@ namespace DevExpress.XtraGrid.Views.Grid
         IEnumerable<int> Handles() => dgv == null ? Enumerable.Empty<int>() : dgv.Rows.Cast<DataGridViewRow>().Where(r => !r.IsNewRow && r.Visible).Select(r => r.Index);
         bool Valid(int h) => dgv != null && h >= 0 && h < dgv.Rows.Count && !dgv.Rows[h].IsNewRow;
         public int RowCount => Handles().Count();
-        public int DataRowCount => RowCount;
         public object GetRow(int handle) => Valid(handle) ? dgv.Rows[handle].DataBoundItem : null;
-        public DataRow GetDataRow(int handle) => (GetRow(handle) as DataRowView)?.Row;
         public int GetDataSourceRowIndex(int handle) => Valid(handle) ? SourceIndex(dgv.Rows[handle].DataBoundItem, handle) : -1;
-        public object GetFocusedRow() => GetRow(FocusedRowHandle);
         public object GetRowCellValue(int handle, string field)
         {
             var row = GetRow(handle);
@@ -592,7 +577,6 @@ namespace DevExpress.XtraGrid.Views.Grid
             return p?.GetValue(row);
         }
         public object GetRowCellValue(int handle, GridColumn col) => GetRowCellValue(handle, col.FieldName);
-        public object GetFocusedRowCellValue(string field) => GetRowCellValue(FocusedRowHandle, field);
         public void SetRowCellValue(int handle, string field, object value)
         {
             var row = GetRow(handle);
@@ -619,7 +603,6 @@ namespace DevExpress.XtraGrid.Views.Grid
                 CheckFocus();
             }
         }
-        public GridColumn FocusedColumn { get => dgv?.CurrentCell == null ? null : ColumnOf(dgv.CurrentCell.ColumnIndex); set { } }
 
         // Check-box selection keeps its marks in the selector field, or else for each row object.
         object Key(int h) { var o = GetRow(h); return o is DataRowView v ? v.Row : o; }
@@ -654,9 +637,7 @@ namespace DevExpress.XtraGrid.Views.Grid
             if (sel.Length == 0 && FocusedRowHandle >= 0) sel = new[] { FocusedRowHandle };
             return sel;
         }
-        public bool IsRowSelected(int handle) => GetSelectedRows().Contains(handle);
         public void SelectRow(int handle) { if (CheckMode) SetChecked(handle, true); else if (Valid(handle)) dgv.Rows[handle].Selected = true; }
-        public void UnselectRow(int handle) { if (CheckMode) SetChecked(handle, false); else if (Valid(handle)) dgv.Rows[handle].Selected = false; }
         public void ClearSelection() { if (CheckMode) { foreach (var h in Handles().ToList()) SetChecked(h, false, false); SelectionChanged?.Invoke(this, EventArgs.Empty); } else dgv?.ClearSelection(); }
         public void SelectAll() { if (CheckMode) { foreach (var h in Handles().ToList()) SetChecked(h, true, false); SelectionChanged?.Invoke(this, EventArgs.Empty); } else dgv?.SelectAll(); }
         public void DeleteSelectedRows()
@@ -706,7 +687,6 @@ namespace DevExpress.XtraGrid.Views.Grid
             dgv.Focus();
             if (cell != null) { dgv.CurrentCell = cell; dgv.BeginEdit(true); }
         }
-        public void RefreshRow(int handle) { if (Valid(handle)) dgv.InvalidateRow(handle); }
         public void BeginDataUpdate() { }
         public void EndDataUpdate() => RefreshData();
         public void BeginUpdate() { }
@@ -735,9 +715,7 @@ namespace DevExpress.XtraGrid.Views.Grid
             if (text.Length > 0) Clipboard.SetText(text); // an empty grid copies nothing
         }
         public bool PostEditor() { CloseEditor(true); return dgv == null || dgv.EndEdit(); }
-        public bool UpdateCurrentRow() => PostEditor();
         public void CloseEditor() => PostEditor();
-        public void ExpandAllGroups() { }
         public void ShowPrintPreview() => GridControl?.ShowPrintPreview();
         public void Print() => GridControl?.Print();
 
@@ -826,7 +804,6 @@ namespace DevExpress.XtraGrid.Views.Grid
         }
 
         // The layout file keeps each column's field, caption, place, width and visibility, and the sorted column.
-        public void SaveLayoutToXml(string path) => SaveLayoutToXml(path, OptionsLayoutBase.FullLayout);
         public void SaveLayoutToXml(string path, OptionsLayoutBase options)
         {
             if (dgv != null)
@@ -844,7 +821,6 @@ namespace DevExpress.XtraGrid.Views.Grid
             if (sortField != null) x.Add(new XElement("Sort", new XAttribute("FieldName", sortField), new XAttribute("Order", sortDir)));
             x.Save(path);
         }
-        public void RestoreLayoutFromXml(string path) => RestoreLayoutFromXml(path, OptionsLayoutBase.FullLayout);
         public void RestoreLayoutFromXml(string path, OptionsLayoutBase options)
         {
             var x = XElement.Load(path);

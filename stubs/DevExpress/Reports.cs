@@ -22,7 +22,6 @@ namespace DevExpress.XtraPrinting
     {
         readonly Dictionary<PrintingSystemCommand, CommandVisibility> shown = new Dictionary<PrintingSystemCommand, CommandVisibility>();
         public void SetCommandVisibility(PrintingSystemCommand c, CommandVisibility v) => shown[c] = v;
-        public CommandVisibility GetCommandVisibility(PrintingSystemCommand c) => shown.TryGetValue(c, out var v) ? v : CommandVisibility.All;
     }
 }
 

@@ -87,7 +87,6 @@ namespace DevExpress.XtraBars.Ribbon
         public object Tag { get; set; }
         public DefaultBoolean CaptionButtonVisible { get; set; }
         public bool ShowCaptionButton { get; set; }
-        public bool AllowTextClipping { get; set; }
         public BarItemLinkCollection ItemLinks { get; } = new BarItemLinkCollection();
         public RibbonPage Page { get; internal set; }
     }
@@ -253,7 +252,6 @@ namespace DevExpress.XtraBars.Ribbon
         public RibbonControlStyle RibbonStyle { get; set; }
         public DefaultBoolean ShowExpandCollapseButton { get; set; }
         public bool ShowToolbarCustomizeItem { get; set; }
-        public DefaultBoolean ShowPageHeadersMode { get; set; }
         public int MaxItemId { get; set; }
         public object MenuManager { get; set; }
         public event EventHandler SelectedPageChanged;
@@ -278,7 +276,6 @@ namespace DevExpress.XtraBars.Ribbon
             message.Visible = true;
         }
         internal void HideMessage() { message.Visible = false; message.Text = ""; }
-        public string MessageText => message.Visible ? message.Text : "";
 
         public void BeginInit() => init++;
         public void EndInit() { if (--init <= 0) { init = 0; Rebuild(); } }
@@ -340,8 +337,6 @@ namespace DevExpress.XtraBars.Ribbon
             finally { building = false; ResumeLayout(true); }
         }
 
-        // The group box and item controls showing a link, for callers that look at what is shown.
-        public Control FindItemView(BarItem item) => Find(tabs, item);
         static Control Find(Control root, BarItem item)
         {
             foreach (Control c in root.Controls)
@@ -388,6 +383,5 @@ namespace DevExpress.XtraBars.Ribbon
         RibbonControl ribbon;
         public RibbonControl Ribbon { get => ribbon ?? Controls.OfType<RibbonControl>().FirstOrDefault(); set => ribbon = value; }
         public RibbonStatusBar StatusBar { get; set; }
-        public bool AllowFormGlass { get; set; }
     }
 }

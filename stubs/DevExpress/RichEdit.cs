@@ -38,8 +38,6 @@ namespace DevExpress.XtraRichEdit
         public object Value { get; set; }
         public bool Handled { get; set; }
         public bool PreserveInsertedContentFormatting { get; set; }
-        public bool KeepLastParagraph { get; set; }
-        public bool FieldLocked { get; set; }
     }
     public class RichEditInvalidFormatExceptionEventArgs : EventArgs
     {
@@ -70,8 +68,6 @@ namespace DevExpress.XtraRichEdit
     {
         public string CurrentFileName { get; set; } = "";
         public string DefaultFileName { get; set; } = "";
-        public DocumentFormat CurrentFormat { get; set; } = DocumentFormat.Rtf;
-        public DocumentFormat DefaultFormat { get; set; } = DocumentFormat.Rtf;
     }
     public class RichEditControlOptions
     {
