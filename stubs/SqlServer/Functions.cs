@@ -25,36 +25,22 @@ public partial class Engine
     void Functions()
     {
         F("t_getdate", _ => DateText(DateTime.Now));
-        F("t_getutcdate", _ => DateText(DateTime.UtcNow));
         F("t_newid", _ => Guid.NewGuid().ToString().ToUpperInvariant());
         F("t_len", a => Str(a[0])?.TrimEnd(' ').Length);
         F("t_right", a => { var s = Str(a[0]); if (s == null || a[1] == null) return null; int n = (int)Math.Max(0, Num(a[1])); return n >= s.Length ? s : s[^n..]; });
         F("t_replace", a => a[0] == null || a[1] == null || a[2] == null ? null : Str(a[0])!.Replace(Str(a[1])!, Str(a[2])!, StringComparison.OrdinalIgnoreCase));
-        F("t_charindex", a => a[0] == null || a[1] == null ? null : (long)(Str(a[1])!.IndexOf(Str(a[0])!, a.Length > 2 && a[2] != null ? Math.Max(0, (int)Num(a[2]) - 1) : 0, StringComparison.OrdinalIgnoreCase) + 1));
         F("t_floor", a => a[0] == null ? null : a[0] is long ? a[0] : Math.Floor(Num(a[0])));
-        F("t_ceiling", a => a[0] == null ? null : a[0] is long ? a[0] : Math.Ceiling(Num(a[0])));
-        F("t_power", a => a[0] == null || a[1] == null ? null : Math.Pow(Num(a[0]), Num(a[1])));
-        F("t_sqrt", a => a[0] == null ? null : Math.Sqrt(Num(a[0])));
         F("t_isnumeric", a => a[0] is long or double || double.TryParse(Str(a[0]), NumberStyles.Any, Inv, out _) ? 1L : 0L);
         F("t_concat", a => string.Concat(a.Select(Str)));
         F("t_str", a => a[0] == null ? null : Math.Round(Num(a[0]), a.Length > 2 ? (int)Num(a[2]) : 0).ToString("0." + new string('#', a.Length > 2 ? (int)Num(a[2]) : 0), Inv).PadLeft(a.Length > 1 ? (int)Num(a[1]) : 10));
         F("t_space", a => a[0] == null ? null : new string(' ', (int)Num(a[0])));
-        F("t_replicate", a => a[0] == null ? null : string.Concat(Enumerable.Repeat(Str(a[0]), (int)Num(a[1]))));
         F("t_reverse", a => a[0] == null ? null : new string(Str(a[0])!.Reverse().ToArray()));
-        F("t_stuff", a => { var s = Str(a[0]); if (s == null) return null; int st = (int)Num(a[1]) - 1, n = (int)Num(a[2]); if (st < 0 || st > s.Length) return null; return s.Remove(st, Math.Min(n, s.Length - st)).Insert(st, Str(a[3]) ?? ""); });
         F("t_format", a => a[0] == null ? null : ParseDateOrNull(a[0]) is DateTime d && a[0] is string ? d.ToString(Str(a[1]), CultureInfo.GetCultureInfo("en-GB")) : Num(a[0]).ToString(Str(a[1]), CultureInfo.GetCultureInfo("en-GB")));
         F("t_year", a => a[0] == null ? null : (long)ParseDate(a[0])!.Value.Year);
         F("t_month", a => a[0] == null ? null : (long)ParseDate(a[0])!.Value.Month);
         F("t_day", a => a[0] == null ? null : (long)ParseDate(a[0])!.Value.Day);
-        F("t_eomonth", a => { if (a[0] == null) return null; var d = ParseDate(a[0])!.Value; return DateText(new DateTime(d.Year, d.Month, 1).AddMonths(1 + (a.Length > 1 ? (int)Num(a[1]) : 0)).AddDays(-1)); });
         F("t_dateadd", a => a[1] == null || a[2] == null ? null : DateText(DateAdd(Str(a[0])!, (long)Num(a[1]), ParseDate(a[2])!.Value)));
         F("t_datediff", a => a[1] == null || a[2] == null ? null : DateDiff(Str(a[0])!, ParseDate(a[1])!.Value, ParseDate(a[2])!.Value));
-        F("t_datepart", a => a[1] == null ? null : DatePart(Str(a[0])!, ParseDate(a[1])!.Value));
-        F("t_datename", a =>
-        {
-            if (a[1] == null) return null; var d = ParseDate(a[1])!.Value;
-            return Part(Str(a[0])!) switch { "month" => d.ToString("MMMM", Inv), "weekday" => d.ToString("dddd", Inv), var p => Convert.ToString(DatePart(p, d), Inv) };
-        });
         F("t_dtadd", a => a[0] == null || a[1] == null ? null : DateText(ParseDate(a[0])!.Value + (ParseDate(a[1])!.Value - Zero)));
         F("t_dtsub", a => a[0] == null || a[1] == null ? null : DateText(ParseDate(a[0])!.Value - (ParseDate(a[1])!.Value - Zero)));
         F("t_add", a =>
@@ -79,7 +65,6 @@ public partial class Engine
             return o == null || o.XType == "SCH" || (want != null && o.XType != want) ? null : o.Id;
         });
         F("t_objdef", a => a[0] == null ? null : Query("SELECT def FROM __obj WHERE id = @i AND xtype IN ('P','FN','V')", new() { ["@i"] = a[0] }, null)!.Data.FirstOrDefault()?[0]);
-        F("t_objname", a => a[0] == null ? null : Query("SELECT name FROM __obj WHERE id = @i", new() { ["@i"] = a[0] }, null)!.Data.FirstOrDefault()?[0]);
         F("t_udf", a => CallFunction(Str(a[0])!, a.Skip(1).ToArray()));
     }
 
@@ -111,13 +96,6 @@ public partial class Engine
         "second" => (long)(b.AddMilliseconds(-b.Millisecond) - a.AddMilliseconds(-a.Millisecond)).TotalSeconds,
         "millisecond" => (long)(b - a).TotalMilliseconds,
         _ => (b.Date - a.Date).Days
-    };
-
-    static long DatePart(string part, DateTime d) => Part(part) switch
-    {
-        "year" => d.Year, "quarter" => (d.Month - 1) / 3 + 1, "month" => d.Month, "dayofyear" => d.DayOfYear,
-        "week" => (d.DayOfYear + (int)new DateTime(d.Year, 1, 1).DayOfWeek - 1) / 7 + 1, "weekday" => (int)d.DayOfWeek + 1,
-        "hour" => d.Hour, "minute" => d.Minute, "second" => d.Second, "millisecond" => d.Millisecond, _ => d.Day
     };
 
     static readonly Dictionary<int, string> Styles = new()

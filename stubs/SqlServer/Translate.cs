@@ -186,11 +186,6 @@ public class Tr
                 return g.Name.ToUpperInvariant() switch
                 {
                     "@@ROWCOUNT" => (Param(F.RowCount), new(K.Int)),
-                    "@@IDENTITY" => (Param(F.Identity), new(K.Decimal, 0)),
-                    "@@TRANCOUNT" => (Param((long)(F.S?.TranCount ?? 0)), new(K.Int)),
-                    "@@SPID" => ("51", new(K.SmallInt)),
-                    "@@VERSION" => (Lit("Microsoft SQL Server (stand-in on SQLite)"), new(K.Str)),
-                    "@@SERVERNAME" => (Lit("SQLSTANDIN"), new(K.Str)),
                     _ => ("0", new(K.Int))
                 };
             case ColumnReferenceExpression c:
@@ -294,18 +289,15 @@ public class Tr
 
     static readonly Dictionary<string, (string fn, K? kind)> Simple = new(StringComparer.OrdinalIgnoreCase)
     {
-        ["GETDATE"] = ("t_getdate", K.DateTime), ["SYSDATETIME"] = ("t_getdate", K.DateTime), ["GETUTCDATE"] = ("t_getutcdate", K.DateTime),
-        ["NEWID"] = ("t_newid", K.Guid), ["LEN"] = ("t_len", K.Int), ["DATALENGTH"] = ("length", K.Int),
+        ["GETDATE"] = ("t_getdate", K.DateTime), ["NEWID"] = ("t_newid", K.Guid), ["LEN"] = ("t_len", K.Int),
         ["SUBSTRING"] = ("substr", K.Str), ["UPPER"] = ("upper", K.Str), ["LOWER"] = ("lower", K.Str), ["LTRIM"] = ("ltrim", K.Str),
-        ["RTRIM"] = ("rtrim", K.Str), ["TRIM"] = ("trim", K.Str), ["REPLACE"] = ("t_replace", K.Str), ["CHAR"] = ("char", K.Str), ["NCHAR"] = ("char", K.Str),
-        ["CHARINDEX"] = ("t_charindex", K.Int), ["ABS"] = ("abs", null), ["ROUND"] = ("round", null), ["FLOOR"] = ("t_floor", null),
-        ["CEILING"] = ("t_ceiling", null), ["POWER"] = ("t_power", K.Float), ["SQRT"] = ("t_sqrt", K.Float), ["ISNUMERIC"] = ("t_isnumeric", K.Int),
+        ["RTRIM"] = ("rtrim", K.Str), ["TRIM"] = ("trim", K.Str), ["REPLACE"] = ("t_replace", K.Str), ["CHAR"] = ("char", K.Str),
+        ["ABS"] = ("abs", null), ["ROUND"] = ("round", null), ["FLOOR"] = ("t_floor", null), ["ISNUMERIC"] = ("t_isnumeric", K.Int),
         ["FORMAT"] = ("t_format", K.Str), ["CONCAT"] = ("t_concat", K.Str), ["STR"] = ("t_str", K.Str), ["SPACE"] = ("t_space", K.Str),
-        ["REPLICATE"] = ("t_replicate", K.Str), ["STUFF"] = ("t_stuff", K.Str), ["ISNULL"] = ("ifnull", null), ["SIGN"] = ("sign", null),
-        ["OBJECT_ID"] = ("t_objid", K.Int), ["OBJECT_DEFINITION"] = ("t_objdef", K.Str), ["OBJECT_NAME"] = ("t_objname", K.Str),
-        ["ASCII"] = ("unicode", K.Int), ["UNICODE"] = ("unicode", K.Int), ["REVERSE"] = ("t_reverse", K.Str), ["EOMONTH"] = ("t_eomonth", K.Date),
-        ["COUNT"] = ("count", K.Int), ["COUNT_BIG"] = ("count", K.BigInt), ["SUM"] = ("sum", null), ["AVG"] = ("avg", null), ["MIN"] = ("min", null), ["MAX"] = ("max", null),
-        ["ROW_NUMBER"] = ("row_number", K.BigInt), ["RANK"] = ("rank", K.BigInt), ["DENSE_RANK"] = ("dense_rank", K.BigInt),
+        ["ISNULL"] = ("ifnull", null), ["SIGN"] = ("sign", null), ["OBJECT_ID"] = ("t_objid", K.Int), ["OBJECT_DEFINITION"] = ("t_objdef", K.Str),
+        ["ASCII"] = ("unicode", K.Int), ["REVERSE"] = ("t_reverse", K.Str),
+        ["COUNT"] = ("count", K.Int), ["SUM"] = ("sum", null), ["AVG"] = ("avg", null), ["MIN"] = ("min", null), ["MAX"] = ("max", null),
+        ["ROW_NUMBER"] = ("row_number", K.BigInt), ["RANK"] = ("rank", K.BigInt),
         ["YEAR"] = ("t_year", K.Int), ["MONTH"] = ("t_month", K.Int), ["DAY"] = ("t_day", K.Int),
     };
 
@@ -319,14 +311,14 @@ public class Tr
             return ($"t_udf({Lit(full)}{string.Concat(args.Select(a => ", " + a))})", E.FunctionType(full));
         }
         string U = name.ToUpperInvariant();
-        if (U is "DATEADD" or "DATEDIFF" or "DATEPART" or "DATENAME")
+        if (U is "DATEADD" or "DATEDIFF")
         {
             string part = fc.Parameters[0] switch { ColumnReferenceExpression pc => pc.MultiPartIdentifier.Identifiers[^1].Value, IdentifierLiteral il => il.Value, var x => Expr(x).sql.Trim('\'') };
             var rest = fc.Parameters.Skip(1).Select(x => Expr(x)).ToList();
-            var kind = U switch { "DATEADD" => rest[1].t.Kind == K.Date ? K.Date : K.DateTime, "DATENAME" => K.Str, _ => K.Int };
+            var kind = U switch { "DATEADD" => rest[1].t.Kind == K.Date ? K.Date : K.DateTime, _ => K.Int };
             return ($"t_{U.ToLowerInvariant()}({Lit(part)}{string.Concat(rest.Select(r => ", " + r.sql))})", new(kind));
         }
-        if (U is "SCOPE_IDENTITY" or "IDENT_CURRENT") return (Param(F.Identity), new(K.Decimal, 0));
+        if (U is "SCOPE_IDENTITY") return (Param(F.Identity), new(K.Decimal, 0));
         if (!Simple.TryGetValue(U, out var map)) throw new SqlError(195, $"'{name}' is not a recognized built-in function name.", 15);
         var ps = fc.Parameters.Select(x => Expr(x)).ToList();
         string argList = string.Join(", ", ps.Select(x => x.sql));
