@@ -1,8 +1,8 @@
 // Part of the web stand-in (see Program.cs): the Microsoft Graph calls OfficeManager makes, under
 // /v1.0, for a token from the Entra ID sign-in (SignIn.cs): /me, /me/sendMail and
-// /users/{id}/sendMail (each sent message kept as a file in the state's "mail" folder, and read
-// back from /me/mailFolders/sentitems/messages), and a shared file's bytes through /shares and
-// /drives (the files of the state's "drive" folder, seeded from drive/ beside the program).
+// /users/{id}/sendMail (each sent message kept as a file in the state's "mail" folder), and a
+// shared file's bytes through /shares and /drives (the files of the state's "drive" folder,
+// seeded from drive/ beside the program).
 using System.Text;
 using System.Text.Json.Nodes;
 using Microsoft.AspNetCore.StaticFiles;
@@ -41,15 +41,6 @@ namespace WebApi
 
             g.MapPost("/me/sendMail", (HttpRequest r) => Send(r.HttpContext, mailDir, (string)r.HttpContext.User()["Email"]));
             g.MapPost("/users/{id}/sendMail", (HttpRequest r, string id) => Send(r.HttpContext, mailDir, id));
-
-            g.MapGet("/me/mailFolders/sentitems/messages", (HttpContext ctx) =>
-            {
-                var me = (string)ctx.User()["Email"];
-                var list = !Directory.Exists(mailDir) ? new JsonNode[0] : Directory.GetFiles(mailDir, "*.json").OrderBy(f => f)
-                    .Select(f => JsonNode.Parse(File.ReadAllText(f)))
-                    .Where(m => string.Equals((string)m["sentBy"], me, StringComparison.OrdinalIgnoreCase)).ToArray();
-                return Http.Json(new JsonObject { ["value"] = new JsonArray(list) });
-            });
 
             g.MapGet("/shares/{shareId}/driveItem", (string shareId) =>
             {
