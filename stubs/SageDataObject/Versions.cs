@@ -17,7 +17,7 @@ namespace SageDataObject190
     public class InvoiceItem : SdoInvoiceItem<Fields> { }
     public class Fields : SdoFields<Field> { }
     public class Field : SdoField { }
-    public enum InvoiceType { sdoProductInvoice, sdoSopInvoice, sdoServiceInvoice, sdoProductCredit, sdoServiceCredit, sdoProductProforma, sdoProductQuotation, sdoServiceProforma, sdoServiceQuotation, sdoSopQuote, sdoPopQuote, sdoSopProforma, sdoPopProforma, sdoSalesInvoice = 264, sdoCreditNote = 279 }
+    public enum InvoiceType { sdoProductInvoice, sdoServiceInvoice = 2, sdoProductCredit, sdoServiceCredit, sdoSalesInvoice = 264, sdoCreditNote = 279 }
 }
 
 namespace SageDataObject220
@@ -33,7 +33,7 @@ namespace SageDataObject220
     public class InvoiceItem : SdoInvoiceItem<Fields> { }
     public class Fields : SdoFields<Field> { }
     public class Field : SdoField { }
-    public enum InvoiceType { sdoProductInvoice, sdoSopInvoice, sdoServiceInvoice, sdoProductCredit, sdoServiceCredit, sdoProductProforma, sdoProductQuotation, sdoServiceProforma, sdoServiceQuotation, sdoSopQuote, sdoPopQuote, sdoSopProforma, sdoPopProforma, sdoSalesInvoice = 264, sdoCreditNote = 279 }
+    public enum InvoiceType { sdoProductInvoice, sdoServiceInvoice = 2, sdoProductCredit, sdoServiceCredit, sdoSalesInvoice = 264, sdoCreditNote = 279 }
 }
 
 namespace SageDataObject230
@@ -49,7 +49,7 @@ namespace SageDataObject230
     public class InvoiceItem : SdoInvoiceItem<Fields> { }
     public class Fields : SdoFields<Field> { }
     public class Field : SdoField { }
-    public enum InvoiceType { sdoProductInvoice, sdoSopInvoice, sdoServiceInvoice, sdoProductCredit, sdoServiceCredit, sdoProductProforma, sdoProductQuotation, sdoServiceProforma, sdoServiceQuotation, sdoSopQuote, sdoPopQuote, sdoSopProforma, sdoPopProforma, sdoSalesInvoice = 264, sdoCreditNote = 279 }
+    public enum InvoiceType { sdoProductInvoice, sdoServiceInvoice = 2, sdoProductCredit, sdoServiceCredit, sdoSalesInvoice = 264, sdoCreditNote = 279 }
 }
 
 namespace SageDataObject240
@@ -95,7 +95,7 @@ namespace SageDataObject260
     public class InvoiceItem : SdoInvoiceItem<Fields> { }
     public class Fields : SdoFields<Field> { }
     public class Field : SdoField { }
-    public enum InvoiceType { sdoProductInvoice, sdoSopInvoice, sdoServiceInvoice, sdoProductCredit, sdoServiceCredit, sdoProductProforma, sdoProductQuotation, sdoServiceProforma, sdoServiceQuotation, sdoSopQuote, sdoPopQuote, sdoSopProforma, sdoPopProforma, sdoSalesInvoice = 264, sdoCreditNote = 279 }
+    public enum InvoiceType { sdoProductInvoice, sdoServiceInvoice = 2, sdoProductCredit, sdoServiceCredit, sdoSalesInvoice = 264, sdoCreditNote = 279 }
 }
 
 namespace SageDataObject270
@@ -111,7 +111,7 @@ namespace SageDataObject270
     public class InvoiceItem : SdoInvoiceItem<Fields> { }
     public class Fields : SdoFields<Field> { }
     public class Field : SdoField { }
-    public enum InvoiceType { sdoProductInvoice, sdoSopInvoice, sdoServiceInvoice, sdoProductCredit, sdoServiceCredit, sdoProductProforma, sdoProductQuotation, sdoServiceProforma, sdoServiceQuotation, sdoSopQuote, sdoPopQuote, sdoSopProforma, sdoPopProforma, sdoSalesInvoice = 264, sdoCreditNote = 279 }
+    public enum InvoiceType { sdoProductInvoice, sdoServiceInvoice = 2, sdoProductCredit, sdoServiceCredit, sdoSalesInvoice = 264, sdoCreditNote = 279 }
 }
 
 namespace SageDataObject280
@@ -157,7 +157,7 @@ namespace SageDataObject300
     public class InvoiceItem : SdoInvoiceItem<Fields> { }
     public class Fields : SdoFields<Field> { }
     public class Field : SdoField { }
-    public enum InvoiceType { sdoProductInvoice, sdoSopInvoice, sdoServiceInvoice, sdoProductCredit, sdoServiceCredit, sdoProductProforma, sdoProductQuotation, sdoServiceProforma, sdoServiceQuotation, sdoSopQuote, sdoPopQuote, sdoSopProforma, sdoPopProforma, sdoSalesInvoice = 264, sdoCreditNote = 279 }
+    public enum InvoiceType { sdoProductInvoice, sdoServiceInvoice = 2, sdoProductCredit, sdoServiceCredit, sdoSalesInvoice = 264, sdoCreditNote = 279 }
 }
 
 namespace SageDataObject310
@@ -173,7 +173,7 @@ namespace SageDataObject310
     public class InvoiceItem : SdoInvoiceItem<Fields> { }
     public class Fields : SdoFields<Field> { }
     public class Field : SdoField { }
-    public enum InvoiceType { sdoProductInvoice, sdoSopInvoice, sdoServiceInvoice, sdoProductCredit, sdoServiceCredit, sdoProductProforma, sdoProductQuotation, sdoServiceProforma, sdoServiceQuotation, sdoSopQuote, sdoPopQuote, sdoSopProforma, sdoPopProforma, sdoSalesInvoice = 264, sdoCreditNote = 279 }
+    public enum InvoiceType { sdoProductInvoice, sdoServiceInvoice = 2, sdoProductCredit, sdoServiceCredit, sdoSalesInvoice = 264, sdoCreditNote = 279 }
 }
 
 namespace SageDataObject320
@@ -189,5 +189,5 @@ namespace SageDataObject320
     public class InvoiceItem : SdoInvoiceItem<Fields> { }
     public class Fields : SdoFields<Field> { }
     public class Field : SdoField { }
-    public enum InvoiceType { sdoProductInvoice, sdoSopInvoice, sdoServiceInvoice, sdoProductCredit, sdoServiceCredit, sdoProductProforma, sdoProductQuotation, sdoServiceProforma, sdoServiceQuotation, sdoSopQuote, sdoPopQuote, sdoSopProforma, sdoPopProforma, sdoSalesInvoice = 264, sdoCreditNote = 279 }
+    public enum InvoiceType { sdoProductInvoice, sdoServiceInvoice = 2, sdoProductCredit, sdoServiceCredit, sdoSalesInvoice = 264, sdoCreditNote = 279 }
 }
