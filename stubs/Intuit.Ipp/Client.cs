@@ -151,7 +151,7 @@ namespace Intuit.Ipp.QueryFilter
 
 namespace Intuit.Ipp.OAuth2PlatformClient
 {
-    public enum OidcScopes { Accounting, Payment, OpenId, Profile, Email, Phone, Address }
+    public enum OidcScopes { Accounting, OpenId, Profile }
 
     public class TokenResponse
     {
@@ -197,8 +197,7 @@ namespace Intuit.Ipp.OAuth2PlatformClient
             }
         }
 
-        static string Scope(OidcScopes s) => s == OidcScopes.Accounting ? "com.intuit.quickbooks.accounting"
-            : s == OidcScopes.Payment ? "com.intuit.quickbooks.payment" : s.ToString().ToLowerInvariant();
+        static string Scope(OidcScopes s) => s == OidcScopes.Accounting ? "com.intuit.quickbooks.accounting" : s.ToString().ToLowerInvariant();
 
         /// <summary>The consent page's address; it sends the browser to RedirectURI with code, state and realmId.</summary>
         public string GetAuthorizationURL(List<OidcScopes> scopes, string CSRFToken)

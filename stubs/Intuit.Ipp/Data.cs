@@ -57,7 +57,7 @@ namespace Intuit.Ipp.Data
         public string Name { get; set; }
     }
 
-    public enum ItemTypeEnum { Inventory, NonInventory, Service, OtherCharge, Category, Group }
+    public enum ItemTypeEnum { Service, OtherCharge }
 
     public class Item : IntuitEntity
     {
@@ -84,7 +84,7 @@ namespace Intuit.Ipp.Data
         public ReferenceType SalesTermRef { get; set; }
     }
 
-    public enum LineDetailTypeEnum { SalesItemLineDetail, SubTotalLineDetail, DiscountLineDetail, DescriptionOnly }
+    public enum LineDetailTypeEnum { SalesItemLineDetail }
 
     public class SalesItemLineDetail
     {
