@@ -7,15 +7,13 @@ namespace nordaTec
     /// <summary>
     /// The addresses of the product's web API. Every address is built from BaseUrl, which starts
     /// from the appSettings key "ctxApiBaseUrl" of the program's config file when it has one, and
-    /// which a caller may set before the first call. DataRootURL has its own key, "ctxDataRootUrl",
-    /// and falls back to BaseUrl.
+    /// which a caller may set before the first call.
     /// </summary>
     public static class ctxAPIMappings
     {
         public static string BaseUrl { get; set; } = ReadSetting("ctxApiBaseUrl", "https://api.ctxservices.example/api/");
 
-        static string dataRoot = ReadSetting("ctxDataRootUrl", null);
-        public static string DataRootURL { get => dataRoot ?? BaseUrl; set => dataRoot = value; }
+        public static string DataRootURL => BaseUrl;
 
         // Configuration and accounts
         public static string GetB2CConfigURL => BaseUrl + "Config/B2C";

@@ -1,11 +1,10 @@
 // Stands in for the Intuit QuickBooks Online .NET SDK (Intuit.Ipp.*): OAuth 2 client, service
 // context, data and query services. It is a plain REST client: the OAuth server and the per-realm
-// company store are the web stand-in's (stubs/WebApi), reached at the OAuth base (appSettings
-// "IntuitOAuthBaseUrl", else the redirect URL's origin) and at ServiceContext's BaseUrl.Qbo.
+// company store are the web stand-in's (stubs/WebApi), reached at the redirect URL's origin and
+// at ServiceContext's BaseUrl.Qbo.
 using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
-using System.Configuration;
 using System.Linq;
 using System.Net;
 using System.Net.Http;
@@ -190,10 +189,8 @@ namespace Intuit.Ipp.OAuth2PlatformClient
         {
             get
             {
-                var set = ConfigurationManager.AppSettings["IntuitOAuthBaseUrl"];
-                if (!string.IsNullOrEmpty(set)) return set.TrimEnd('/');
                 if (Uri.TryCreate(RedirectURI, UriKind.Absolute, out var u)) return u.GetLeftPart(UriPartial.Authority);
-                throw new InvalidOperationException("No OAuth server: set appSettings IntuitOAuthBaseUrl or a redirect URL");
+                throw new InvalidOperationException("No OAuth server: set a redirect URL");
             }
         }
 
