@@ -13,7 +13,7 @@ namespace nordaTec
     /// </summary>
     public class UserBuilder
     {
-        public static string Tenant = ctxAPIMappings.ReadSetting("ctxB2CTenant", "sampletenant.onmicrosoft.example");
+        public static string Tenant = "sampletenant.onmicrosoft.example";
         public static string PolicySignUpSignIn = "B2C_1A_signup_signin";
         public static string PolicyEditProfile = "B2C_1A_ProfieEdit";
         public static string PolicyResetPassword = "B2C_1A_PasswordReset";
