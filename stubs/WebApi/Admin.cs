@@ -139,9 +139,7 @@ namespace WebApi
                     };
                     st.Change(() => { user["Profiles"].AsArray().Add(p); return 0; });
                 }
-                var pu = Api.ProjectUser(st, user, p);
-                pu["IsDemo"] = true;
-                return Http.Json(pu);
+                return Http.Json(Api.ProjectUser(st, user, p));
             });
 
             api.MapPost("/Projects/Staff", (HttpContext ctx, string ProjectId) =>
@@ -287,7 +285,7 @@ namespace WebApi
             ["ctxStaffLevel"] = (string)profile["RoleRef"] == "Admin" ? 3 : 1,
             ["Email"] = (string)user["Email"], ["AdminEmail"] = (string)prj["AdminEmail"], ["ProjectName"] = (string)prj["ProjectName"],
             ["DbName"] = (string)prj["DbName"], ["ServerName"] = st.SqlServer, ["CurrentIP"] = "", ["Default"] = isDefault,
-            ["LicenceExpiry"] = DateTime.UtcNow.Date.AddYears(1), ["IsLocal"] = false, ["LocalConfig"] = "",
+            ["LicenceExpiry"] = (DateTime)prj["LicenceExpiry"], ["IsLocal"] = false, ["LocalConfig"] = "",
             ["UserGeneralProfile"] = profile["GeneralProfile"]?.ToJsonString() ?? "",
             ["ProjectConnectionString"] = ((string)prj["ProjectConnectionString"]).Replace("{SqlServer}", st.SqlServer),
             ["DisplayName"] = (string)user["DisplayName"]

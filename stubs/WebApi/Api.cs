@@ -57,8 +57,8 @@ namespace WebApi
                 ["ProjectConnectionString"] = ((string)prj["ProjectConnectionString"]).Replace("{SqlServer}", st.SqlServer),
                 ["DbName"] = (string)prj["DbName"], ["AdminEmail"] = (string)prj["AdminEmail"],
                 ["UserName"] = (string)user["DisplayName"], ["Email"] = (string)user["Email"],
-                ["IsDemo"] = false, ["IsActivation"] = false,
-                ["AccountExpiry"] = DateTime.UtcNow.Date.AddYears(1),
+                ["IsDemo"] = (bool?)prj["IsDemo"] ?? false, ["IsActivation"] = false,
+                ["AccountExpiry"] = (DateTime)prj["AccountExpiry"],
                 ["GeneralProfile"] = gen, ["AppProfile"] = app
             };
         }
