@@ -1,7 +1,3 @@
-Imports System.Reflection
-Imports System.Runtime.Serialization
-Imports garmeLix
-
 ''' <summary>
 ''' Form1 turning the build-invoices records into invoice lines, on a Form1 made without its
 ''' constructor (which starts the sign-in).

@@ -1,6 +1,3 @@
-Imports System.Runtime.Serialization
-Imports garmeLix
-
 ''' <summary>
 ''' Form1's VAT maths, on a Form1 made without its constructor (which starts the sign-in).
 ''' </summary>

@@ -1,5 +1,4 @@
 Imports System.ComponentModel
-Imports garmeLix
 
 Public Class InvoiceTests
 

@@ -1,13 +1,9 @@
 Imports System.ComponentModel
-Imports System.IO
-Imports System.Reflection
-Imports System.Runtime.Serialization
 Imports System.Threading.Tasks
 Imports ctxCore.Models
 Imports ctxDBS
 Imports DevExpress.XtraBars
 Imports DevExpress.XtraEditors.Repository
-Imports garmeLix
 
 ''' <summary>
 ''' The project's own company, customers and journeys for the invoicing tests, in the SQL Server

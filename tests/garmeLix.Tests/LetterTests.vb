@@ -1,12 +1,8 @@
-Imports System.IO
 Imports System.Net.Http
-Imports System.Reflection
-Imports System.Runtime.Serialization
 Imports System.Text.RegularExpressions
 Imports ctxCore.Models
 Imports DevExpress.XtraBars
 Imports DevExpress.XtraRichEdit
-Imports garmeLix
 Imports Microsoft.Graph
 Imports Microsoft.Kiota.Abstractions.Authentication
 Imports nordaTec

@@ -1,7 +1,6 @@
 Imports System.ComponentModel
 Imports System.Net.Http
 Imports ctxCore.Models
-Imports garmeLix
 Imports Intuit.Ipp.Core
 Imports Intuit.Ipp.QueryFilter
 Imports Intuit.Ipp.Security

@@ -1,8 +1,5 @@
 Imports System.Data
-Imports System.IO
 Imports System.Net.Http
-Imports System.Reflection
-Imports System.Runtime.Serialization
 Imports System.Text.RegularExpressions
 Imports System.Xml.Linq
 Imports ctxCore.Models
@@ -10,7 +7,6 @@ Imports dalneRio
 Imports DevExpress.XtraBars
 Imports DevExpress.XtraEditors.Repository
 Imports DevExpress.XtraGrid.Views.Grid
-Imports garmeLix
 
 ''' <summary>
 ''' The report jobs: a quick report (frmQReport made without its constructor, so no window: its

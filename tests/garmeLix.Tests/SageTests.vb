@@ -1,6 +1,4 @@
 Imports System.ComponentModel
-Imports System.IO
-Imports garmeLix
 Imports Newtonsoft.Json.Linq
 
 ''' <summary>

@@ -1,7 +1,4 @@
-Imports System.IO
-Imports System.Reflection
 Imports ctxCore.Models
-Imports garmeLix
 Imports nordaTec
 
 ''' <summary>
