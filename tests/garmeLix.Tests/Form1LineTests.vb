@@ -44,10 +44,9 @@ Public Class Form1LineTests
         AddRow(t, "ALDE02", "", 20D, 0)
         AddRow(t, "CRAW03", "ALDE02", 30D, 50)
 
-        Dim frm = CType(FormatterServices.GetUninitializedObject(GetType(Form1)), Form1)
-        GC.SuppressFinalize(frm)
-        GetType(Form1).GetField("v3TempData", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(frm, t)
-        Dim result = CType(GetType(Form1).GetMethod("BuildTheLines", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(frm, Nothing), InvoiceLines)
+        Dim frm = NewForm(Of Form1)()
+        SetF(frm, "v3TempData", t)
+        Dim result = CType(Run(frm, "BuildTheLines"), InvoiceLines)
 
         Assert.Equal({"ALDE02", "ALDE02", "BRIG01"}, result.Lines.Select(Function(l) l.InvoiceGroup).ToArray())
         Assert.Equal({"ALDE02", "CRAW03", "BRIG01"}, result.Lines.Select(Function(l) l.AccRef).ToArray())

@@ -3,13 +3,7 @@
 ''' </summary>
 Public Class Form1VatTests
 
-    Private Shared ReadOnly Form As Form1 = MakeForm()
-
-    Private Shared Function MakeForm() As Form1
-        Dim f = CType(FormatterServices.GetUninitializedObject(GetType(Form1)), Form1)
-        GC.SuppressFinalize(f)
-        Return f
-    End Function
+    Private Shared ReadOnly Form As Form1 = NewForm(Of Form1)()
 
     <Fact>
     Public Sub VatToAdd_IsRateOfNetRoundedToPence()

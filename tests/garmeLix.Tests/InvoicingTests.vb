@@ -49,42 +49,26 @@ Public Class InvoicingTests
     Implements IClassFixture(Of InvoicingData)
 
     Friend Shared ReadOnly M As Type = GetType(AppCentral).Assembly.GetType("garmeLix.Module1")
-    Private Const BF As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
     Private ReadOnly data As InvoicingData
-    Private ReadOnly frm As Form1 = CType(FormatterServices.GetUninitializedObject(GetType(Form1)), Form1)
+    Private ReadOnly frm As Form1 = NewForm(Of Form1)()
     Private ReadOnly Company As galretiaCompany
 
     Public Sub New(d As InvoicingData)
         data = d
-        GC.SuppressFinalize(frm)
         M.GetField("CentralApp").SetValue(Nothing, d.Central)
         M.GetField("IsAllCustomers").SetValue(Nothing, False)
         Company = d.Central.LoadCompanies().Result.Single(Function(c) c.CompanyName = "InvTest Transport")
         M.GetField("InvSettings").SetValue(Nothing, New InvoiceSettings With {.Companies = New BindingList(Of galretiaCompany) From {Company}})
         For Each n In {"bedtpSD", "bedtpFD", "becboOpt1", "becboOpt2", "becboBatches"}
-            SetF(n, New BarEditItem())
+            SetF(frm, n, New BarEditItem())
         Next
         For Each n In {"cboOpt1", "cboOpt2", "cboBatches"}
-            SetF(n, New RepositoryItemComboBox())
+            SetF(frm, n, New RepositoryItemComboBox())
         Next
-        SetF("dtpSD", New RepositoryItemTimeEdit())
-        SetF("lbCustCount", New BarStaticItem())
-        SetF("btnFixMissingAccountRefs", New BarButtonItem())
+        SetF(frm, "dtpSD", New RepositoryItemTimeEdit())
+        SetF(frm, "lbCustCount", New BarStaticItem())
+        SetF(frm, "btnFixMissingAccountRefs", New BarButtonItem())
     End Sub
-
-    Private Sub SetF(name As String, value As Object)
-        Dim p = GetType(Form1).GetProperty(name, BF)
-        If p IsNot Nothing Then p.SetValue(frm, value) Else GetType(Form1).GetField(name, BF).SetValue(frm, value)
-    End Sub
-
-    Private Function GetF(name As String) As Object
-        Dim p = GetType(Form1).GetProperty(name, BF)
-        Return If(p IsNot Nothing, p.GetValue(frm), GetType(Form1).GetField(name, BF).GetValue(frm))
-    End Function
-
-    Private Function Run(name As String, ParamArray args As Object()) As Object
-        Return GetType(Form1).GetMethod(name, BF).Invoke(frm, args)
-    End Function
 
     Private Function One(sql As String) As String
         Return data.Central.MyDataFactory.GetOneValueAsync(sql).Result
@@ -92,17 +76,17 @@ Public Class InvoicingTests
 
     Private ReadOnly Property Ins As BindingList(Of Invoice)
         Get
-            Return CType(GetF("Ins"), BindingList(Of Invoice))
+            Return CType(GetF(frm, "Ins"), BindingList(Of Invoice))
         End Get
     End Property
 
     ''' <summary>Picks a build definition and its dates as the ribbon does, then generates.</summary>
     Private Async Function Generate(def As ctxReportDef, sd As Date, fd As Date) As Task
-        SetF("CurrentDefv3", def)
-        Run("SetCriteria")
-        CType(GetF("bedtpSD"), BarEditItem).EditValue = sd
-        CType(GetF("bedtpFD"), BarEditItem).EditValue = fd
-        Await CType(Run("LoadTheData"), Task)
+        SetF(frm, "CurrentDefv3", def)
+        Run(frm, "SetCriteria")
+        CType(GetF(frm, "bedtpSD"), BarEditItem).EditValue = sd
+        CType(GetF(frm, "bedtpFD"), BarEditItem).EditValue = fd
+        Await CType(Run(frm, "LoadTheData"), Task)
     End Function
 
     Private Function Journeys() As ctxReportDef
@@ -113,17 +97,17 @@ Public Class InvoicingTests
     Public Async Function Criteria_OptionCombosAndDayFillTheirParameters() As Task
         Dim def As New ctxReportDef With {.ReportName = "InvTest Options", .ProcName = "dbo.InvTestOptions", .WorkingTableName = "InvTestLines",
             .ReportType = ctxReportingOptions.ctxReportTypes.BuildInvoicesReport, .ReportParams = "SD,0,Start|FD,0,Finish|SV,0,Service|ZN,0,Zone|DT,0,Day"}
-        SetF("CurrentDefv3", def)
-        Run("SetCriteria")
+        SetF(frm, "CurrentDefv3", def)
+        Run(frm, "SetCriteria")
         ' Services fill the first combo and zones the second, each from the project's own lists.
-        Dim opt1 = CType(GetF("becboOpt1"), BarEditItem), opt2 = CType(GetF("becboOpt2"), BarEditItem)
+        Dim opt1 = CType(GetF(frm, "becboOpt1"), BarEditItem), opt2 = CType(GetF(frm, "becboOpt2"), BarEditItem)
         Assert.Equal({"SV", "ZN"}, {CStr(opt1.Tag), CStr(opt2.Tag)})
-        opt1.EditValue = CType(GetF("cboOpt1"), RepositoryItemComboBox).Items(1)
-        opt2.EditValue = CType(GetF("cboOpt2"), RepositoryItemComboBox).Items(1)
-        CType(GetF("bedtpSD"), BarEditItem).EditValue = #3/1/2031#
-        CType(GetF("bedtpFD"), BarEditItem).EditValue = #3/9/2031#
+        opt1.EditValue = CType(GetF(frm, "cboOpt1"), RepositoryItemComboBox).Items(1)
+        opt2.EditValue = CType(GetF(frm, "cboOpt2"), RepositoryItemComboBox).Items(1)
+        CType(GetF(frm, "bedtpSD"), BarEditItem).EditValue = #3/1/2031#
+        CType(GetF(frm, "bedtpFD"), BarEditItem).EditValue = #3/9/2031#
 
-        Await CType(Run("LoadTheData"), Task)
+        Await CType(Run(frm, "LoadTheData"), Task)
 
         Assert.Equal("Service 2 in North on 09/03/2031", Ins.Single().Lines.Single().Details)
     End Function
@@ -133,57 +117,57 @@ Public Class InvoicingTests
         Await Generate(Journeys(), #3/1/2031#, #3/31/2031#)
 
         Assert.Equal({"NoAccount", "INVT01", "INVT02"}, Ins.Select(Function(i) i.AccRef).ToArray())
-        Assert.Equal(4, CInt(GetF("LoadedLineCount")))
+        Assert.Equal(4, CInt(GetF(frm, "LoadedLineCount")))
         Assert.Equal({1, 2, 1}, Ins.Select(Function(i) i.Lines.Count).ToArray())
         Assert.Equal("Ivy Test", Ins(1).Customer.AccName)
         Assert.Equal(24D, Ins(1).InvoiceGross)
-        Assert.True(CBool(GetF("HasInvalidItems")))
-        Assert.True(CType(GetF("btnFixMissingAccountRefs"), BarButtonItem).Enabled)
+        Assert.True(CBool(GetF(frm, "HasInvalidItems")))
+        Assert.True(CType(GetF(frm, "btnFixMissingAccountRefs"), BarButtonItem).Enabled)
     End Function
 
     <Fact>
     Public Async Function FixMissingAccountRef_TheLineJoinsItsCustomersInvoices() As Task
         Await Generate(Journeys(), #3/1/2031#, #3/31/2031#)
-        Assert.Equal(1, CInt(Run("AddCustomerToInvoices")))
+        Assert.Equal(1, CInt(Run(frm, "AddCustomerToInvoices")))
         ' What frmAccRefFix's buttons write on the chosen line, then the rebuild the form runs after it.
         Dim lns As New InvoiceLines
         For Each l In Ins.SelectMany(Function(i) i.Lines)
             If l.AccRef = "" Then l.AccRef = "INVT02" : l.CustName = "Ian Test" : l.CompanyId = Company.CompanyId : l.InvoiceGroup = "INVT02"
             lns.Lines.Add(l)
         Next
-        Run("BuildTheInvoices", lns)
+        Run(frm, "BuildTheInvoices", lns)
 
-        Assert.Equal(0, CInt(Run("AddCustomerToInvoices")))
-        Assert.False(CBool(GetF("HasInvalidItems")))
+        Assert.Equal(0, CInt(Run(frm, "AddCustomerToInvoices")))
+        Assert.False(CBool(GetF(frm, "HasInvalidItems")))
         Assert.DoesNotContain(Ins, Function(i) i.AccRef = "NoAccount")
         Assert.Equal(6D, Ins.Single(Function(i) i.AccRef = "INVT02" AndAlso i.Lines.Count = 1 AndAlso i.InvoiceNet = 5D).InvoiceGross)
     End Function
 
     <Fact>
     Public Sub LineEditing_RatesOfferedAreTheProjectsVatCodes()
-        SetF("cboVatRates", New RepositoryItemComboBox())
-        Run("SortCodes")
-        Assert.Equal({20.0, 5.0, 0.0}, CType(GetF("cboVatRates"), RepositoryItemComboBox).Items.Cast(Of Double)().ToArray())
+        SetF(frm, "cboVatRates", New RepositoryItemComboBox())
+        Run(frm, "SortCodes")
+        Assert.Equal({20.0, 5.0, 0.0}, CType(GetF(frm, "cboVatRates"), RepositoryItemComboBox).Items.Cast(Of Double)().ToArray())
     End Sub
 
     <Fact>
     Public Async Function CommitToNewBatch_NumbersFromTheCompany_MarksTheJourneys_AndTheBatchLoads() As Task
         Await Generate(Journeys(), #4/1/2031#, #4/30/2031#)
-        SetF("PostToExistingBatch", -1)
+        SetF(frm, "PostToExistingBatch", -1)
 
-        Assert.True(Await CType(Run("SaveGeneratedInvoices"), Task(Of Boolean)))
+        Assert.True(Await CType(Run(frm, "SaveGeneratedInvoices"), Task(Of Boolean)))
 
         Dim where = $" FROM Invoices WHERE CompanyId = {Company.CompanyId} AND Batch = 21"
         Assert.Equal({"2", "3001", "3002"}, {One("SELECT COUNT(*)" & where), One("SELECT MIN(InvoiceNumber)" & where), One("SELECT MAX(InvoiceNumber)" & where)})
         Dim co = $" FROM Companies WHERE CompanyId = {Company.CompanyId}"
         Assert.Equal({"3002", "21"}, {One("SELECT InvCounter" & co), One("SELECT BatchCounter" & co)})
         Assert.Equal("0", One("SELECT COUNT(*) FROM Trips WHERE PuTime >= '2031-04-01' AND PuTime < '2031-05-01' AND ISNULL(InvoiceKey, 0) = 0"))
-        Assert.Equal(21, CType(GetF("LastBatches"), List(Of cboBatchItem))(0).Batch)
+        Assert.Equal(21, CType(GetF(frm, "LastBatches"), List(Of cboBatchItem))(0).Batch)
 
         ' Load batch: the batch read back with its lines and customers.
-        SetF("Ins", Nothing)
-        CType(GetF("becboBatches"), BarEditItem).EditValue = New cboBatchItem With {.CompanyId = Company.CompanyId, .Batch = 21}
-        Await CType(Run("LoadExistingBatch"), Task)
+        SetF(frm, "Ins", Nothing)
+        CType(GetF(frm, "becboBatches"), BarEditItem).EditValue = New cboBatchItem With {.CompanyId = Company.CompanyId, .Batch = 21}
+        Await CType(Run(frm, "LoadExistingBatch"), Task)
         Assert.Equal({3001, 3002}, Ins.Select(Function(i) i.InvoiceNumber).OrderBy(Function(n) n).ToArray())
         Assert.Equal(37.5D, Ins.Sum(Function(i) i.Lines.Sum(Function(l) l.Net)))
         Assert.All(Ins, Sub(i) Assert.NotNull(i.Customer))
@@ -192,16 +176,16 @@ Public Class InvoicingTests
     <Fact>
     Public Sub Numbering_CreditNotesTakeTheCreditCounter_AndAnEarlierBatchKeepsTheBatchCounter()
         Dim c As New galretiaCompany With {.CompanyId = 7, .InvCounter = 120, .CredCounter = 40, .BatchCounter = 4}
-        SetF("Ins", New BindingList(Of Invoice) From {
+        SetF(frm, "Ins", New BindingList(Of Invoice) From {
             New Invoice With {.CompanyId = 7}, New Invoice With {.CompanyId = 7, .InvoiceType = 2}, New Invoice With {.CompanyId = 7}, New Invoice With {.CompanyId = 8}})
-        SetF("PostToExistingBatch", -1)
-        Run("SetInvBatchAndNo", c)
+        SetF(frm, "PostToExistingBatch", -1)
+        Run(frm, "SetInvBatchAndNo", c)
         Assert.Equal({121, 41, 122, 0}, Ins.Select(Function(i) i.InvoiceNumber).ToArray())
         Assert.Equal({5, 5, 5, 0}, Ins.Select(Function(i) i.Batch).ToArray())
         Assert.Equal({122, 41, 5}, {c.InvCounter, c.CredCounter, c.BatchCounter})
 
-        SetF("PostToExistingBatch", 3)
-        Run("SetInvBatchAndNo", c)
+        SetF(frm, "PostToExistingBatch", 3)
+        Run(frm, "SetInvBatchAndNo", c)
         Assert.Equal({3, 3, 3, 0}, Ins.Select(Function(i) i.Batch).ToArray())
         Assert.Equal(5, c.BatchCounter)
     End Sub
@@ -216,11 +200,11 @@ Public Class InvoicingTests
             .Lines = New BindingList(Of InvoiceLine) From {ln}}
         inv.SetMyTotals()
         ' The steps of SaveActiveInvoice for a new document: a number, the invoice, then its lines.
-        inv.InvoiceNumber = Await CType(Run("GetNewInvoiceNo", Company.CompanyId, True), Task(Of Integer))
-        SetF("WorkingInvoice", inv)
-        Await CType(Run("SaveInvoice"), Task(Of Integer))
+        inv.InvoiceNumber = Await CType(Run(frm, "GetNewInvoiceNo", Company.CompanyId, True), Task(Of Integer))
+        SetF(frm, "WorkingInvoice", inv)
+        Await CType(Run(frm, "SaveInvoice"), Task(Of Integer))
         inv.UpdateLinesWithKeys()
-        Await CType(Run("SaveInvoiceLines"), Task(Of Integer))
+        Await CType(Run(frm, "SaveInvoiceLines"), Task(Of Integer))
 
         Dim row = $" FROM Invoices WHERE InvoiceKey = {inv.InvoiceKey}"
         Assert.Equal(cred + 1, inv.InvoiceNumber)
@@ -231,14 +215,14 @@ Public Class InvoicingTests
         ' Cancel: the same saves with status 50 update the stored rows.
         inv.ctStatus = 50
         ln.ctStatus = 50
-        Await CType(Run("SaveInvoice"), Task(Of Integer))
-        Await CType(Run("SaveInvoiceLines"), Task(Of Integer))
+        Await CType(Run(frm, "SaveInvoice"), Task(Of Integer))
+        Await CType(Run(frm, "SaveInvoiceLines"), Task(Of Integer))
         Assert.Equal("50", One("SELECT ctStatus" & row))
         Dim lines = $" FROM InvoiceLines WHERE InvoiceKey = {inv.InvoiceKey}"
         Assert.Equal({"1", "50"}, {One("SELECT COUNT(*)" & lines), One("SELECT MAX(ctStatus)" & lines)})
 
         ' Confirm batch (Print Only): the invoice takes its number as reference and the confirmed status.
-        Await CType(Run("UpdateCompletedInvoice", CInt(inv.InvoiceKey), CStr(inv.InvoiceNumber), CInt(InvoiceStatusEnum.Confirmed)), Task)
+        Await CType(Run(frm, "UpdateCompletedInvoice", CInt(inv.InvoiceKey), CStr(inv.InvoiceNumber), CInt(InvoiceStatusEnum.Confirmed)), Task)
         Assert.Equal({CStr(cred + 1), "3"}, {One("SELECT InvoiceRef" & row), One("SELECT InvoiceStatus" & row)})
     End Function
 
@@ -257,7 +241,7 @@ Public Class InvoicingTests
         Await central.Manager.UpdateSystemSetting(ctxCore.CtxModels.ctxConstants.ctxUserSettingTypes.ctxCompleteBatch, "Yes")
         Await central.Manager.UpdateSystemSetting(ctxCore.CtxModels.ctxConstants.ctxUserSettingTypes.ctxQbPaymentTerms1, "14 Days")
         central.LoadAllStandardSystemStuff()
-        Await CType(Run("BuildSettings"), Task(Of Boolean))
+        Await CType(Run(frm, "BuildSettings"), Task(Of Boolean))
         Dim s = CType(M.GetField("InvSettings").GetValue(Nothing), InvoiceSettings)
         Assert.True(s.CombineLines)
         Assert.Equal("14 Days", s.QBNetTerms)
@@ -276,10 +260,10 @@ Public Class InvoicingTests
 
     <Fact>
     Public Async Function Generate_WithNoDefinition_BuildsNothing() As Task
-        SetF("CurrentDefv3", Nothing)
-        Await CType(Run("LoadTheData"), Task)
+        SetF(frm, "CurrentDefv3", Nothing)
+        Await CType(Run(frm, "LoadTheData"), Task)
         Assert.Null(Ins)
-        Assert.Equal(0, CInt(GetF("LoadedLineCount")))
+        Assert.Equal(0, CInt(GetF(frm, "LoadedLineCount")))
     End Function
 
 End Class

@@ -1,5 +1,4 @@
 Imports System.Net.Http
-Imports System.Text.RegularExpressions
 Imports ctxCore.Models
 Imports DevExpress.XtraBars
 Imports DevExpress.XtraRichEdit
@@ -18,8 +17,7 @@ Public Class LetterTests
     Private Shared ReadOnly Web As String = Environment.GetEnvironmentVariable("VALROLIA_TEST_WEB")
 
     Private Shared Function Letters() As frmWriteRib
-        Dim frm = CType(FormatterServices.GetUninitializedObject(GetType(frmWriteRib)), frmWriteRib)
-        GC.SuppressFinalize(frm)
+        Dim frm = NewForm(Of frmWriteRib)()
         Dim t As New DataTable("InvoiceLines")
         t.Columns.Add("InvoiceKey", GetType(Integer))
         t.Columns.Add("Net", GetType(Double))
@@ -28,17 +26,13 @@ Public Class LetterTests
         Next
         Dim ds As New DataSet
         ds.Tables.Add(t)
-        SetField(frm, "v3DataSet", ds)
+        SetF(frm, "v3DataSet", ds)
         Return frm
     End Function
 
-    Private Shared Sub SetField(frm As frmWriteRib, name As String, value As Object)
-        GetType(frmWriteRib).GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(frm, value)
-    End Sub
-
     Private Shared Function Calc(frm As frmWriteRib, name As String, ParamArray args As String()) As CalculateDocumentVariableEventArgs
         Dim e As New CalculateDocumentVariableEventArgs(name, args)
-        GetType(frmWriteRib).GetMethod("rtfResults_CalculateDocumentVariable", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(frm, {Nothing, e})
+        Run(frm, "rtfResults_CalculateDocumentVariable", Nothing, e)
         Return e
     End Function
 
@@ -70,8 +64,7 @@ Public Class LetterTests
         frm.RecId = 42
         frm.UserId = 5
         Dim sd As New BarEditItem With {.EditValue = New Date(2026, 3, 1, 14, 30, 0)}
-        ' A WithEvents field: set through its property.
-        GetType(frmWriteRib).GetProperty("bedtpSD", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(frm, sd)
+        SetF(frm, "bedtpSD", sd)
         Assert.Equal("42", Calc(frm, "@ID").Value)
         Assert.Equal("5", Calc(frm, "@UD").Value)
         Assert.Equal("01/03/2026", Calc(frm, "@SD").Value)
@@ -88,17 +81,15 @@ Public Class LetterTests
         File.WriteAllText(Path.Combine(dir, "Invoice.docx"), "")
         Try
             Dim frm = Letters()
-            SetField(frm, "TheReportsFolder", dir)
-            Dim check = GetType(frmWriteRib).GetMethod("AreThereFilesMissing", BindingFlags.Instance Or BindingFlags.NonPublic)
+            SetF(frm, "TheReportsFolder", dir)
             Dim defs As New List(Of ctxReportDef) From {New ctxReportDef With {.ReportFileName = "Invoice.docx"}, New ctxReportDef With {.ReportFileName = "Statements"}}
-            Assert.True(CBool(check.Invoke(frm, {defs})))
+            Assert.True(CBool(Run(frm, "AreThereFilesMissing", defs)))
             defs.Add(New ctxReportDef With {.ReportFileName = "CustomerLetter.RTF"})
-            Assert.False(CBool(check.Invoke(frm, {defs})))
+            Assert.False(CBool(Run(frm, "AreThereFilesMissing", defs)))
 
-            SetField(frm, "SubReportDefs", New List(Of ctxReportDef) From {New ctxReportDef With {.ReportFileName = "Lines.rtf", .WorkingTableName = "InvoiceLines"}})
-            Dim subPath = GetType(frmWriteRib).GetMethod("GetSubReportPathFromDef", BindingFlags.Instance Or BindingFlags.NonPublic)
-            Assert.Equal(dir & "\Lines.rtf", subPath.Invoke(frm, {"InvoiceLines"}))
-            Assert.Equal("", subPath.Invoke(frm, {"Other"}))
+            SetF(frm, "SubReportDefs", New List(Of ctxReportDef) From {New ctxReportDef With {.ReportFileName = "Lines.rtf", .WorkingTableName = "InvoiceLines"}})
+            Assert.Equal(dir & "\Lines.rtf", Run(frm, "GetSubReportPathFromDef", "InvoiceLines"))
+            Assert.Equal("", Run(frm, "GetSubReportPathFromDef", "Other"))
         Finally
             Directory.Delete(dir, True)
         End Try
@@ -121,24 +112,10 @@ Public Class LetterTests
         Assert.Equal(0, bulk.NotSentCount)
     End Sub
 
-    ''' <summary>An Entra ID access token for the demo user, the sign-in form posted as a browser would.</summary>
-    Private Shared Function GraphToken() As String
-        Const client = "7d2f9c4e-5a1b-4c3d-9e8f-0a1b2c3d4e5f"
-        Dim auth = Web & "demotransport.example/oauth2/v2.0/"
-        Using http As New HttpClient(New HttpClientHandler With {.AllowAutoRedirect = False})
-            Dim back = http.PostAsync(auth & "authorize", New FormUrlEncodedContent(New Dictionary(Of String, String) From {
-                {"client_id", client}, {"redirect_uri", "http://localhost"}, {"scope", "Mail.Send"}, {"username", "demo"}, {"password", "demo"}})).Result.Headers.Location
-            Dim code = Regex.Match(back.Query, "code=([^&]+)").Groups(1).Value
-            Dim json = http.PostAsync(auth & "token", New FormUrlEncodedContent(New Dictionary(Of String, String) From {
-                {"grant_type", "authorization_code"}, {"code", code}, {"client_id", client}, {"redirect_uri", "http://localhost"}})).Result.Content.ReadAsStringAsync().Result
-            Return Regex.Match(json, """access_token"":""([^""]+)""").Groups(1).Value
-        End Using
-    End Function
-
     <Fact>
     Public Sub Emails_GoThroughMicrosoft365_AndOneGraphRefusesIsCountedNotSent()
         Dim man As New OfficeManager(Nothing)
-        Dim client As New GraphServiceClient(New HttpClient(), New BaseBearerTokenAuthenticationProvider(New OfficeTokenProvider With {.OfficeToken = GraphToken()}), Web & "v1.0")
+        Dim client As New GraphServiceClient(New HttpClient(), New BaseBearerTokenAuthenticationProvider(New OfficeTokenProvider With {.OfficeToken = DemoToken()}), Web & "v1.0")
         GetType(OfficeManager).GetProperty("GraphClient").SetValue(man, client)
         Assert.Equal("Demo User", man.GetUsersName().Result)
         Dim bulk As New BulkEmailer(man) With {.UseMS365 = True, .DefFromAddress = "office@demo-transport.test"}

@@ -1,6 +1,4 @@
 Imports System.Data
-Imports System.Net.Http
-Imports System.Text.RegularExpressions
 Imports System.Xml.Linq
 Imports ctxCore.Models
 Imports dalneRio
@@ -18,7 +16,6 @@ Public Class ReportTests
 
     Private Shared ReadOnly Sql As String = Environment.GetEnvironmentVariable("VALROLIA_TEST_SQL")
     Private Shared ReadOnly Web As String = Environment.GetEnvironmentVariable("VALROLIA_TEST_WEB")
-    Private Const BF As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
     Private Shared ReadOnly Journeys As New Lazy(Of Boolean)(Function() New ctxDBS.DataFactory(Sql).ExecuteSQLListAsync(New List(Of String) From {
         "INSERT INTO Trips (RequestId, PuName, DoName, PuTime, ExternalPrice, AccRef, InvoiceKey, ctStatus) VALUES (1, 'RepTest A', 'Shop', '2033-05-02 09:00', 4, 'BAKER01', 0, 0), (1, 'RepTest B', 'Shop', '2033-05-20 09:00', 5, 'BAKER01', 0, 0), (1, 'RepTest C', 'Shop', '2033-06-01 09:00', 6, 'BAKER01', 0, 0)",
         "CREATE PROCEDURE dbo.RepTestDone @SD date, @FD date AS UPDATE Trips SET Subjective = 'DONE' WHERE PuName LIKE 'RepTest%'"}).Result > 0)
@@ -27,24 +24,9 @@ Public Class ReportTests
         Return New ctxReportingCore.ctxReporting(Sql).LoadAllReports().Result.AllReportDefs.Single(Function(r) r.ReportName = name)
     End Function
 
-    Private Shared Sub SetF(frm As frmQReport, name As String, value As Object)
-        Dim p = GetType(frmQReport).GetProperty(name, BF)
-        If p IsNot Nothing Then p.SetValue(frm, value) Else GetType(frmQReport).GetField(name, BF).SetValue(frm, value)
-    End Sub
-
-    Private Shared Function GetF(frm As frmQReport, name As String) As Object
-        Dim p = GetType(frmQReport).GetProperty(name, BF)
-        Return If(p IsNot Nothing, p.GetValue(frm), GetType(frmQReport).GetField(name, BF).GetValue(frm))
-    End Function
-
-    Private Shared Sub Run(frm As frmQReport, name As String, ParamArray args As Object())
-        GetType(frmQReport).GetMethod(name, BF).Invoke(frm, args)
-    End Sub
-
     ''' <summary>A quick report window holding a definition, with the ribbon items its criteria use.</summary>
     Private Shared Function QuickReport(d As ctxReportDef) As frmQReport
-        Dim frm = CType(FormatterServices.GetUninitializedObject(GetType(frmQReport)), frmQReport)
-        GC.SuppressFinalize(frm)
+        Dim frm = NewForm(Of frmQReport)()
         For Each n In {"bedtpSD", "bedtpFD", "becboOpt1", "becboOpt2", "beTxtOpt"}
             SetF(frm, n, New BarEditItem())
         Next
@@ -144,23 +126,10 @@ Public Class ReportTests
         Assert.Equal("0", New ctxDBS.DataFactory(Sql).GetOneValueAsync("SELECT COUNT(*) FROM Trips WHERE Subjective = 'DONE'").Result)
     End Sub
 
-    ''' <summary>An access token of the demo user from the web stand-in's sign-in, posted as a browser would.</summary>
-    Private Shared Function Token() As String
-        Const client = "7d2f9c4e-5a1b-4c3d-9e8f-0a1b2c3d4e5f"
-        Dim auth = Web & "demotransport.example/oauth2/v2.0/"
-        Using http As New HttpClient(New HttpClientHandler With {.AllowAutoRedirect = False})
-            Dim back = http.PostAsync(auth & "authorize", New FormUrlEncodedContent(New Dictionary(Of String, String) From {
-                {"client_id", client}, {"redirect_uri", "http://localhost"}, {"scope", "Mail.Send"}, {"username", "demo"}, {"password", "demo"}})).Result.Headers.Location
-            Dim json = http.PostAsync(auth & "token", New FormUrlEncodedContent(New Dictionary(Of String, String) From {{"grant_type", "authorization_code"},
-                {"code", Regex.Match(back.Query, "code=([^&]+)").Groups(1).Value}, {"client_id", client}, {"redirect_uri", "http://localhost"}})).Result.Content.ReadAsStringAsync().Result
-            Return Regex.Match(json, """access_token"":""([^""]+)""").Groups(1).Value
-        End Using
-    End Function
-
     ''' <summary>Downloads a project's templates into a new folder as Update Report Templates does.</summary>
     Private Shared Function Download(project As String, dir As String) As ProjectCloudStorageAPI
         ProjectCloudStorageAPI.DataRootURL = Web & "api/"
-        Dim store As New ProjectCloudStorageAPI(project, Nothing, dir) With {.AccessToken = Token(), .LocalReportsFolder = dir}
+        Dim store As New ProjectCloudStorageAPI(project, Nothing, dir) With {.AccessToken = DemoToken(), .LocalReportsFolder = dir}
         store.DownloadAllFiles().Wait()
         Return store
     End Function
