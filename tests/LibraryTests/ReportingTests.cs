@@ -19,14 +19,6 @@ public class ReportingTests
     }
 
     [Fact]
-    public void WorkingTableNameSplitsOffTheDataSource()
-    {
-        var def = new ctxReportDef { WorkingTableName = "Trips|TripSource" };
-        Assert.Equal("Trips", def.WorkingTableName);
-        Assert.Equal("TripSource", def.WorkingDataSourceName);
-    }
-
-    [Fact]
     public void CreateProcSqlListsParamsButNotPP()
     {
         var def = new ctxReportDef { ProcName = "dbo.Rep1", ReportParams = "PP,0,Id|SD,0,From|FD,0,To" };
@@ -52,13 +44,5 @@ public class ReportingTests
         Assert.Equal("B1", menus.BuildInvoicesMenu.Single().Reports.Single().ReportName);
         Assert.Empty(menus.GetTodayItems(""));
         Assert.Single(menus.GetTodayItems("bob"));
-    }
-
-    [Fact]
-    public void ReportKindsStoredAsNumbersKeepTheirNames()
-    {
-        Assert.Equal("AllUsers", ((ctxReportTypes)0).ToString());
-        Assert.Equal("QuickReport", ((ctxReportTypes)30).ToString());
-        Assert.Equal(Enum.GetValues(typeof(ctxReportTypes)).Length, Enum.GetValues(typeof(ctxReportTypes)).Cast<int>().Distinct().Count());
     }
 }

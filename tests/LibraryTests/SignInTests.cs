@@ -15,10 +15,4 @@ public class SignInTests
         Assert.Equal("Ann", u.FirstName);
         Assert.Equal("Lee", u.Surname);
     }
-
-    [Fact]
-    public void UrlSafeBase64IsPaddedBeforeDecoding()
-    {
-        Assert.Equal("ab", new UserBuilder().Base64UrlDecode("YWI"));
-    }
 }

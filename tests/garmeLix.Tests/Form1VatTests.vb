@@ -6,15 +6,11 @@ Public Class Form1VatTests
     Private Shared ReadOnly Form As Form1 = NewForm(Of Form1)()
 
     <Fact>
-    Public Sub VatToAdd_IsRateOfNetRoundedToPence()
+    Public Sub VatToAdd_IsRateOfNetRoundedToPence_HalvesToEven()
         Assert.Equal(20D, Form.GetTheVatToAdd(20D, 100D))
         Assert.Equal(2.47D, Form.GetTheVatToAdd(20D, 12.34D))
-        Assert.Equal(0D, Form.GetTheVatToAdd(0D, 100D))
-    End Sub
-
-    <Fact>
-    Public Sub VatToAdd_RoundsHalvesToEven()
         Assert.Equal(0.12D, Form.GetTheVatToAdd(12.5D, 1D))
+        Assert.Equal(0D, Form.GetTheVatToAdd(0D, 100D))
     End Sub
 
     <Fact>
