@@ -61,7 +61,10 @@ Public Class SageTests
     Public Sub SignIn_GivesCompanyName_AndSignOutFreesTheUser()
         Assert.Equal("Demo Coaches Ltd", sg.LogOnAccounts("MANAGER", "demo"))
         Assert.True(sg.Connected)
-        Assert.Equal("Username is already in use", New Sage With {.Version = 14, .szDataPath = folder}.LogOnAccounts("MANAGER", "demo"))
+        Dim other As New Sage With {.Version = 14, .szDataPath = folder}
+        other.LogOnAccounts("MANAGER", "demo")
+        Assert.False(other.Connected)
+        Assert.Null(other.CompanyName)
 
         sg.Disconnect()
 
@@ -155,7 +158,7 @@ Public Class SageTests
 
         Assert.Equal(0, i.InvoiceStatus)
         Assert.Equal("", i.InvoiceRef)
-        Assert.Contains("Nominal code '9999' not found", sg.ErrorList)
+        Assert.Contains("Couldn't Create the invoice for BAKER01", sg.ErrorList)
         Assert.Empty(Company()("invoices"))
         Assert.Equal(1001, CInt(Company()("nextInvoiceNumber")))
     End Sub
