@@ -17,7 +17,8 @@ public class SqlStandIn : ICollectionFixture<SqlStandIn>
     public static readonly string Sql = Environment.GetEnvironmentVariable("VALROLIA_TEST_SQL") ?? "";
     public static List<SimpleParam> P(params object[] nv)
         => Enumerable.Range(0, nv.Length / 2).Select(i => new SimpleParam { ParamName = (string)nv[2 * i], ParamValue = nv[2 * i + 1] }).ToList();
-    public static string One(string sql) => new DataFactory(Sql).GetOneValueAsync(sql).Result;
+    public static string One(string sql, params object[] nv)
+        => new DataFactory(Sql).GetDataTableFromSQLAsync(sql, "", P(nv)).Result.Rows.Cast<DataRow>().Select(r => r[0].ToString()).FirstOrDefault() ?? "";
     // The system and account workspaces, made as the program's start makes them.
     public bool Updated, AccountsRefreshed;
     public SqlStandIn()
@@ -83,9 +84,9 @@ public class DataFactoryDbTests
         var t = await df.GetDataTableFromSQLAsync("SELECT Name, Qty FROM LibTestItems WHERE ItemId = @Id", "", SqlStandIn.P("@Id", id));
         Assert.Equal("ctResults", t.TableName);
         Assert.Equal("text'A", t.Rows[0]["Name"]);
-        Assert.Equal("7", await df.GetOneValueAsync("SELECT Qty FROM LibTestItems WHERE ItemId = " + id));
-        Assert.Equal(1, await df.ExecuteCommandSQLAsync("DELETE FROM LibTestItems WHERE ItemId = " + id));
-        Assert.Equal("", await df.GetOneValueAsync("SELECT Qty FROM LibTestItems WHERE ItemId = " + id));
+        Assert.Equal("7", await df.GetOneValueAsync("SELECT Qty FROM LibTestItems WHERE Name = 'text''A'"));
+        Assert.Equal(1, await df.ExecuteCommandSQLAsync("DELETE FROM LibTestItems WHERE Name = 'text''A'"));
+        Assert.Equal("", await df.GetOneValueAsync("SELECT Qty FROM LibTestItems WHERE Name = 'text''A'"));
         Assert.Equal(0, df.ErrorCount());
     }
 
@@ -128,7 +129,7 @@ public class SettingsDbTests
             Assert.True(await df.DoesFieldExistAsync(tb, fld), tb + "." + fld);
         var names = Objects(new galretiaSystemSQLWorkspace()).Concat(Objects(new galretiaAccountSQLWorkspace())).ToList();
         Assert.True(names.Count > 30);
-        Assert.Empty(names.Where(n => SqlStandIn.One("SELECT object_id('" + n + "')") == ""));
+        Assert.Empty(names.Where(n => SqlStandIn.One("SELECT object_id(@N)", "@N", n) == ""));
         var mgr = new ctxSettingsManager(df);
         Assert.True(await mgr.RefreshWorkspace(new galretiaSystemSQLWorkspace()));
         Assert.Equal(0, mgr.SystemErrorCount());
@@ -211,13 +212,13 @@ public class ReportingDbTests
         var rep = new ctxReporting(SqlStandIn.Sql);
         var build = (await rep.LoadAllReports()).AllReportDefs.Single(d => d.ReportType == ctxReportTypes.BuildInvoicesReport);
         Assert.True(await rep.RunCtxSuccessProc(build, Range("2001-02-01", "2001-02-28")));
-        Assert.Equal("990001", SqlStandIn.One("SELECT InvoiceKey FROM Trips WHERE JourneyId = " + trip));
+        Assert.Equal("990001", SqlStandIn.One("SELECT InvoiceKey FROM Trips WHERE JourneyId = @T", "@T", trip));
         Assert.Equal(0, rep.ctErrorCount);
         var failing = new ctxReportDef { SuccessProcName = "dbo.LibTestFailingSuccess" };
         Assert.False(await rep.RunCtxSuccessProc(failing, new List<ctxParam> { new ctxParam { ParamName = "ID", ParamValue = trip } }));
         Assert.Equal(1, rep.ctErrorCount);
-        Assert.Equal("990001", SqlStandIn.One("SELECT InvoiceKey FROM Trips WHERE JourneyId = " + trip));
-        await df.ExecuteCommandSQLAsync("DELETE FROM InvoiceLines WHERE InvoiceKey = 990001 DELETE FROM Trips WHERE JourneyId = " + trip);
+        Assert.Equal("990001", SqlStandIn.One("SELECT InvoiceKey FROM Trips WHERE JourneyId = @T", "@T", trip));
+        await df.ExecuteSQLCommandAsync("DELETE FROM InvoiceLines WHERE InvoiceKey = 990001 DELETE FROM Trips WHERE JourneyId = @T", SqlStandIn.P("@T", trip));
         Assert.Equal(0, df.ErrorCount());
     }
 
