@@ -23,14 +23,13 @@ Public Class InvoicingData
         Dim df = Central.MyDataFactory
         If df.GetOneValueAsync("SELECT OBJECT_ID('galretiaSys_Accounts.InsertNewInvoice')").Result = "" Then Central.PerformSystemVersionCheck().Wait()
         Central.LoadAllStandardSystemStuff()
-        Dim trip = "INSERT INTO Trips (RequestId, PuName, DoName, PuTime, ExternalPrice, AccRef, InvoiceKey, ctStatus) VALUES (1, 'Home', 'Shop', '{0}', {1}, '{2}', 0, 0)"
         df.ExecuteSQLListAsync(New List(Of String) From {
             "INSERT INTO Companies (CompanyName, InvCounter, CredCounter, BatchCounter, ctRules, ctIcon, CtId, LastEdit, DateCreated, ctStatus, ctStaff, ctReason, Score, CompanyPath, DescMode) VALUES ('InvTest Transport', 3000, 900, 20, '', 0, NEWID(), GETDATE(), GETDATE(), 0, 'TEST', '', 0, '', 0)",
             "INSERT INTO ctxCustomers (AccRef, AccName, CompanyId, PlaceId, PersonId, Objective, Subjective, LinkedRef, ctStatus, ctStaff, LastEdit) SELECT 'INVT01', 'Ivy Test', CompanyId, 1, 1, '4000', '1', '', 0, 'TEST', GETDATE() FROM Companies WHERE CompanyName = 'InvTest Transport'",
             "INSERT INTO ctxCustomers (AccRef, AccName, CompanyId, PlaceId, PersonId, Objective, Subjective, LinkedRef, ctStatus, ctStaff, LastEdit) SELECT 'INVT02', 'Ian Test', CompanyId, 2, 2, '4000', '1', '', 0, 'TEST', GETDATE() FROM Companies WHERE CompanyName = 'InvTest Transport'",
-            String.Format(trip, "2031-03-03 09:00", 10, "INVT01"), String.Format(trip, "2031-03-04 09:00", 10, "INVT01"),
-            String.Format(trip, "2031-03-05 09:00", 20, "INVT02"), String.Format(trip, "2031-03-06 09:00", 5, ""),
-            String.Format(trip, "2031-04-03 09:00", 7.5, "INVT01"), String.Format(trip, "2031-04-04 09:00", 30, "INVT02"),
+            "INSERT INTO Trips (RequestId, PuName, DoName, PuTime, ExternalPrice, AccRef, InvoiceKey, ctStatus) VALUES (1, 'Home', 'Shop', '2031-03-03 09:00', 10, 'INVT01', 0, 0), " &
+            "(1, 'Home', 'Shop', '2031-03-04 09:00', 10, 'INVT01', 0, 0), (1, 'Home', 'Shop', '2031-03-05 09:00', 20, 'INVT02', 0, 0), (1, 'Home', 'Shop', '2031-03-06 09:00', 5, '', 0, 0), " &
+            "(1, 'Home', 'Shop', '2031-04-03 09:00', 7.5, 'INVT01', 0, 0), (1, 'Home', 'Shop', '2031-04-04 09:00', 30, 'INVT02', 0, 0)",
             "CREATE PROCEDURE dbo.InvTestOptions @SD date, @FD date, @SV bigint, @ZN varchar(50), @DT datetime AS SET NOCOUNT ON " &
             "SELECT 'Service ' + CAST(@SV AS varchar(10)) + ' in ' + @ZN + ' on ' + CONVERT(varchar(10), @DT, 103) AS Details, 'INVT01' AS AccRef, " &
             "CAST(1 AS money) AS Net, CAST(0.2 AS money) AS VAT, CAST(1.2 AS money) AS Gross, '4000' AS Nominal, '1' AS Department, '' AS Objective, " &
@@ -70,8 +69,11 @@ Public Class InvoicingTests
         SetF(frm, "btnFixMissingAccountRefs", New BarButtonItem())
     End Sub
 
-    Private Function One(sql As String) As String
-        Return data.Central.MyDataFactory.GetOneValueAsync(sql).Result
+    ''' <summary>The first value of the query's first row, "" for none; @C in it is the test company's id, @K the key given.</summary>
+    Private Function One(sql As String, Optional key As Long = 0) As String
+        Dim t = data.Central.MyDataFactory.GetDataTableFromSQLAsync(sql, "", New List(Of SimpleParam) From {
+            New SimpleParam With {.ParamName = "@C", .ParamValue = Company.CompanyId}, New SimpleParam With {.ParamName = "@K", .ParamValue = key}}).Result
+        Return If(t.Rows.Count = 0, "", t.Rows(0)(0).ToString())
     End Function
 
     Private ReadOnly Property Ins As BindingList(Of Invoice)
@@ -157,9 +159,9 @@ Public Class InvoicingTests
 
         Assert.True(Await CType(Run(frm, "SaveGeneratedInvoices"), Task(Of Boolean)))
 
-        Dim where = $" FROM Invoices WHERE CompanyId = {Company.CompanyId} AND Batch = 21"
+        Dim where = " FROM Invoices WHERE CompanyId = @C AND Batch = 21"
         Assert.Equal({"2", "3001", "3002"}, {One("SELECT COUNT(*)" & where), One("SELECT MIN(InvoiceNumber)" & where), One("SELECT MAX(InvoiceNumber)" & where)})
-        Dim co = $" FROM Companies WHERE CompanyId = {Company.CompanyId}"
+        Dim co = " FROM Companies WHERE CompanyId = @C"
         Assert.Equal({"3002", "21"}, {One("SELECT InvCounter" & co), One("SELECT BatchCounter" & co)})
         Assert.Equal("0", One("SELECT COUNT(*) FROM Trips WHERE PuTime >= '2031-04-01' AND PuTime < '2031-05-01' AND ISNULL(InvoiceKey, 0) = 0"))
         Assert.Equal(21, CType(GetF(frm, "LastBatches"), List(Of cboBatchItem))(0).Batch)
@@ -192,7 +194,7 @@ Public Class InvoicingTests
 
     <Fact>
     Public Async Function CreditNote_SavedWithItsNumberAndTotals_ThenCancelledAndConfirmed() As Task
-        Dim cred = CInt(One($"SELECT CredCounter FROM Companies WHERE CompanyId = {Company.CompanyId}"))
+        Dim cred = CInt(One("SELECT CredCounter FROM Companies WHERE CompanyId = @C"))
         Dim ln As New InvoiceLine With {.Details = "Refund of overcharge", .AccRef = "INVT01", .LineType = 2, .Net = 10D, .VATRate = 20, .CompanyId = Company.CompanyId}
         ln.VAT = frm.GetTheVatToAdd(20D, ln.Net)
         ln.Gross = ln.Net + ln.VAT
@@ -206,24 +208,24 @@ Public Class InvoicingTests
         inv.UpdateLinesWithKeys()
         Await CType(Run(frm, "SaveInvoiceLines"), Task(Of Integer))
 
-        Dim row = $" FROM Invoices WHERE InvoiceKey = {inv.InvoiceKey}"
+        Dim row = " FROM Invoices WHERE InvoiceKey = @K"
         Assert.Equal(cred + 1, inv.InvoiceNumber)
-        Assert.Equal({CStr(cred + 1), "2"}, {One("SELECT InvoiceNumber" & row), One("SELECT InvoiceType" & row)})
-        Assert.Equal(12D, CDec(One("SELECT InvoiceGross" & row)))
-        Assert.Equal(CStr(cred + 1), One($"SELECT CredCounter FROM Companies WHERE CompanyId = {Company.CompanyId}"))
+        Assert.Equal({CStr(cred + 1), "2"}, {One("SELECT InvoiceNumber" & row, inv.InvoiceKey), One("SELECT InvoiceType" & row, inv.InvoiceKey)})
+        Assert.Equal(12D, CDec(One("SELECT InvoiceGross" & row, inv.InvoiceKey)))
+        Assert.Equal(CStr(cred + 1), One("SELECT CredCounter FROM Companies WHERE CompanyId = @C"))
 
         ' Cancel: the same saves with status 50 update the stored rows.
         inv.ctStatus = 50
         ln.ctStatus = 50
         Await CType(Run(frm, "SaveInvoice"), Task(Of Integer))
         Await CType(Run(frm, "SaveInvoiceLines"), Task(Of Integer))
-        Assert.Equal("50", One("SELECT ctStatus" & row))
-        Dim lines = $" FROM InvoiceLines WHERE InvoiceKey = {inv.InvoiceKey}"
-        Assert.Equal({"1", "50"}, {One("SELECT COUNT(*)" & lines), One("SELECT MAX(ctStatus)" & lines)})
+        Assert.Equal("50", One("SELECT ctStatus" & row, inv.InvoiceKey))
+        Dim lines = " FROM InvoiceLines WHERE InvoiceKey = @K"
+        Assert.Equal({"1", "50"}, {One("SELECT COUNT(*)" & lines, inv.InvoiceKey), One("SELECT MAX(ctStatus)" & lines, inv.InvoiceKey)})
 
         ' Confirm batch (Print Only): the invoice takes its number as reference and the confirmed status.
         Await CType(Run(frm, "UpdateCompletedInvoice", CInt(inv.InvoiceKey), CStr(inv.InvoiceNumber), CInt(InvoiceStatusEnum.Confirmed)), Task)
-        Assert.Equal({CStr(cred + 1), "3"}, {One("SELECT InvoiceRef" & row), One("SELECT InvoiceStatus" & row)})
+        Assert.Equal({CStr(cred + 1), "3"}, {One("SELECT InvoiceRef" & row, inv.InvoiceKey), One("SELECT InvoiceStatus" & row, inv.InvoiceKey)})
     End Function
 
     <Fact>
