@@ -57,6 +57,10 @@ Public Class frmWizQBConfig
 
     End Sub
 
+    Private Sub WizardControl1_CancelClick(sender As System.Object, e As System.ComponentModel.CancelEventArgs) Handles WizardControl1.CancelClick
+        UserCancelled = True
+    End Sub
+
 
     ''' <summary>
     ''' Returns "" on success, otherwise a message for lbSuccess. Callers test for exactly "".

@@ -1,5 +1,7 @@
 Imports System.ComponentModel
 Imports System.Net.Http
+Imports System.Reflection
+Imports System.Runtime.Serialization
 Imports ctxCore.Models
 Imports garmeLix
 Imports Intuit.Ipp.Core
@@ -161,5 +163,20 @@ Public Class QuickBooksTests
 
         Assert.Equal(0, bad.InvoiceStatus)
         Assert.Equal({" Invalid Nominal"}, qb.ErrorList)
+    End Sub
+
+    <Fact>
+    Public Sub Wizard_Cancel_TellsTheCallerTheUserCancelled()
+        Dim wiz = CType(FormatterServices.GetUninitializedObject(GetType(frmWizQBConfig)), frmWizQBConfig)
+        GC.SuppressFinalize(wiz)
+        ' Made without its constructor too: a control's needs a display.
+        Dim control = CType(FormatterServices.GetUninitializedObject(GetType(DevExpress.XtraWizard.WizardControl)), DevExpress.XtraWizard.WizardControl)
+        GC.SuppressFinalize(control)
+        ' A WithEvents field: set through its property, which joins the form's handlers.
+        GetType(frmWizQBConfig).GetProperty("WizardControl1", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(wiz, control)
+
+        control.Cancel()
+
+        Assert.True(wiz.UserCancelled)
     End Sub
 End Class
