@@ -453,6 +453,16 @@ Partial Public Class frmWriteRib
         End Try
     End Sub
 
+    Private Sub btnDownloadTemplates_ItemClick(sender As Object, e As ItemClickEventArgs) Handles btnDownloadTemplates.ItemClick
+        Try
+            ' The download frmWriteRib_Shown offers, into the templates folder (created if missing).
+            ShowBusy(True)
+            bwTemplates.RunWorkerAsync(Directory.CreateDirectory(CentralApp.TemplatesPath).FullName)
+        Catch ex As Exception
+            MsgBox(ex.Message & " in DownloadTemplatesClick")
+        End Try
+    End Sub
+
     Private Sub becboTemplates_EditValueChanged(sender As Object, e As EventArgs) Handles becboTemplates.EditValueChanged
         Try
             ' The combo's EditValue must be a cboValuItem. Text becomes the form title, and
