@@ -337,16 +337,6 @@ namespace DevExpress.XtraBars.Ribbon
             finally { building = false; ResumeLayout(true); }
         }
 
-        static Control Find(Control root, BarItem item)
-        {
-            foreach (Control c in root.Controls)
-            {
-                if (c.Tag == item) return c;
-                var f = Find(c, item);
-                if (f != null) return f;
-            }
-            return null;
-        }
         public IEnumerable<string> ShownPageTexts => tabs.TabPages.Cast<TabPage>().Select(t => t.Text);
     }
 
