@@ -442,8 +442,9 @@ namespace DevExpress.XtraGrid.Views.Grid
         {
             if (!IsMain) return;
             if (e.RowIndex < 0 || e.ColumnIndex < 0 || dgv.Rows[e.RowIndex].IsNewRow) return;
-            // A tick shows the row's mark as it is now, also for a row added to the bound list after binding.
-            if (dgv.Columns[e.ColumnIndex].Name == CheckName) { e.Value = IsChecked(e.RowIndex); e.FormattingApplied = true; return; }
+            // A tick shows the row's mark as it is now, also for a row added to the bound list after binding
+            // (Mono draws a check box from its cell's value, not the formatted one).
+            if (dgv.Columns[e.ColumnIndex].Name == CheckName) { var on = IsChecked(e.RowIndex); if (!Equals(e.Value, on)) dgv.Rows[e.RowIndex].Cells[e.ColumnIndex].Value = on; return; }
             var col = ColumnOf(e.ColumnIndex);
             if (col == null) return;
             if (!string.IsNullOrEmpty(col.DisplayFormat.FormatString) && e.Value != null && !(e.Value is DBNull))
