@@ -285,7 +285,7 @@ namespace WebApi
             ["ctxStaffLevel"] = (string)profile["RoleRef"] == "Admin" ? 3 : 1,
             ["Email"] = (string)user["Email"], ["AdminEmail"] = (string)prj["AdminEmail"], ["ProjectName"] = (string)prj["ProjectName"],
             ["DbName"] = (string)prj["DbName"], ["ServerName"] = st.SqlServer, ["CurrentIP"] = "", ["Default"] = isDefault,
-            ["LicenceExpiry"] = (DateTime)prj["LicenceExpiry"], ["IsLocal"] = false, ["LocalConfig"] = "",
+            ["LicenceExpiry"] = (DateTime?)prj["LicenceExpiry"] ?? DateTime.MinValue, ["IsLocal"] = false, ["LocalConfig"] = "",
             ["UserGeneralProfile"] = profile["GeneralProfile"]?.ToJsonString() ?? "",
             ["ProjectConnectionString"] = ((string)prj["ProjectConnectionString"]).Replace("{SqlServer}", st.SqlServer),
             ["DisplayName"] = (string)user["DisplayName"]

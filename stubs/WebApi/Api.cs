@@ -58,7 +58,7 @@ namespace WebApi
                 ["DbName"] = (string)prj["DbName"], ["AdminEmail"] = (string)prj["AdminEmail"],
                 ["UserName"] = (string)user["DisplayName"], ["Email"] = (string)user["Email"],
                 ["IsDemo"] = (bool?)prj["IsDemo"] ?? false, ["IsActivation"] = false,
-                ["AccountExpiry"] = (DateTime)prj["AccountExpiry"],
+                ["AccountExpiry"] = (DateTime?)prj["AccountExpiry"] ?? DateTime.MinValue,
                 ["GeneralProfile"] = gen, ["AppProfile"] = app
             };
         }
