@@ -20,8 +20,8 @@ namespace DevExpress.XtraPrinting
     public enum PrintingSystemCommand { None = 0 }
     public class PrintingSystem
     {
-        readonly Dictionary<PrintingSystemCommand, CommandVisibility> shown = new Dictionary<PrintingSystemCommand, CommandVisibility>();
-        public void SetCommandVisibility(PrintingSystemCommand c, CommandVisibility v) => shown[c] = v;
+        // The preview window has no command buttons to hide.
+        public void SetCommandVisibility(PrintingSystemCommand c, CommandVisibility v) { }
     }
 }
 
