@@ -275,6 +275,7 @@ namespace DevExpress.XtraEditors
                 if (DataSource == p.DataSource) return;
                 DisplayMember = p.DisplayMember; ValueMember = p.ValueMember ?? "";
                 DataSource = p.DataSource;
+                SelectedIndex = -1; // a bound ComboBox picks its first row; the lookup starts empty
             });
         }
         public RepositoryItemSearchLookUpEdit Properties => props;

@@ -186,7 +186,7 @@ namespace DevExpress.XtraRichEdit
         internal PrintDocument CreatePrintDocument() { var m = Document.Model; return (ShowsMerged ? shown : m).Printer(RtDoc.TokenText); }
         public void Print() => Printing(d => d.Print());
         public void ShowPrintDialog() => Printing(d => { using (var p = new PrintDialog { Document = d, AllowPrintToFile = true, UseEXDialog = true }) if (p.ShowDialog(FindForm()) == DialogResult.OK) d.Print(); });
-        public void ShowPrintPreview() => Printing(d => { using (var p = new Utils.PrintPreviewWindow { Document = d }) p.ShowDialog(FindForm()); });
+        public void ShowPrintPreview() => Printing(d => { using (var p = new Utils.PrintPreviewWindow { Document = d, Width = 900, Height = 700 }) p.ShowDialog(FindForm()); });
         void Printing(Action<PrintDocument> run)
         {
             try { using (var d = CreatePrintDocument()) run(d); }
