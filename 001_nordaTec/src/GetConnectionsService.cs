@@ -46,10 +46,15 @@ namespace nordaTec
             return message;
         }
 
+        static string Esc(object? v)
+        {
+            return Uri.EscapeDataString(v?.ToString() ?? "");
+        }
+
         /// <summary>
-        /// Once a non-empty token is set on the client, addedToken stays true, so setting Token to
-        /// a new value later does not change the shared client's default header. Only
-        /// BuildGetMessage reads Token again on every call.
+        /// BuildPostClient calls this again when Token no longer matches the client's default
+        /// header, so a new Token is applied on the next call. BuildGetMessage also reads Token
+        /// on every call.
         /// </summary>
         bool AddTokenToClient()
         {
@@ -78,7 +83,7 @@ namespace nordaTec
         /// <summary>
         /// Every public call runs this first. The first time, it creates the client through
         /// ctxClientFactory with AppProxy and attaches the token if there is one. Later it attaches
-        /// the token only if none was attached before. A client created while Token was empty gets
+        /// the token if none was attached before or if Token has changed. A client created while Token was empty gets
         /// the header on a later call once Token is filled.
         /// </summary>
         bool BuildPostClient()
@@ -96,7 +101,7 @@ namespace nordaTec
                         addedToken=true;
                     }
                 }
-                else if (( !string.IsNullOrEmpty(Token))&& (addedToken==false))
+                else if (( !string.IsNullOrEmpty(Token))&& (addedToken==false || client.DefaultRequestHeaders.Authorization?.Parameter != Token))
                 {
                     // The result of AddTokenToClient is ignored. If it fails, ErrorString is set
                     // but this method still returns true.
@@ -153,7 +158,7 @@ namespace nordaTec
                 ctxCore.Models.B2CConfig conf = null;
                 // confKey and AppKey are joined into the query without URL escaping, so a value
                 // containing '&', '#' or spaces changes the query the server receives. The same
-                // applies to every URL in this class built by concatenation.
+                // applies to other URLs in this class built by concatenation without escaping.
                 var path = ctxAPIMappings.GetB2CConfigURL + "?ConfKey=" + confKey + "&AppKey="+AppKey;
                 var response = await client.GetAsync(path);
                 if (response.IsSuccessStatusCode)
@@ -275,11 +280,9 @@ namespace nordaTec
             }
             catch (Exception ex)
             {
-                // ex.InnerException can be null, for example for a NullReferenceException. Reading
-                // .Message then throws again from inside the catch and the exception reaches the
-                // caller. This applies to every catch that reads InnerException without a null
-                // check.
-                ErrorString=ex.InnerException.Message;
+                // ex.InnerException can be null, for example for a NullReferenceException; the
+                // outer message is used then.
+                ErrorString=ex.InnerException?.Message ?? ex.Message;
                 return false;
             }
         }
@@ -295,7 +298,7 @@ namespace nordaTec
                 {
                     return "";
                 }
-                var myUrl = new Uri(ctxAPIMappings.ctxRegisterNewUserUrl + "?UserName=" + nme + "&UserEmail=" + email);
+                var myUrl = new Uri(ctxAPIMappings.ctxRegisterNewUserUrl + "?UserName=" + Esc(nme) + "&UserEmail=" + Esc(email));
 
                 HttpContent newContent = new StringContent(System.Text.Json.JsonSerializer.Serialize(profile),
                                             System.Text.Encoding.UTF8, "application/json");
@@ -316,7 +319,7 @@ namespace nordaTec
             }
             catch (Exception ex)
             {
-                ErrorString=ex.InnerException.Message;
+                ErrorString=ex.InnerException?.Message ?? ex.Message;
                 return "";
             }
         }
@@ -363,7 +366,7 @@ namespace nordaTec
             catch (Exception ex)
             {
                 // Appends instead of replacing, so any earlier error text stays in front.
-                ErrorString = ErrorString + " " + ex.InnerException.Message;
+                ErrorString = ErrorString + " " + (ex.InnerException?.Message ?? ex.Message);
                 return null;
             }
 
@@ -383,8 +386,8 @@ namespace nordaTec
                 }
 
                 var myUrl = new Uri(ctxAPIMappings.AddDemoUserURL + "?AppKey=" + AppKey
-                   + "&InfoText=" + infoText
-                   + "&UserEmail=" + userEmail);
+                   + "&InfoText=" + Esc(infoText)
+                   + "&UserEmail=" + Esc(userEmail));
               
                 HttpResponseMessage response = await client.GetAsync(myUrl);
 
@@ -406,7 +409,7 @@ namespace nordaTec
             }
             catch (Exception ex)
             {
-                ErrorString = ErrorString + " " + ex.InnerException.Message;
+                ErrorString = ErrorString + " " + (ex.InnerException?.Message ?? ex.Message);
                 return null;
             }
         }
@@ -423,8 +426,8 @@ namespace nordaTec
                 {
                     return false;
                 }
-                var myUrl = new Uri(ctxAPIMappings.torrelorStaffUrl + "?ProjectId=" + ProjectId + "&Email=" + email
-                   + "&DisplayName=" + displayname);
+                var myUrl = new Uri(ctxAPIMappings.torrelorStaffUrl + "?ProjectId=" + ProjectId + "&Email=" + Esc(email)
+                   + "&DisplayName=" + Esc(displayname));
                 
 
                 var response1 = await client.PostAsync(myUrl, null);
@@ -440,7 +443,7 @@ namespace nordaTec
             }
             catch (Exception ex)
             {
-                ErrorString=ex.InnerException.Message;
+                ErrorString=ex.InnerException?.Message ?? ex.Message;
                 return false;
             }
         }
@@ -473,7 +476,7 @@ namespace nordaTec
             }
             catch (Exception ex)
             {
-                ErrorString=ex.InnerException.Message;
+                ErrorString=ex.InnerException?.Message ?? ex.Message;
                 return false;
             }
         }
@@ -517,7 +520,7 @@ namespace nordaTec
             }
             catch (Exception ex)
             {
-                ErrorString = ErrorString + " " + ex.InnerException.Message;
+                ErrorString = ErrorString + " " + (ex.InnerException?.Message ?? ex.Message);
                 return null;
             }
         }
@@ -557,7 +560,7 @@ namespace nordaTec
             }
             catch (Exception ex)
             {
-                ErrorString = ErrorString + " " + ex.InnerException.Message;
+                ErrorString = ErrorString + " " + (ex.InnerException?.Message ?? ex.Message);
                 return null;
             }
         }
@@ -601,7 +604,7 @@ namespace nordaTec
             }
             catch (Exception ex)
             {
-                ErrorString = ErrorString + " " + ex.InnerException.Message;
+                ErrorString = ErrorString + " " + (ex.InnerException?.Message ?? ex.Message);
                 return null;
             }
         }
@@ -647,7 +650,7 @@ namespace nordaTec
             }
             catch (Exception ex)
             {
-                ErrorString = ErrorString + " " + ex.InnerException.Message;
+                ErrorString = ErrorString + " " + (ex.InnerException?.Message ?? ex.Message);
                 return null;
             }
         }
@@ -669,7 +672,7 @@ namespace nordaTec
                 Uri myUrl;
                 if (!string.IsNullOrEmpty(DisplayName))
                 {
-                    myUrl = new Uri(ctxAPIMappings.AppUrl + "?DisplayName=" + DisplayName);
+                    myUrl = new Uri(ctxAPIMappings.AppUrl + "?DisplayName=" + Esc(DisplayName));
                 }
                 else
                 {
@@ -696,7 +699,7 @@ namespace nordaTec
             }
             catch (Exception ex)
             {
-                ErrorString = ErrorString + " " + ex.InnerException.Message;
+                ErrorString = ErrorString + " " + (ex.InnerException?.Message ?? ex.Message);
                 return null;
             }
         }
@@ -717,11 +720,11 @@ namespace nordaTec
                 Uri myUrl;
                 if (!string.IsNullOrEmpty(DisplayName))
                 {
-                    myUrl = new Uri(ctxAPIMappings.torrelorUrl + "?ProjectSearch=" + srch + "&DisplayName=" + DisplayName);
+                    myUrl = new Uri(ctxAPIMappings.torrelorUrl + "?ProjectSearch=" + Esc(srch) + "&DisplayName=" + Esc(DisplayName));
                 }
                 else
                 { 
-                    myUrl = new Uri(ctxAPIMappings.torrelorUrl + "?ProjectSearch=" + srch);
+                    myUrl = new Uri(ctxAPIMappings.torrelorUrl + "?ProjectSearch=" + Esc(srch));
                 }
                     
 
@@ -745,7 +748,7 @@ namespace nordaTec
             }
             catch (Exception ex)
             {
-                ErrorString = ErrorString + " " + ex.InnerException.Message;
+                ErrorString = ErrorString + " " + (ex.InnerException?.Message ?? ex.Message);
                 return null;
             }
         }
@@ -765,7 +768,7 @@ namespace nordaTec
                 Uri myUrl;
                 if (!string.IsNullOrEmpty(DisplayName))
                 {
-                    myUrl = new Uri(ctxAPIMappings.AppUrl + "?ActivationKey=" + aKey + "&DisplayName=" + DisplayName);
+                    myUrl = new Uri(ctxAPIMappings.AppUrl + "?ActivationKey=" + aKey + "&DisplayName=" + Esc(DisplayName));
                 }
                 else
                 {
@@ -794,8 +797,8 @@ namespace nordaTec
 
         }
         /// <summary>
-        /// Every field of arQ goes into the query string. Free text such as DemoComments containing
-        /// '&amp;' or '#' will cut off or split the query. A null arQ throws and returns null
+        /// Every field of arQ goes into the query string, escaped, so free text such as
+        /// DemoComments may contain '&amp;' or '#'. A null arQ throws and returns null
         /// through the catch.
         /// </summary>
         public async Task<List<ctxCore.Models.nordaTecion>?> GetDemoActivation(ctxCore.Models.ctxActivationRequest arQ,string DisplayName)
@@ -808,9 +811,9 @@ namespace nordaTec
                     return null;
                 }
                 Uri myUrl=new Uri (ctxAPIMappings.DemoUrl 
-                    + "?EmailAddress="  +arQ.EmailAddress + "&DemoComments=" + arQ.DemoComments
-                    +"&DemoPhone=" +arQ.DemoPhone +"&DemoProjectName=" + arQ.DemoProjectName
-                    +"&RequestType=" + arQ .RequestType +"&DisplayName=" + DisplayName);
+                    + "?EmailAddress="  +Esc(arQ.EmailAddress) + "&DemoComments=" + Esc(arQ.DemoComments)
+                    +"&DemoPhone=" +Esc(arQ.DemoPhone) +"&DemoProjectName=" + Esc(arQ.DemoProjectName)
+                    +"&RequestType=" + Esc(arQ .RequestType) +"&DisplayName=" + Esc(DisplayName));
                     
 
                 HttpResponseMessage response = await client.PostAsync(myUrl, null);
@@ -902,7 +905,7 @@ namespace nordaTec
             }
             catch (Exception ex)
             {
-                ErrorString = ErrorString + " " + ex.InnerException.Message;
+                ErrorString = ErrorString + " " + (ex.InnerException?.Message ?? ex.Message);
                 return null;
             }
         }
@@ -939,7 +942,7 @@ namespace nordaTec
             }
             catch (Exception ex)
             {
-                ErrorString = ErrorString + " " + ex.InnerException.Message;
+                ErrorString = ErrorString + " " + (ex.InnerException?.Message ?? ex.Message);
                 return null;
             }
         }
@@ -976,7 +979,7 @@ namespace nordaTec
             }
             catch (Exception ex)
             {
-                ErrorString = ErrorString + " " + ex.InnerException.Message;
+                ErrorString = ErrorString + " " + (ex.InnerException?.Message ?? ex.Message);
                 return null;
             }
         }

@@ -81,9 +81,11 @@ public class LibraryCallsTests
         Assert.Equal(new[] { "Demo Transport" }, (await auth.GetIxrolorConnections("demo")).Select(c => c.ProjectName));
         Assert.Contains(await auth.GetUsersConnections(), c => c.ProjectId == Pid);
         Assert.True(await auth.AddUsersGoSession(Pid, "valroLia"));
-        var api = await Api();
-        var uRef = await api.AddNewProjectUser("New Driver", "new.driver@demo-transport.test", new UserAppProfile { ProjectId = Pid, valroLia = 1 });
-        Assert.Contains(await api.GetAllProjectPendingProfiles(Pid), p => p.UserRef == uRef);
+        var api = new ctxApplicationApiService(Pid, "stale", null) { AppKey = "YOUR-APP-KEY" };
+        Assert.Null(await api.GetProjectPublicInfo(Pid));
+        api.Token = auth.TheUsersToken;
+        var uRef = await api.AddNewProjectUser("New Driver", "new+driver@demo-transport.test", new UserAppProfile { ProjectId = Pid, valroLia = 1 });
+        Assert.Contains(await api.GetAllProjectPendingProfiles(Pid), p => p.UserRef == uRef && p.Email == "new+driver@demo-transport.test");
         Assert.DoesNotContain(await api.GetAllProjectUsersProfiles(Pid), p => p.UserRef == uRef);
         Assert.Equal(uRef, (await api.DeleteProjectUser(new ProjectUser { UserRef = uRef }, Pid)).Trim('"'));
         Assert.DoesNotContain(await api.GetAllProjectPendingProfiles(Pid), p => p.UserRef == uRef);
