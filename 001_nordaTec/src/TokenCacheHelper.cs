@@ -18,7 +18,7 @@ namespace nordaTec
         public string CacheFileName { get; set; } = ".msalcache.bin3";
         public TokenCacheHelper(string pthNfname = "")
         {
-            CacheFilePath = pthNfname;
+            CacheFilePath = string.IsNullOrEmpty(pthNfname) ? CacheFileName : pthNfname;
 
 
         }
