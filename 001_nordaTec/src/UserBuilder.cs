@@ -115,9 +115,9 @@ namespace nordaTec
         } // Base64UrlDecode
 
         /// <summary>
-        /// Returns the first account whose decoded first Environment segment ends with the
-        /// lower-cased policy, or null if none does. The match is case-sensitive on the decoded
-        /// text, and a segment that fails to decode throws.
+        /// Returns the first account whose first HomeAccountId.Identifier segment ends with the
+        /// lower-cased policy, or null if none does. The match is case-sensitive on that
+        /// segment.
         /// </summary>
         public Microsoft.Identity.Client.IAccount GetUserByPolicy(IEnumerable<Microsoft.Identity.Client.IAccount> users, string policy)
         {
@@ -125,7 +125,7 @@ namespace nordaTec
             {
                 foreach (var user in users)
                 {
-                    string userIdentifier = Base64UrlDecode(user.Environment.Split('.')[0]);
+                    string userIdentifier = user.HomeAccountId.Identifier.Split('.')[0];
 
                     if (userIdentifier.EndsWith(policy.ToLower())) return user;
                 }
