@@ -603,6 +603,8 @@ namespace nordaTec
         {
             if(IsDisconecting)
             {
+                IsConnected = false;
+                IsBusy = false;
                 return Task.CompletedTask;
             }
             ConnectionFailed?.Invoke(this, false, arg?.Message);
