@@ -324,7 +324,10 @@ namespace ctxDBS
                 int nret = 0;
                 if (IsManagedConnection)
                 {
-                    AzureSQLConnection.Open();
+                    if (AzureSQLConnection.State != ConnectionState.Open)
+                    {
+                        AzureSQLConnection.Open();
+                    }
                     using var bc = new SqlBulkCopy(AzureSQLConnection);
 
                     bc.DestinationTableName = dt.TableName;
@@ -341,6 +344,7 @@ namespace ctxDBS
                         }
                     }
                     await bc.WriteToServerAsync(dt);
+                    AzureSQLConnection.Close();
                     nret = 1;
                 }
                 else
