@@ -369,8 +369,9 @@ namespace ctxReportingCore
 
                     }
                 }
+                int errCount = ctErrorCount;
                 var n = await ExecuteCommandAsync(cmd);
-                if (n == -1)
+                if (n == -1 && ctErrorCount > errCount)
                 { ans = false; }
                 if (n == -2)
                 { ans = false; }
@@ -881,7 +882,7 @@ namespace ctxReportingCore
                 {
                     for (int i = 0; i < prms.Count; i++)
                     {
-                        if (i < prms.Count - 1)
+                        if (prms.Skip(i + 1).Any(p => p.ParamName != "PP"))
                         {
                             //dont add PP params
                             if (prms[i].ParamName != "PP")
@@ -938,7 +939,7 @@ namespace ctxReportingCore
                 {
                     for (int i = 0; i < prms.Count; i++)
                     {
-                        if (i < prms.Count - 1)
+                        if (prms.Skip(i + 1).Any(p => p.ParamName != "PP"))
                         {
                             //dont add PP params
                             if (prms[i].ParamName != "PP")
@@ -2158,7 +2159,7 @@ namespace ctxReportingCore
                 await ExecuteCommandAsync(cmd);
 
                 ans = await DoesTableExist(tbName);
-                if (ans == false) { ans = true; }
+                if (ans == false) { ans = true; } else { ans = false; }
                 return ans;
 
             }
@@ -2178,7 +2179,7 @@ namespace ctxReportingCore
                 await ExecuteCommandAsync(cmd);
 
                 ans = await DoesProcExist(procName);
-                if (ans == false) { ans = true; }
+                if (ans == false) { ans = true; } else { ans = false; }
                 return ans;
 
             }

@@ -141,6 +141,9 @@ public class LibraryCallsTests
         Assert.Equal(2, Convert.ToInt32((await rep.RunCtxReport(def, new List<ctxParam> { new ctxParam { ParamName = "MN", ParamValue = 2 } })).Rows[0]["N"]));
         Assert.True(await rep.DeleteProc(def.ProcName));
         Assert.False(await rep.DoesProcExist(def.ProcName));
+        var ppLast = new ctxReportDef { ProcName = "TestTripsPPLast", WorkingTableName = "Trips", ReportParams = "MN,12,Min|PP,0,Id" };
+        Assert.True(await rep.CreateProcFromDefAndQuery(ppLast, query, false, true));
+        Assert.True(await rep.DeleteProc("TestTripsPPLast"));
         Assert.True(await rep.CreateReportingTable("TestReports"));
         Assert.True(await rep.DeleteTable("TestReports"));
         Assert.False(await rep.DoesTableExist("TestReports"));
