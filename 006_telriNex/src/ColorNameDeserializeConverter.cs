@@ -19,10 +19,10 @@ namespace telriNex
             => Color.FromName(reader.GetString());
 
         /// <summary>
-        /// Color.ToString gives a form like "Color [Red]", not the bare name, so Read does not get
-        /// back the same colour from it.
+        /// Writes the bare colour name rather than Color.ToString, which gives a form like "Color [Red]"
+        /// that Read could not turn back into the same colour.
         /// </summary>
         public override void Write(Utf8JsonWriter writer, Color colorValue, JsonSerializerOptions options)
-            => writer.WriteStringValue(colorValue.ToString());
+            => writer.WriteStringValue(colorValue.Name);
     }
 }
