@@ -205,11 +205,10 @@ namespace telriNex.ViewModels
             sbProc11.Append("   @pIssuedDate DateTime,");
             sbProc11.Append("   @pPaidInFullDate DateTime,");
             sbProc11.Append("   @pInvoiceStatus int,");
-            // The texts are declared as varchar(50) here but as varchar(150) in InsertNewInvoice,
-            // so text longer than 50 characters is silently truncated on update.
-            sbProc11.Append("   @pInvoiceText1 varchar(50),");
-            sbProc11.Append("   @pInvoiceText2 varchar(50),");
-            sbProc11.Append("   @pInvoiceText3 varchar(50),");
+            // The texts are declared as varchar(150) here, the same as in InsertNewInvoice.
+            sbProc11.Append("   @pInvoiceText1 varchar(150),");
+            sbProc11.Append("   @pInvoiceText2 varchar(150),");
+            sbProc11.Append("   @pInvoiceText3 varchar(150),");
             sbProc11.Append("   @pInvoiceTitle varchar(50),");
             sbProc11.Append("   @pObjective varchar(50),");
             sbProc11.Append("   @pSubjective varchar(50),");
