@@ -2158,8 +2158,7 @@ namespace ctxReportingCore
                 SqlCommand cmd = CreateCommand(sql);
                 await ExecuteCommandAsync(cmd);
 
-                ans = await DoesTableExist(tbName);
-                if (ans == false) { ans = true; } else { ans = false; }
+                ans = !await DoesTableExist(tbName);
                 return ans;
 
             }
@@ -2178,8 +2177,7 @@ namespace ctxReportingCore
                 SqlCommand cmd = CreateCommand(sql);
                 await ExecuteCommandAsync(cmd);
 
-                ans = await DoesProcExist(procName);
-                if (ans == false) { ans = true; } else { ans = false; }
+                ans = !await DoesProcExist(procName);
                 return ans;
 
             }
