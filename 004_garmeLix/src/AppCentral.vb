@@ -360,6 +360,7 @@ Public Class AppCentral
             End If
         Catch ex As Exception
             MsgBox(ex.Message & " in ConfigOfficeMan")
+            OfficeMan = Nothing
         End Try
 
         Return False
