@@ -255,9 +255,9 @@ Partial Public Class Form1
                 CentralApp.MyDataFactory.ClearErrors()
             End If
 
-            ' Only a key of exactly 0 takes the identity the insert returned. Any other key is
+            ' A key of zero or below takes the identity the insert returned. A positive key is
             ' returned as it stands, and the procedure's result is dropped.
-            If WorkingInvoice.InvoiceKey = 0 Then
+            If WorkingInvoice.InvoiceKey <= 0 Then
                 WorkingInvoice.InvoiceKey = nKey
             Else
                 nKey = WorkingInvoice.InvoiceKey
