@@ -164,7 +164,10 @@ Partial Public Class Form1
                     TheCompanies = New Collections.Generic.List(Of galretiaCompany)
                 End If
 
-                TheCompanies.Add(NewCompany)
+                If NewCompany IsNot Nothing Then
+                    TheCompanies.Add(NewCompany)
+                    DefaultAdded = True
+                End If
             End If
 
             If TheCompanies IsNot Nothing Then
