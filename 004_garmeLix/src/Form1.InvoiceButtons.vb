@@ -43,6 +43,8 @@ Partial Public Class Form1
         Try
             Dim pResult As Integer
             pResult = GetGenInvoicesOption()
+            ' Paired with EndUpdate in Finally so the grid redraws even when the save throws.
+            Grid.BeginUpdate()
             ' -2 leaves without saving. Exit Sub inside Try still runs Finally, so EndUpdate and
             ' ShowBusy(False) are called here too.
             If pResult = -2 Then Exit Sub
@@ -50,8 +52,6 @@ Partial Public Class Form1
             ' Set before the save and reset to -1 only after a successful one, so a failure or
             ' exception leaves the chosen option in place.
             PostToExistingBatch = pResult
-            ' Paired with EndUpdate in Finally so the grid redraws even when the save throws.
-            Grid.BeginUpdate()
             If Await SaveGeneratedInvoices() = False Then
                 ' The ribbon is left disabled after a failed save so no other command can be
                 ' started from it.
