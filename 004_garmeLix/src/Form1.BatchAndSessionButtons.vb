@@ -36,11 +36,11 @@ Partial Public Class Form1
                     ' so invoices already confirmed or further along are left untouched and a
                     ' second click does not update them again.
                     If oInv.InvoiceStatus < InvoiceStatusEnum.Confirmed Then
-                        oInv.InvoiceStatus = InvoiceStatusEnum.Confirmed
                         oInv.InvoiceRef = CStr(oInv.InvoiceNumber)
                         ' Invoices are updated one at a time. If one update throws, the loop stops
                         ' there: earlier invoices stay confirmed and later ones are not processed.
-                        Await UpdateCompletedInvoice(oInv.InvoiceKey, oInv.InvoiceRef, oInv.InvoiceStatus)
+                        Await UpdateCompletedInvoice(oInv.InvoiceKey, oInv.InvoiceRef, InvoiceStatusEnum.Confirmed)
+                        oInv.InvoiceStatus = InvoiceStatusEnum.Confirmed
                     End If
 
                 End If
