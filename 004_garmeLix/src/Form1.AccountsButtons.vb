@@ -183,7 +183,7 @@ Partial Public Class Form1
 
             Dim SagerId As String
             Dim Spwd As String
-            Dim af As New frmAccountsSignIn
+            Using af As New frmAccountsSignIn
             If af.ShowDialog <> DialogResult.Cancel Then
                 SagerId = af.UserName
                 Spwd = af.UserPassword
@@ -243,6 +243,7 @@ Partial Public Class Form1
                     End If
                 End If
             End If
+            End Using
         Catch ex As Exception
             Call ctErrorBox(ex.Message & " in SageSignIn", MsgBoxStyle.ApplicationModal, "valroLia Error")
         End Try
