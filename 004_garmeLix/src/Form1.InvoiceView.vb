@@ -464,7 +464,7 @@ Partial Public Class Form1
 
                 If ins1.AccRef.Contains(" ") Then
                     ins1.IsValidForAccounts = False
-
+                    Problem = True
                     Continue For
                 End If
                 If ins1.AccRef.Contains(",") Then
