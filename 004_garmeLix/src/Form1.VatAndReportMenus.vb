@@ -207,7 +207,7 @@ Partial Public Class Form1
         Next
       End If
 
-      If InvSettings.Companies.Count > 1 Then
+      If recount > 1 Then
         UseLinkRef = False
       Else
         UseLinkRef = True
