@@ -519,7 +519,7 @@ Partial Public Class Form1
 
     Private Sub GridView1_RowStyle(sender As Object, e As DevExpress.XtraGrid.Views.Grid.RowStyleEventArgs) Handles GridView1.RowStyle
         Try
-            If e.RowHandle <> -1 Then
+            If e.RowHandle >= 0 Then
                 ' The row colours follow a fixed order. Status 50 or more turns the text to the
                 ' cancelled colour. InvoiceStatus 2 gets the info colour, 0 and 1 stay plain, and
                 ' anything higher is shown as posted. An invoice invalid for accounts also gets
