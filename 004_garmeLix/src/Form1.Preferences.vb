@@ -181,7 +181,9 @@ Partial Public Class Form1
         InvalidInvColor = beColInvalidInv.EditValue
         My.Settings.InvalidColor = InvalidInvColor
         GridView1.RefreshData()
-
+        If SplitContainerControl1.IsPanelCollapsed = False Then
+            GridView3.RefreshData()
+        End If
     End Sub
 
     Private Sub beColPosted_EditValueChanged(sender As Object, e As EventArgs) Handles beColPosted.EditValueChanged
