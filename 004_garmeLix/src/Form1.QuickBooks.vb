@@ -52,9 +52,10 @@ Partial Public Class Form1
                 galretiaQB = Nothing
             End If
             ManageQBButtons(0)
-            ShowBusy(False)
         Catch ex As Exception
             MsgBox(ex.Message & " in DisconnectQBClick")
+        Finally
+            ShowBusy(False)
         End Try
 
     End Sub
