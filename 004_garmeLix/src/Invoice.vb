@@ -191,15 +191,15 @@ Public Class Invoice
                 For Each llLine In Lines
                     If llLine.ctStatus < Constants.cStatus50Locked Then
 
-                        ' Lines of LineType 2 and above are always added as negative amounts. A
-                        ' positive or zero net is flipped on the line itself, along with its VAT
-                        ' and gross.
+                        ' Lines of LineType 2 and above are added as negative amounts on an
+                        ' invoice and as positive amounts on a credit note. A net of the other sign
+                        ' is flipped on the line itself, along with its VAT and gross.
                         If llLine.LineType < 2 Then
                             InvoiceNet = InvoiceNet + llLine.Net
                             InvoiceVAT = InvoiceVAT + llLine.VAT
                             InvoiceGross = InvoiceGross + llLine.Gross
                         Else
-                            If llLine.Net < 0 Then
+                            If (llLine.Net < 0) <> (InvoiceType >= 1) Then
                                 InvoiceNet = InvoiceNet + llLine.Net
                                 InvoiceVAT = InvoiceVAT + llLine.VAT
                                 InvoiceGross = InvoiceGross + llLine.Gross
