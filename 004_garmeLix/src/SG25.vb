@@ -436,6 +436,7 @@ Public Class SG25
             End If
 
             iConnected = False
+            Connected = False
 
         Catch ex As Exception
             ctErrorBox(ex.Message & " in sg25Disconnect", MsgBoxStyle.ApplicationModal, "valroLia Error")
