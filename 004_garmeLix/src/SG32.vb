@@ -60,9 +60,9 @@ Public Class SG32
                     End If
 
                     oIt.Fields.Item("QTY_ORDER").Value = Convert.ToDouble(oiL.Quantity)
-                    ' Unit price and net amount both take the line net. For example, quantity 3
-                    ' with net 30 gives a unit price of 30.
-                    oIt.Fields.Item("UNIT_PRICE").Value = Convert.ToDouble(oiL.Net)
+                    ' Unit price is the line net divided by the quantity, or the line net when the
+                    ' quantity is zero. For example, quantity 3 with net 30 gives a unit price of 10.
+                    oIt.Fields.Item("UNIT_PRICE").Value = If(Convert.ToDouble(oiL.Quantity) <> 0, Convert.ToDouble(oiL.Net) / Convert.ToDouble(oiL.Quantity), Convert.ToDouble(oiL.Net))
                     oIt.Fields.Item("NET_AMOUNT").Value = Convert.ToDouble(oiL.Net)
                     oIt.Fields.Item("FULL_NET_AMOUNT").Value = Convert.ToDouble(oiL.Net)
                     oIt.Fields.Item("TAX_AMOUNT").Value = Convert.ToDouble(oiL.VAT)

@@ -44,7 +44,7 @@ Public Class SageTests
     Private Shared Function Inv(accRef As String, Optional type As Integer = 0, Optional nominal As String = "4000",
                                 Optional companyId As Integer = 1) As Invoice
         Dim lines As New BindingList(Of InvoiceLine) From {
-            New InvoiceLine With {.Details = "Journey", .Net = 10D, .VAT = 2D, .Gross = 12D, .Nominal = nominal, .VATDesc = "1", .VATRate = 20},
+            New InvoiceLine With {.Details = "Journey", .Quantity = 2D, .Net = 10D, .VAT = 2D, .Gross = 12D, .Nominal = nominal, .VATDesc = "1", .VATRate = 20},
             New InvoiceLine With {.Details = "Wait", .Net = 5D, .VAT = 1D, .Gross = 6D, .Nominal = "4010", .VATDesc = "1", .VATRate = 20}}
         Return New Invoice With {.AccRef = accRef, .Customer = Cust(accRef), .InvoiceType = type, .CompanyId = companyId,
             .Lines = lines, .InvoiceNet = 15D, .InvoiceVAT = 3D, .InvoiceGross = 18D}
@@ -133,6 +133,7 @@ Public Class SageTests
         Assert.Equal("CLARK01", CStr(posted("ACCOUNT_REF")))
         Assert.Equal("Name of CLARK01", CStr(posted("NAME")))
         Assert.Equal(2, posted("ITEMS").Count())
+        Assert.Equal(5.0, CDbl(posted("ITEMS")(0)("UNIT_PRICE")))
         Assert.Equal(15.0, CDbl(posted("ITEMS_NET")))
     End Sub
 
