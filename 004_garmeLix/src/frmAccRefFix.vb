@@ -23,7 +23,9 @@ Public Class frmAccRefFix
             For Each line As InvoiceLine In inv.Lines
                 ' A zero or negative CompanyId shows the same "No Company" text as the list entry.
                 If line.CompanyId > 0 Then
-                    line.CompanyName = (From comp As ctxCompany In companies Where comp.CompanyId = line.CompanyId).FirstOrDefault.CompanyName
+                    Dim match As ctxCompany = Nothing
+                    If companies IsNot Nothing Then match = (From comp As ctxCompany In companies Where comp.CompanyId = line.CompanyId).FirstOrDefault
+                    If match IsNot Nothing Then line.CompanyName = match.CompanyName
                 Else
                     line.CompanyName = "No Company"
                 End If
