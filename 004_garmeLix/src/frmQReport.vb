@@ -195,9 +195,8 @@ Public Class frmQReport
             ShowReportV3()
 
         Catch ex As Exception
-            ctErrorBox(ex.Message & " in ShowReport", MsgBoxStyle.ApplicationModal, "valroLia Error")
-        Finally
             ShowBusy(False)
+            ctErrorBox(ex.Message & " in ShowReport", MsgBoxStyle.ApplicationModal, "valroLia Error")
         End Try
     End Sub
     ''' <summary>
@@ -227,6 +226,7 @@ Public Class frmQReport
             isV3 = True
             If AutoItem IsNot Nothing Then
                 MyAutoCriteria = AutoItem
+                AutoMode = True
             Else
                 MyAutoCriteria = Nothing
                 AutoMode = False
@@ -316,6 +316,8 @@ Public Class frmQReport
             bcSucessSQL.Checked = False
             v3SuccessParams = Nothing
             v3NeedToRunSuccess = False
+            ' New parameter objects, so values held for an earlier run's confirmation stay as they were.
+            v3Params = CurrentDefv3.ExtractReportParams(False)
 
             ' ''Here we set up the parameters for the report then show the report
             For Each pm In v3Params
@@ -416,7 +418,7 @@ Public Class frmQReport
                         End If
                     Case "NR", "NS", "ND"
                         If IsNumeric(beTxtOpt.EditValue) Then
-                            If pm.ParamType = "ND" Then
+                            If pm.ParamName = "ND" Then
                                 pm.ParamValue = CDbl(beTxtOpt.EditValue)
 
                             Else
@@ -428,8 +430,13 @@ Public Class frmQReport
                             Exit Sub
                         End If
 
-                    Case "?UD"
-                        pm.ParamValue = UserId
+                    Case "UD"
+                        ' As for ID, the typed value is used unless auto criteria hid the box.
+                        If MyAutoCriteria Is Nothing Then
+                            pm.ParamValue = beTxtOpt.EditValue
+                        Else
+                            pm.ParamValue = UserId
+                        End If
 
                     Case Else
                         pm.ParamValue = beTxtOpt.EditValue
@@ -675,7 +682,13 @@ Public Class frmQReport
             If v3NeedToRunSuccess = True Then
                 If ctMsgBox("Can you confirm that this report has been run or printed successfully, so that CTX can update the database accordingly ? - NOTE THIS CANNOT BE UNDONE", MsgBoxStyle.YesNo, "valroLia") = MsgBoxResult.Yes Then
                     Dim repMain As New ctxReporting(CentralApp.MyDataFactory.ConStr)
-                    SuccessCompleted = Await repMain.RunCtxSuccessProc(CurrentDefv3, v3SuccessParams)
+                    Dim SuccessParams As List(Of ctxParam) = v3SuccessParams
+                    ' Pending state is cleared before the call, whether it then succeeds, fails or
+                    ' reports errors, so the same run is never offered for confirmation twice.
+                    v3NeedToRunSuccess = False
+                    v3SuccessParams = Nothing
+                    bcSucessSQL.Checked = False
+                    SuccessCompleted = Await repMain.RunCtxSuccessProc(CurrentDefv3, SuccessParams)
                     ' Library errors are checked first. A False result is reported only when no
                     ' error was recorded.
                     If repMain.ctErrorCount > 0 Then
@@ -683,11 +696,6 @@ Public Class frmQReport
                     ElseIf SuccessCompleted = False Then
                         ctMsgBox("Your confirmation failed for some reason - contact ixrolor for advice", MsgBoxStyle.ApplicationModal, "valroLia")
                     End If
-                    ' Pending state is cleared whether the call succeeded, failed or reported
-                    ' errors, so the same run is never offered for confirmation twice.
-                    v3NeedToRunSuccess = False
-                    v3SuccessParams = Nothing
-                    bcSucessSQL.Checked = False
                 Else
                     v3NeedToRunSuccess = False
                     v3SuccessParams = Nothing
@@ -756,6 +764,8 @@ Public Class frmQReport
 
         Catch ex As Exception
             ctErrorBox(ex.Message & " in ShowReportV3", MsgBoxStyle.ApplicationModal, "valroLia Error")
+        Finally
+            ShowBusy(False)
         End Try
     End Sub
     Private Async Sub SetCriteria()
@@ -891,7 +901,7 @@ Public Class frmQReport
                         End If
                     End If
 
-                    If beTxtOpt.Visibility = DevExpress.XtraBars.BarItemVisibility.Always Then beTxtOpt.Caption = .RepText
+                    If beTxtOpt.Visibility = DevExpress.XtraBars.BarItemVisibility.Always Then beTxtOpt.EditValue = .RepText
                 End With
             End If
 
