@@ -58,7 +58,7 @@ Partial Class frmWizBatchAsk
         ' RadioGroup1
         ' 
         RadioGroup1.Dock = DockStyle.Fill
-        RadioGroup1.EditValue = "-1"
+        RadioGroup1.EditValue = -1L
         RadioGroup1.Location = New Point(0, 0)
         RadioGroup1.Name = "RadioGroup1"
         RadioGroup1.Properties.Appearance.Font = New Font("Tahoma", 12F)
