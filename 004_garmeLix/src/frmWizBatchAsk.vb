@@ -59,7 +59,7 @@ Public Class frmWizBatchAsk
                         " Invoices created on " & selbtch.DateCreated.ToString("ddd dd/MM/yyyy")
 
 
-            Else
+            ElseIf e.Direction = DevExpress.XtraWizard.Direction.Forward Then
 
 
                 ' A new batch skips the batch list; lbConfirm keeps its designer text about a new
