@@ -22,6 +22,7 @@ Partial Public Class frmWizCriteria
     Dim OptId As Integer = 0
     Dim AutoC As AutoCriteria = Nothing
     Dim _AddAllServicesAsOption As Boolean = False
+    Dim ParamsFailed As Boolean = False
 
     ''' <summary>
     ''' Returns an empty string after showing the error when the setting cannot be read.
@@ -130,6 +131,7 @@ Partial Public Class frmWizCriteria
     End Sub
     Private Sub SetParams()
         Try
+            ParamsFailed = False
             Dim d As Date
             For Each pm In v3Params
                 Dim ac As AppCode
@@ -196,12 +198,10 @@ Partial Public Class frmWizCriteria
                         pm.ParamValue = GetSettingValV3(pm.CodeType)
                     Case "ID"
                         If pan3.Visible Then
-                            RecId = 0
                             ' A non-numeric entry leaves ParamValue untouched; on this page
                             ' NextClick already blocks that case.
                             If IsNumeric(beTxtOpt.EditValue) Then
-                                RecId = CInt(beTxtOpt.EditValue)
-                                pm.ParamValue = RecId
+                                pm.ParamValue = CInt(beTxtOpt.EditValue)
                             End If
                         Else
                             pm.ParamValue = RecId
@@ -221,9 +221,11 @@ Partial Public Class frmWizCriteria
                         End If
 
                     Case "UD"
-                        UserId = 0
-                        If IsNumeric(beTxtOpt.EditValue) Then
-                            UserId = CInt(beTxtOpt.EditValue)
+                        If pan3.Visible Then
+                            If IsNumeric(beTxtOpt.EditValue) Then
+                                pm.ParamValue = CInt(beTxtOpt.EditValue)
+                            End If
+                        Else
                             pm.ParamValue = UserId
                         End If
                     Case Else
@@ -232,6 +234,7 @@ Partial Public Class frmWizCriteria
 
             Next
         Catch ex As Exception
+            ParamsFailed = True
             ctErrorBox(ex.Message & " in SetParams", MsgBoxStyle.ApplicationModal, "valroLia Error")
         End Try
     End Sub
@@ -353,6 +356,10 @@ Partial Public Class frmWizCriteria
                         e.Handled = True
                     Else    'no options required
                         SetParams()
+                        If ParamsFailed Then
+                            e.Handled = True
+                            Exit Sub
+                        End If
                         SetFinishText()
                         WizardControl1.SelectedPage = CompletionWizardPage1
                         e.Handled = True
@@ -384,6 +391,10 @@ Partial Public Class frmWizCriteria
                     ' SetParams must run before SetFinishText, because the summary reads the date
                     ' lines from ParamValue, not from the editors.
                     SetParams()
+                    If ParamsFailed Then
+                        e.Handled = True
+                        Exit Sub
+                    End If
                     SetFinishText()
                     WizardControl1.SelectedPage = CompletionWizardPage1
                     e.Handled = True
@@ -603,13 +614,13 @@ Partial Public Class frmWizCriteria
                         lbSD.Text = pm.ParamCaption
                         ShowDates = True
 
-                    Case "FD", "DF"
+                    Case "FD", "DF", "DT"
                         lbFD.Visible = True
                         bedtpFD.Visible = True
                         lbFD.Text = pm.ParamCaption
                         ShowDates = True
 
-                    Case "CN", "CD", "SV", "SN", "ZN", "VE", "VR", "VN", "CO", "RT"
+                    Case "CN", "CD", "SV", "SN", "ZN", "VE", "VR", "VN", "CO", "RT", "CI"
                         ShowOptions = True
                         If OptId = 0 Then 'not used so set
                             pan1.Visible = True
