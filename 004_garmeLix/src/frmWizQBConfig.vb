@@ -79,7 +79,7 @@ Public Class frmWizQBConfig
                 QBCompanyName = qb.ConnectToProjectCompany()
 
                 If String.IsNullOrEmpty(QBCompanyName) Then
-                    Return $"Error: & {qb.Oops}"
+                    Return $"Error: {qb.Oops}"
                 End If
 
                 ' "retry" is a marker returned by ConnectToProjectCompany, not a company name.
