@@ -292,7 +292,7 @@ Start:
                 End If
             Else
                 rtfTemplate.CreateNewDocument()
-                cboTemplates.Enabled = False
+                becboTemplates.Enabled = False
             End If
 GetOut:
             Exit Sub
