@@ -244,7 +244,7 @@ Partial Public Class frmWriteRib
             If ReportSubFolder.Length > 0 Then
                 sdTemplate.InitialDirectory = ReportSubFolder
             Else
-                sdTemplate.InitialDirectory = ReportDefPath
+                sdTemplate.InitialDirectory = My.Computer.FileSystem.GetFileInfo(ReportDefPath).DirectoryName
             End If
             ' Cleared so the dialog does not offer the previous file name.
             sdTemplate.FileName = ""
@@ -294,7 +294,7 @@ Partial Public Class frmWriteRib
                 End If
 
                 Dim dif As IO.DirectoryInfo = My.Computer.FileSystem.GetFileInfo(sdTemplate.FileName).Directory
-                If My.Computer.FileSystem.GetFileInfo(sdTemplate.FileName).Directory.FullName = dif.FullName Then
+                If My.Computer.FileSystem.GetFileInfo(ReportDefPath).Directory.FullName = dif.FullName Then
                     CurrentDefv3.ReportFileName = My.Computer.FileSystem.GetFileInfo(sdTemplate.FileName).Name
                 Else
                     CurrentDefv3.ReportFileName = dif.Name
