@@ -80,6 +80,7 @@ Partial Public Class frmWriteRib
                 mailMergeOptions.LastRecordIndex = dv.ToTable.Rows.Count - 1
 
                 server.Document.MailMerge(mailMergeOptions, newRTF.Document)
+                server.Dispose()
 
                 If breakInfo = "BEFORE" Or breakInfo = "BOTH" Then
                     ' Paragraphs(0) is the first paragraph of the merged output, so the break
@@ -229,6 +230,7 @@ Partial Public Class frmWriteRib
                 mailMergeOptions.LastRecordIndex = dv.ToTable.Rows.Count - 1
 
                 server.Document.MailMerge(mailMergeOptions, rtfSub.Document)
+                server.Dispose()
 
                 If breakInfo = "BEFORE" Or breakInfo = "BOTH" Then
                     rtfSub.Document.Paragraphs(0).PageBreakBefore = True
@@ -389,6 +391,7 @@ Partial Public Class frmWriteRib
 
         Catch ex As Exception
             MsgBox(ex.Message & " DownLoadTemplatesDoWork")
+            e.Result = -1
         End Try
     End Sub
 
