@@ -117,7 +117,7 @@ Partial Public Class frmWriteRib
                     End If
                 End If
                 If beTxtOpt.Visibility = BarItemVisibility.Always Then
-                    beTxtOpt.Caption = CatchCriteria.RepText
+                    beTxtOpt.EditValue = CatchCriteria.RepText
                 End If
             End If
         Catch ex As Exception
