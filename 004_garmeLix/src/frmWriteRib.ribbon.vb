@@ -111,6 +111,7 @@ Partial Public Class frmWriteRib
             End Select
 
         Catch ex As Exception
+            bulk = Nothing
             MsgBox($"{ex.Message } in PrepareEmail")
         End Try
         Return myReply
@@ -156,6 +157,8 @@ Partial Public Class frmWriteRib
                 ' as the subject.
                 If row.Table.Columns.Contains("Subject") AndAlso Not IsDBNull(row("Subject")) Then
                     reportName = CStr(row("Subject"))
+                Else
+                    reportName = CurrentDefv3.ReportName
                 End If
 
                 ' Merge data
