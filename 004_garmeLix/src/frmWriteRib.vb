@@ -155,9 +155,10 @@ Partial Class frmWriteRib
                     rtfTemplate.SaveDocument(pth, DocumentFormat.Rtf)
                 Case "DOCX"
                     rtfTemplate.SaveDocument(pth, DocumentFormat.OpenXml)
+                Case Else
+                    Exit Sub
             End Select
-            ' The upload and caption update run even when the extension matched neither case and
-            ' nothing was saved.
+            ' The upload and caption update run only after one of the cases above saved the file.
             UploadTemplateFile(pth)
             lbReportName.Caption = pth
 
