@@ -110,6 +110,13 @@ Public Class BulkEmailer
 
         End Try
     End Sub
+    Private Shared Sub AddMissing(List As System.Net.Mail.MailAddressCollection, Addresses As String)
+        Dim Parsed As New System.Net.Mail.MailAddressCollection
+        Parsed.Add(Addresses)
+        For Each A As System.Net.Mail.MailAddress In Parsed
+            If Not List.Contains(A) Then List.Add(A)
+        Next
+    End Sub
     Public Async Function SendUsingMSOffice(Optional SaveToSentItems As Boolean = True) As Task(Of Integer)
         Try
             Dim i As Integer
@@ -117,16 +124,16 @@ Public Class BulkEmailer
             StartedCount = mc
             NotSentCount = 0
             Dim SentCount As Integer = 0
-            ' The copy and reply-to addresses are added to every queued message each time this
-            ' runs.
+            ' The copy and reply-to addresses are added to every queued message that does not
+            ' already have them.
             If Not String.IsNullOrEmpty(CopyToAddress) Then
                 For i = Mails.Count - 1 To 0 Step -1
-                    Mails(i).CC.Add(CopyToAddress)
+                    AddMissing(Mails(i).CC, CopyToAddress)
                 Next
             End If
             If Not String.IsNullOrEmpty(DefFromAddress) Then
                 For i = Mails.Count - 1 To 0 Step -1
-                    Mails(i).ReplyToList.Add(DefFromAddress)
+                    AddMissing(Mails(i).ReplyToList, DefFromAddress)
                 Next
             End If
             If SharedMailbox Then
@@ -145,6 +152,8 @@ Public Class BulkEmailer
         End Try
     End Function
     Public Async Function SendTheMails(Optional SaveToSentItems As Boolean = True) As Task(Of Integer)
+        Dim Result As Integer = 0
+        Dim smtpClient As System.Net.Mail.SmtpClient = Nothing
         Try
 
 
@@ -155,7 +164,6 @@ Public Class BulkEmailer
             StartedCount = dig
             ' An empty or missing queue returns 0 without connecting.
             If dig < 1 Then Return 0
-            Dim Result As Integer = 0
 
 
             If UseMS365 Then
@@ -167,7 +175,7 @@ Public Class BulkEmailer
             ' An empty port falls back to 25. A non-numeric port makes CInt throw, and the call
             ' returns 0.
             If EmailPort = "" Then EmailPort = "25"
-            Dim smtpClient As New System.Net.Mail.SmtpClient(EmailHost, CInt(EmailPort))
+            smtpClient = New System.Net.Mail.SmtpClient(EmailHost, CInt(EmailPort))
 
 
             smtpClient.UseDefaultCredentials = False
@@ -197,7 +205,7 @@ Public Class BulkEmailer
 
                 End If
                 If Not String.IsNullOrEmpty(CopyToAddress) Then
-                    Mails(i).CC.Add(CopyToAddress)
+                    AddMissing(Mails(i).CC, CopyToAddress)
                 End If
                 smtpClient.Send(Mails(i))
                 Mails.Remove(Mails(i))
@@ -211,7 +219,10 @@ Public Class BulkEmailer
             SentCount = Result
             Return Result
         Catch ex As Exception
-            Return 0
+            If smtpClient IsNot Nothing Then smtpClient.Dispose()
+            NotSentCount = MessageCount
+            SentCount = Result
+            Return Result
         End Try
     End Function
 End Class

@@ -118,7 +118,7 @@ Public Class LetterTests
         Dim client As New GraphServiceClient(New HttpClient(), New BaseBearerTokenAuthenticationProvider(New OfficeTokenProvider With {.OfficeToken = DemoToken()}), Web & "v1.0")
         GetType(OfficeManager).GetProperty("GraphClient").SetValue(man, client)
         Assert.Equal("Demo User", man.GetUsersName().Result)
-        Dim bulk As New BulkEmailer(man) With {.UseMS365 = True, .DefFromAddress = "office@demo-transport.test"}
+        Dim bulk As New BulkEmailer(man) With {.UseMS365 = True, .DefFromAddress = "office@demo-transport.test", .CopyToAddress = "copy@demo-transport.test"}
         bulk.Mails.Add(Mail("ann@example.org"))
         bulk.Mails.Add(Mail(Nothing))
         bulk.Mails.Add(Mail("bob@example.org"))
@@ -126,6 +126,11 @@ Public Class LetterTests
         Assert.Equal(1, bulk.NotSentCount)
         Assert.Equal(3, bulk.MessageCount)
         Assert.Equal(1, man.FailedMailCount)
+
+        ' Sent again, the queued messages keep one copy and one reply-to address.
+        bulk.SendTheMails(True).Wait()
+        Assert.Equal(1, bulk.Mails(0).CC.Count)
+        Assert.Equal(1, bulk.Mails(0).ReplyToList.Count)
     End Sub
 
 End Class
