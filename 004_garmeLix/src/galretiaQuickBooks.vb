@@ -494,11 +494,11 @@ Public Class galretiaQuickBooks
       Return rval
     Catch ex As Exception
       ' A 401 returns the text "retry" instead of an Id, which CheckInvoices tests for before using
-      ' the result as a customer reference. Other failures return "" like a missing customer, with
-      ' the message left in Oops.
+      ' the result as a customer reference. Other failures also return "retry", not "", so they are
+      ' not taken for a missing customer, with the message left in Oops.
       If ex.Message = "Unauthorized-401" Then Return "retry"
       Oops = ex.Message
-      Return ""
+      Return "retry"
     End Try
   End Function
 

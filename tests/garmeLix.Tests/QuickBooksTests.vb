@@ -122,6 +122,13 @@ Public Class QuickBooksTests
         Assert.False(ins(0).HasValidCustomer)
         Assert.Null(qb.CustomersToAdd)
         Assert.Equal({"Unauthorized-401 in CheckCustomer"}, qb.ErrorList)
+
+        ' A company server that can't be reached queues no customer either, so none is made twice.
+        Dim down As New galretiaQuickBooks(New QBOConfig With {.CompanyURL = "https://127.0.0.1:9/qbo/"}) With {
+            .ProjectRealm = qb.ProjectRealm, .ProjectToken = qb.ProjectToken, .ActiveCompanyId = 1}
+        down.PrepareForUse()
+        Assert.Equal(1, down.CheckInvoices({Inv("OLD02")}.ToList()))
+        Assert.Null(down.CustomersToAdd)
     End Sub
 
     <Fact>
