@@ -383,7 +383,7 @@ Public Class SG27
                 oSDO = Nothing
             End If
 
-            iConnected = False
+            Connected = False
 
         Catch ex As Exception
             ctErrorBox(ex.Message & " in sg27Disconnect", MsgBoxStyle.ApplicationModal, "valroLia Error")
