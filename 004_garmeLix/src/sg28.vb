@@ -36,9 +36,9 @@ Public Class SG28
                         iItem.Fields.Item("DESCRIPTION").Value = Mid(l.Details, 1, 50)
                     End If
                     iItem.Fields.Item("QTY_ORDER").Value = (System.Convert.ToDouble(l.Quantity))
-                    ' UNIT_PRICE, NET_AMOUNT and FULL_NET_AMOUNT all receive the line net,
-                    ' whatever the quantity.
-                    iItem.Fields.Item("UNIT_PRICE").Value = (System.Convert.ToDouble(l.Net))
+                    ' UNIT_PRICE receives the line net divided by a non-zero quantity. NET_AMOUNT
+                    ' and FULL_NET_AMOUNT receive the line net.
+                    iItem.Fields.Item("UNIT_PRICE").Value = If(System.Convert.ToDouble(l.Quantity) <> 0, System.Convert.ToDouble(l.Net) / System.Convert.ToDouble(l.Quantity), System.Convert.ToDouble(l.Net))
                     iItem.Fields.Item("NET_AMOUNT").Value = (System.Convert.ToDouble(l.Net))
                     iItem.Fields.Item("FULL_NET_AMOUNT").Value = (System.Convert.ToDouble(l.Net))
                     iItem.Fields.Item("TAX_AMOUNT").Value = (System.Convert.ToDouble(l.VAT))
@@ -135,7 +135,7 @@ Public Class SG28
                     End If
 
                     iItem.Fields.Item("QTY_ORDER").Value = (System.Convert.ToDouble(l.Quantity))
-                    iItem.Fields.Item("UNIT_PRICE").Value = (System.Convert.ToDouble(l.Net))
+                    iItem.Fields.Item("UNIT_PRICE").Value = If(System.Convert.ToDouble(l.Quantity) <> 0, System.Convert.ToDouble(l.Net) / System.Convert.ToDouble(l.Quantity), System.Convert.ToDouble(l.Net))
                     iItem.Fields.Item("NET_AMOUNT").Value = (System.Convert.ToDouble(l.Net))
                     iItem.Fields.Item("FULL_NET_AMOUNT").Value = (System.Convert.ToDouble(l.Net))
                     iItem.Fields.Item("TAX_AMOUNT").Value = (System.Convert.ToDouble(l.VAT))
@@ -302,7 +302,8 @@ Public Class SG28
         Try
             Dim g As SageDataObject280.SalesRecord = oWS.CreateObject("SalesRecord")
             ' Only the first 8 characters are searched, so "ABCDEFGHIJ" matches an account
-            ' "ABCDEFGH". Any exception also returns False, which looks the same as "not found".
+            ' "ABCDEFGH". Any exception is logged and also returns False, which looks the same as
+            ' "not found".
             g.Fields.Item("ACCOUNT_REF").Value = Mid(accref, 1, 8)
             If g.Find(False) = True Then
                 CheckCustomer = True
@@ -311,6 +312,7 @@ Public Class SG28
             End If
             Exit Function
         Catch ex As Exception
+            AddError(ex.Message)
             CheckCustomer = False
         Finally
 
@@ -370,7 +372,7 @@ Public Class SG28
 
     Public Overrides Sub Disconnect()
         Try
-            ' If Disconnect throws, oWS and oSDO are left set and iConnected does not change.
+            ' If Disconnect throws, oWS and oSDO are left set and iConnected and Connected do not change.
             If oWS IsNot Nothing Then
                 oWS.Disconnect()
                 oWS = Nothing
@@ -379,6 +381,7 @@ Public Class SG28
                 oSDO = Nothing
             End If
             iConnected = False
+            Connected = False
         Catch ex As Exception
             ctErrorBox(ex.Message & " in sg27Disconnect", MsgBoxStyle.ApplicationModal, "valroLia Error")
         End Try
