@@ -407,6 +407,7 @@ Public Class SG30
                 oSDO = Nothing
             End If
             iConnected = False
+            Me.Connected = False
 
         Catch ex As Exception
             Call ctErrorBox(ex.Message & " in sg29Disconnect", MsgBoxStyle.ApplicationModal, "valroLia Error")
