@@ -240,8 +240,13 @@ Partial Public Class frmWriteRib
                         End If
                     Case "PP"
 
-                    Case "?UD"
-                        par.ParamValue = UserId
+                    Case "UD"
+                        ' As for ID, the typed value is used unless criteria passed in hid the box.
+                        If MyAutoCriteria Is Nothing Then
+                            par.ParamValue = beTxtOpt.EditValue
+                        Else
+                            par.ParamValue = UserId
+                        End If
                     Case Else
                         par.ParamValue = beTxtOpt.EditValue
 
