@@ -372,6 +372,7 @@ Public Class SG19
                 oSDO = Nothing
             End If
             iConnected = False
+            Connected = False
         Catch ex As Exception
             ctErrorBox(ex.Message & " in sg23Disconnect", MsgBoxStyle.ApplicationModal, "valroLia Error")
         End Try

@@ -365,7 +365,7 @@ Public Class SG23
     End Function
 
     ''' <summary>
-    ''' Both objects are checked for Nothing, so a second call does nothing but clear iConnected.
+    ''' Both objects are checked for Nothing, so a second call does nothing but clear iConnected and Connected.
     ''' </summary>
     Public Overrides Sub Disconnect()
         Try
@@ -377,6 +377,7 @@ Public Class SG23
                 oSDO = Nothing
             End If
             iConnected = False
+            Connected = False
 
         Catch ex As Exception
             Call ctErrorBox(ex.Message & " in sg23Disconnect", vbApplicationModal, "valroLia Error")

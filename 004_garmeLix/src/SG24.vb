@@ -406,7 +406,7 @@ Public Class SG24 : Inherits SageBase
     End Function
 
     ''' <summary>
-    ''' Both references are checked before use, so a second call only clears iConnected again.
+    ''' Both references are checked before use, so a second call only clears iConnected and Connected again.
     ''' </summary>
     Public Overrides Sub Disconnect()
 
@@ -423,6 +423,7 @@ Public Class SG24 : Inherits SageBase
             End If
 
             iConnected = False
+            Connected = False
 
 
         Catch ex As Exception

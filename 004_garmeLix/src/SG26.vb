@@ -363,6 +363,7 @@ Public Class SG26
                 oSDO = Nothing
             End If
             iConnected = False
+            Connected = False
         Catch ex As Exception
             ctErrorBox(ex.Message & " in sg25Disconnect", MsgBoxStyle.ApplicationModal, "valroLia Error")
         End Try

@@ -375,6 +375,7 @@ Public Class SG29
                 oSDO = Nothing
             End If
             iConnected = False
+            Connected = False
 
         Catch ex As Exception
             ctErrorBox(ex.Message & " in sg29Disconnect", MsgBoxStyle.ApplicationModal, "valroLia Error")

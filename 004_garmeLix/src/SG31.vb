@@ -382,6 +382,7 @@ Partial Public Class SG31
                 oSDO = Nothing
             End If
             iConnected = False
+            Connected = False
         Catch ex As Exception
             ctErrorBox(ex.Message & " in sg31Disconnect", vbOKOnly, "valroLia Error")
 

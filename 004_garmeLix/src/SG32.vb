@@ -422,6 +422,7 @@ Public Class SG32
 
             If oSDO IsNot Nothing Then oSDO = Nothing
             iConnected = False
+            Connected = False
 
         Catch ex As Exception
 

@@ -389,6 +389,7 @@ Partial Public Class SG22
             End If
             If oSDO IsNot Nothing Then oSDO = Nothing
             iConnected = False
+            Me.Connected = False
 
         Catch ex As Exception
             Module1.ctErrorBox(ex.Message & " in sg23Disconnect", MsgBoxStyle.ApplicationModal, "valroLia Error")
