@@ -35,7 +35,7 @@ Partial Public Class frmWriteRib
                         bedtpFD.Visibility = DevExpress.XtraBars.BarItemVisibility.Always
                         bedtpFD.Caption = pm.ParamCaption
                     Case "CN", "CD", "SV", "SN", "ZN", "VE",
-                            "VR", "VN", "CO", "RT"
+                            "VR", "VN", "CO", "RT", "CI"
                         ' A third list-type parameter also lands in cboOpt2, adding its items to
                         ' those already there and taking over its Tag and caption.
                         If becboOpt1.Visibility = DevExpress.XtraBars.BarItemVisibility.Never Then
