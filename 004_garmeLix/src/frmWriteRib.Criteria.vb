@@ -31,7 +31,7 @@ Partial Public Class frmWriteRib
                     Case "SD", "DS"
                         bedtpSD.Visibility = DevExpress.XtraBars.BarItemVisibility.Always
                         bedtpSD.Caption = pm.ParamCaption
-                    Case "FD", "DF"
+                    Case "FD", "DF", "DT"
                         bedtpFD.Visibility = DevExpress.XtraBars.BarItemVisibility.Always
                         bedtpFD.Caption = pm.ParamCaption
                     Case "CN", "CD", "SV", "SN", "ZN", "VE",
