@@ -526,7 +526,7 @@ Partial Public Class Form1
                 ' the invalid colour as BackColor2.
                 Dim cInv As Invoice = Ins(GridView1.GetDataSourceRowIndex(e.RowHandle))
 
-                If cInv.ctStatus >= 50 Then
+                If cInv.ctStatus >= Constants.cStatus50Locked Then
                     e.Appearance.ForeColor = CanceledInvColor
                 End If
 
@@ -588,7 +588,7 @@ Partial Public Class Form1
                         Dim d As InvoiceLine = CType(e.Row, InvoiceLine)
                         ' Lines with status 50 or more are cancelled and are left out of every
                         ' footer total. The footer shows only what would be posted.
-                        If d.ctStatus < 50 Then
+                        If d.ctStatus < Constants.cStatus50Locked Then
                             Select Case e.Item.FieldName
                                 Case "Details"
                                     invLineCnt += 1
@@ -625,7 +625,7 @@ Partial Public Class Form1
             If e.RowHandle >= 0 Then
                 ' The line is looked up through the data source index, for the same reason as in
                 ' the invoice grid.
-                If ActiveInvoice.Lines(GridView3.GetDataSourceRowIndex(e.RowHandle)).ctStatus >= 50 Then
+                If ActiveInvoice.Lines(GridView3.GetDataSourceRowIndex(e.RowHandle)).ctStatus >= Constants.cStatus50Locked Then
                     e.Appearance.ForeColor = Me.WarningTextColor
                 End If
             End If

@@ -148,7 +148,7 @@ Partial Public Class Form1
     Private Async Sub btnSaveInvoice_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles btnSaveInvoice.ItemClick
         Try
             'if cancelled then the save will be to reverse the cancel - set to open
-            If ActiveInvoice.ctStatus >= 50 Then
+            If ActiveInvoice.ctStatus >= Constants.cStatus50Locked Then
                 If ctMsgBox("This invoice was cancelled do you want to restore it ?", MsgBoxStyle.YesNo, "valroLia") = MsgBoxResult.Yes Then
                     ' Invoice and every line are reset together so their statuses stay in step.
                     ActiveInvoice.ctStatus = 0

@@ -43,7 +43,7 @@ Partial Public Class Form1
             ' Problem stays True only when the poster reports no errors. It then means the run
             ' went through, and the status check below picks the buttons and alert.
             Dim Problem As Boolean = True
-            If Ins.Where(Function(s) s.InvoiceStatus < 3).Count = 0 Then
+            If Ins.Where(Function(s) s.InvoiceStatus < InvoiceStatuses.Posted).Count = 0 Then
                 ctMsgBox("There are no invoices that haven't been marked as posted", MsgBoxStyle.ApplicationModal, "valroLia")
                 Exit Sub
             End If
@@ -53,9 +53,9 @@ Partial Public Class Form1
             ' cancelled. Invoices for other companies are skipped without a message.
             For Each ins1 As Invoice In Ins
                 If ins1.isSelected Then
-                    If ins1.InvoiceStatus < 3 Then
+                    If ins1.InvoiceStatus < InvoiceStatuses.Posted Then
                         If ins1.CompanyId = sg.ActiveCompanyId Then
-                            If ins1.ctStatus < 50 Then
+                            If ins1.ctStatus < Constants.cStatus50Locked Then
 
                                 sg.PostOneInvoice(True, ins1)
 
@@ -80,7 +80,7 @@ Partial Public Class Form1
             If Problem Then
                 ' Statuses are read again after posting. If none is below 3 the buttons move to
                 ' state 4, otherwise to state 3.
-                If Ins.Where(Function(s) s.InvoiceStatus < 3).Count = 0 Then
+                If Ins.Where(Function(s) s.InvoiceStatus < InvoiceStatuses.Posted).Count = 0 Then
                     ManageSageButtons(4, "")
                     DisplayAlert("No invoices to post", False)
 
@@ -253,7 +253,7 @@ Partial Public Class Form1
                     End Select
                     ' ctStatus 50 or more is treated as cancelled. The filter is cleared so every
                     ' line of it shows.
-                    If .ctStatus < 50 Then
+                    If .ctStatus < Constants.cStatus50Locked Then
                         ' LastEdit is shown day first with a 24-hour clock.
                         lbInvStatus.Text = String.Format("{0} Modified by {1} on {2} ", .InvTypeName, .ctStaff, .LastEdit.ToString("dd/MM/yyyy HH:mm"))
 

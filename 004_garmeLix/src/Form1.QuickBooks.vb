@@ -101,7 +101,7 @@ Partial Public Class Form1
             End If
 
             For Each Inv In Ins
-                If Inv.ctStatus >= 50 Then Continue For
+                If Inv.ctStatus >= Constants.cStatus50Locked Then Continue For
                 ' Invoices for a company other than the active one are skipped, so their customers
                 ' are not linked here.
                 If (Inv.CompanyId <> galretiaQB.ActiveCompanyId) Then Continue For
@@ -209,7 +209,7 @@ Partial Public Class Form1
             End If
             Dim CanManageButtons As Boolean
             ' This count covers every loaded invoice, not only the selected ones.
-            If Ins.Where(Function(s) s.InvoiceStatus < 3).Count = 0 Then
+            If Ins.Where(Function(s) s.InvoiceStatus < InvoiceStatuses.Posted).Count = 0 Then
                 ctMsgBox("There are no invoices that haven't been marked as posted")
                 Exit Sub
             Else
@@ -221,7 +221,7 @@ Partial Public Class Form1
             ' InvoiceStatus below 3, and belongs to the active company.
             For Each Inv In Ins
                 If Not Inv.isSelected Then Continue For
-                If Inv.ctStatus >= 50 Then Continue For
+                If Inv.ctStatus >= Constants.cStatus50Locked Then Continue For
                 If Inv.InvoiceStatus >= 3 Then Continue For
                 If (Inv.CompanyId <> galretiaQB.ActiveCompanyId) Then Continue For
                 ' Credit notes (type 2 and above) are posted as credit memos, the rest as invoices.

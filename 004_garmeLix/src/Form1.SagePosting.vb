@@ -229,7 +229,7 @@ Partial Public Class Form1
             ' InvoiceStatus below 3 means not yet posted. The posting loop below uses the same
             ' limit.
             Dim res = (From iinv In Ins
-                       Where iinv.InvoiceStatus < 3).Count
+                       Where iinv.InvoiceStatus < InvoiceStatuses.Posted).Count
             If res = 0 Then
                 ctMsgBox("There are no invoices that haven't been marked as posted", MsgBoxStyle.ApplicationModal, "valroLia")
                 Exit Sub
@@ -244,9 +244,9 @@ Partial Public Class Form1
             ' skipped without a message.
             For Each inv As Invoice In Ins
                 If inv.isSelected Then
-                    If inv.InvoiceStatus < 3 Then
+                    If inv.InvoiceStatus < InvoiceStatuses.Posted Then
                         If inv.CompanyId = sg.ActiveCompanyId Then
-                            If inv.ctStatus < 50 Then
+                            If inv.ctStatus < Constants.cStatus50Locked Then
                                 sg.PostOneInvoice(False, inv)
                                 ' Only a post that went through (status 3) is recorded, with the
                                 ' number and status PostOneInvoice gave the invoice.

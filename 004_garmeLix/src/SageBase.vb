@@ -124,7 +124,7 @@ Public MustInherit Class SageBase
         Try
             If ins IsNot Nothing Then
                 For Each iHdr As Invoice In ins
-                    If iHdr.isSelected AndAlso iHdr.CompanyId = ActiveCompanyId AndAlso iHdr.ctStatus < 50 Then
+                    If iHdr.isSelected AndAlso iHdr.CompanyId = ActiveCompanyId AndAlso iHdr.ctStatus < Constants.cStatus50Locked Then
                         ' Without a customer record there is nothing to add: valid only when the
                         ' account is already in the accounts.
                         If iHdr.Customer Is Nothing Then

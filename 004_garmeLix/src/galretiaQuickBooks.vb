@@ -424,7 +424,7 @@ Public Class galretiaQuickBooks
       If ins IsNot Nothing Then
         For Each vin In ins
           ' Only selected invoices of the active company with ctStatus below 50 are checked.
-          If vin.isSelected AndAlso vin.CompanyId = ActiveCompanyId AndAlso vin.ctStatus < 50 Then
+          If vin.isSelected AndAlso vin.CompanyId = ActiveCompanyId AndAlso vin.ctStatus < Constants.cStatus50Locked Then
             If vin.Customer.SyncStatus < 1 Then ' If does not Exist
               ' The AccRef check keeps a customer shared by several invoices from being queued
               ' twice.
