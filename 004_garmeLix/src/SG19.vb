@@ -43,7 +43,7 @@ Public Class SG19
                     End If
 
                     oItem.Fields.Item("QTY_ORDER").Value = CDbl(oLine.Quantity)
-                    oItem.Fields.Item("UNIT_PRICE").Value = If(CDbl(oLine.Quantity) <> 0, CDbl(oLine.Net) / CDbl(oLine.Quantity), CDbl(oLine.Net))
+                    oItem.Fields.Item("UNIT_PRICE").Value = UnitPrice(oLine)
                     oItem.Fields.Item("NET_AMOUNT").Value = CDbl(oLine.Net)
                     oItem.Fields.Item("FULL_NET_AMOUNT").Value = CDbl(oLine.Net)
                     oItem.Fields.Item("TAX_AMOUNT").Value = CDbl(oLine.VAT)
@@ -131,7 +131,7 @@ Public Class SG19
                         oItem.Fields.Item("DESCRIPTION").Value = Mid(oLine.Details, 1, 50)
                     End If
                     oItem.Fields.Item("QTY_ORDER").Value = CDbl(oLine.Quantity)
-                    oItem.Fields.Item("UNIT_PRICE").Value = If(CDbl(oLine.Quantity) <> 0, CDbl(oLine.Net) / CDbl(oLine.Quantity), CDbl(oLine.Net))
+                    oItem.Fields.Item("UNIT_PRICE").Value = UnitPrice(oLine)
                     oItem.Fields.Item("NET_AMOUNT").Value = CDbl(oLine.Net)
                     oItem.Fields.Item("FULL_NET_AMOUNT").Value = CDbl(oLine.Net)
                     oItem.Fields.Item("TAX_AMOUNT").Value = CDbl(oLine.VAT)

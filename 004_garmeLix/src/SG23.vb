@@ -49,7 +49,7 @@ Public Class SG23
                     End If
 
                     itm.Fields.Item("QTY_ORDER").Value = Convert.ToDouble(li.Quantity)
-                    itm.Fields.Item("UNIT_PRICE").Value = If(Convert.ToDouble(li.Quantity) <> 0, Convert.ToDouble(li.Net) / Convert.ToDouble(li.Quantity), Convert.ToDouble(li.Net))
+                    itm.Fields.Item("UNIT_PRICE").Value = UnitPrice(li)
                     itm.Fields.Item("NET_AMOUNT").Value = Convert.ToDouble(li.Net)
                     itm.Fields.Item("FULL_NET_AMOUNT").Value = Convert.ToDouble(li.Net)
                     itm.Fields.Item("TAX_AMOUNT").Value = Convert.ToDouble(li.VAT)
@@ -147,7 +147,7 @@ Public Class SG23
                     End If
 
                     itm.Fields.Item("QTY_ORDER").Value = Convert.ToDouble(li.Quantity)
-                    itm.Fields.Item("UNIT_PRICE").Value = If(Convert.ToDouble(li.Quantity) <> 0, Convert.ToDouble(li.Net) / Convert.ToDouble(li.Quantity), Convert.ToDouble(li.Net))
+                    itm.Fields.Item("UNIT_PRICE").Value = UnitPrice(li)
                     itm.Fields.Item("NET_AMOUNT").Value = Convert.ToDouble(li.Net)
                     itm.Fields.Item("FULL_NET_AMOUNT").Value = Convert.ToDouble(li.Net)
                     itm.Fields.Item("TAX_AMOUNT").Value = Convert.ToDouble(li.VAT)

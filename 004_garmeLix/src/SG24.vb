@@ -57,7 +57,7 @@ Public Class SG24 : Inherits SageBase
                     oLine.Fields.Item("QTY_ORDER").Value = CDbl(oInvLine.Quantity)
                     ' Unit price is the line Net divided by the quantity; net and full net take the
                     ' line Net. A line with quantity 3 and Net 30 records a unit price of 10.
-                    oLine.Fields.Item("UNIT_PRICE").Value = If(CDbl(oInvLine.Quantity) <> 0, CDbl(oInvLine.Net) / CDbl(oInvLine.Quantity), CDbl(oInvLine.Net))
+                    oLine.Fields.Item("UNIT_PRICE").Value = UnitPrice(oInvLine)
                     oLine.Fields.Item("NET_AMOUNT").Value = CDbl(oInvLine.Net)
                     oLine.Fields.Item("FULL_NET_AMOUNT").Value = CDbl(oInvLine.Net)
                     oLine.Fields.Item("TAX_AMOUNT").Value = CDbl(oInvLine.VAT)
@@ -165,7 +165,7 @@ Public Class SG24 : Inherits SageBase
 
 
                     oLine.Fields.Item("QTY_ORDER").Value = CDbl(oInvLine.Quantity)
-                    oLine.Fields.Item("UNIT_PRICE").Value = If(CDbl(oInvLine.Quantity) <> 0, CDbl(oInvLine.Net) / CDbl(oInvLine.Quantity), CDbl(oInvLine.Net))
+                    oLine.Fields.Item("UNIT_PRICE").Value = UnitPrice(oInvLine)
                     oLine.Fields.Item("NET_AMOUNT").Value = CDbl(oInvLine.Net)
                     oLine.Fields.Item("FULL_NET_AMOUNT").Value = CDbl(oInvLine.Net)
                     oLine.Fields.Item("TAX_AMOUNT").Value = CDbl(oInvLine.VAT)

@@ -59,7 +59,7 @@ Public Class SG25
                         End If
 
                         oLine.Fields.Item("QTY_ORDER").Value = Convert.ToDouble(.Quantity)
-                        oLine.Fields.Item("UNIT_PRICE").Value = If(Convert.ToDouble(.Quantity) <> 0, Convert.ToDouble(.Net) / Convert.ToDouble(.Quantity), Convert.ToDouble(.Net))
+                        oLine.Fields.Item("UNIT_PRICE").Value = UnitPrice(i.Lines.Item(lCount))
                         oLine.Fields.Item("NET_AMOUNT").Value = Convert.ToDouble(.Net)
                         oLine.Fields.Item("FULL_NET_AMOUNT").Value = Convert.ToDouble(.Net)
                         oLine.Fields.Item("TAX_AMOUNT").Value = Convert.ToDouble(.VAT)
@@ -154,7 +154,7 @@ Public Class SG25
                         End If
 
                         oLine.Fields.Item("QTY_ORDER").Value = Convert.ToDouble(.Quantity)
-                        oLine.Fields.Item("UNIT_PRICE").Value = If(Convert.ToDouble(.Quantity) <> 0, Convert.ToDouble(.Net) / Convert.ToDouble(.Quantity), Convert.ToDouble(.Net))
+                        oLine.Fields.Item("UNIT_PRICE").Value = UnitPrice(i.Lines.Item(lCount))
                         oLine.Fields.Item("NET_AMOUNT").Value = Convert.ToDouble(.Net)
                         oLine.Fields.Item("FULL_NET_AMOUNT").Value = Convert.ToDouble(.Net)
                         oLine.Fields.Item("TAX_AMOUNT").Value = Convert.ToDouble(.VAT)

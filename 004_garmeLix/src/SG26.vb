@@ -39,7 +39,7 @@ Public Class SG26
                         oInv.Fields("DESCRIPTION").Value = Mid(l.Details, 1, 50)
                     End If
                     oInv.Fields("QTY_ORDER").Value = CDbl(l.Quantity)
-                    oInv.Fields("UNIT_PRICE").Value = If(CDbl(l.Quantity) <> 0, CDbl(l.Net) / CDbl(l.Quantity), CDbl(l.Net))
+                    oInv.Fields("UNIT_PRICE").Value = UnitPrice(l)
                     oInv.Fields("NET_AMOUNT").Value = CDbl(l.Net)
                     oInv.Fields("FULL_NET_AMOUNT").Value = CDbl(l.Net)
                     oInv.Fields("TAX_AMOUNT").Value = CDbl(l.VAT)
@@ -130,7 +130,7 @@ Public Class SG26
                         oInv.Fields("DESCRIPTION").Value = Mid(l.Details, 1, 50)
                     End If
                     oInv.Fields("QTY_ORDER").Value = CDbl(l.Quantity)
-                    oInv.Fields("UNIT_PRICE").Value = If(CDbl(l.Quantity) <> 0, CDbl(l.Net) / CDbl(l.Quantity), CDbl(l.Net))
+                    oInv.Fields("UNIT_PRICE").Value = UnitPrice(l)
                     oInv.Fields("NET_AMOUNT").Value = CDbl(l.Net)
                     oInv.Fields("FULL_NET_AMOUNT").Value = CDbl(l.Net)
                     oInv.Fields("TAX_AMOUNT").Value = CDbl(l.VAT)

@@ -39,7 +39,7 @@ Public Class SG29
                         oLine.Fields.Item("DESCRIPTION").Value = Mid(post.Details, 1, 50)
                     End If
                     oLine.Fields.Item("QTY_ORDER").Value = Convert.ToDouble(post.Quantity)
-                    oLine.Fields.Item("UNIT_PRICE").Value = If(Convert.ToDouble(post.Quantity) <> 0, Convert.ToDouble(post.Net) / Convert.ToDouble(post.Quantity), Convert.ToDouble(post.Net))
+                    oLine.Fields.Item("UNIT_PRICE").Value = UnitPrice(post)
                     oLine.Fields.Item("NET_AMOUNT").Value = Convert.ToDouble(post.Net)
                     oLine.Fields.Item("FULL_NET_AMOUNT").Value = Convert.ToDouble(post.Net)
                     oLine.Fields.Item("TAX_AMOUNT").Value = Convert.ToDouble(post.VAT)
@@ -122,7 +122,7 @@ Public Class SG29
                         oLine.Fields.Item("DESCRIPTION").Value = Mid(post.Details, 1, 50)
                     End If
                     oLine.Fields.Item("QTY_ORDER").Value = Convert.ToDouble(post.Quantity)
-                    oLine.Fields.Item("UNIT_PRICE").Value = If(Convert.ToDouble(post.Quantity) <> 0, Convert.ToDouble(post.Net) / Convert.ToDouble(post.Quantity), Convert.ToDouble(post.Net))
+                    oLine.Fields.Item("UNIT_PRICE").Value = UnitPrice(post)
                     oLine.Fields.Item("NET_AMOUNT").Value = Convert.ToDouble(post.Net)
                     oLine.Fields.Item("FULL_NET_AMOUNT").Value = Convert.ToDouble(post.Net)
                     oLine.Fields.Item("TAX_AMOUNT").Value = Convert.ToDouble(post.VAT)

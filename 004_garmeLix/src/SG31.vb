@@ -38,7 +38,7 @@ Partial Public Class SG31
                             oII.Fields.Item("DESCRIPTION").Value = Mid(.Details, 1, 50)
                         End If
                         oII.Fields.Item("QTY_ORDER").Value = Convert.ToDouble(.Quantity)
-                        oII.Fields.Item("UNIT_PRICE").Value = If(Convert.ToDouble(.Quantity) <> 0, Convert.ToDouble(.Net) / Convert.ToDouble(.Quantity), Convert.ToDouble(.Net))
+                        oII.Fields.Item("UNIT_PRICE").Value = UnitPrice(i.Lines(lineno))
                         oII.Fields.Item("NET_AMOUNT").Value = Convert.ToDouble(.Net)
                         oII.Fields.Item("FULL_NET_AMOUNT").Value = Convert.ToDouble(.Net)
                         oII.Fields.Item("TAX_AMOUNT").Value = Convert.ToDouble(.VAT)
@@ -130,7 +130,7 @@ Partial Public Class SG31
                         End If
 
                         oII.Fields.Item("QTY_ORDER").Value = Convert.ToDouble(.Quantity)
-                        oII.Fields.Item("UNIT_PRICE").Value = If(Convert.ToDouble(.Quantity) <> 0, Convert.ToDouble(.Net) / Convert.ToDouble(.Quantity), Convert.ToDouble(.Net))
+                        oII.Fields.Item("UNIT_PRICE").Value = UnitPrice(i.Lines(lineno))
                         oII.Fields.Item("NET_AMOUNT").Value = Convert.ToDouble(.Net)
 
                         oII.Fields.Item("FULL_NET_AMOUNT").Value = Convert.ToDouble(.Net)

@@ -62,7 +62,7 @@ Public Class SG32
                     oIt.Fields.Item("QTY_ORDER").Value = Convert.ToDouble(oiL.Quantity)
                     ' Unit price is the line net divided by the quantity, or the line net when the
                     ' quantity is zero. For example, quantity 3 with net 30 gives a unit price of 10.
-                    oIt.Fields.Item("UNIT_PRICE").Value = If(Convert.ToDouble(oiL.Quantity) <> 0, Convert.ToDouble(oiL.Net) / Convert.ToDouble(oiL.Quantity), Convert.ToDouble(oiL.Net))
+                    oIt.Fields.Item("UNIT_PRICE").Value = UnitPrice(oiL)
                     oIt.Fields.Item("NET_AMOUNT").Value = Convert.ToDouble(oiL.Net)
                     oIt.Fields.Item("FULL_NET_AMOUNT").Value = Convert.ToDouble(oiL.Net)
                     oIt.Fields.Item("TAX_AMOUNT").Value = Convert.ToDouble(oiL.VAT)
@@ -150,7 +150,7 @@ Public Class SG32
                         oIt.Fields.Item("DESCRIPTION").Value = Mid(oiL.Details, 1, 50)
                     End If
                     oIt.Fields.Item("QTY_ORDER").Value = Convert.ToDouble(oiL.Quantity)
-                    oIt.Fields.Item("UNIT_PRICE").Value = If(Convert.ToDouble(oiL.Quantity) <> 0, Convert.ToDouble(oiL.Net) / Convert.ToDouble(oiL.Quantity), Convert.ToDouble(oiL.Net))
+                    oIt.Fields.Item("UNIT_PRICE").Value = UnitPrice(oiL)
                     oIt.Fields.Item("NET_AMOUNT").Value = Convert.ToDouble(oiL.Net)
                     oIt.Fields.Item("FULL_NET_AMOUNT").Value = Convert.ToDouble(oiL.Net)
                     oIt.Fields.Item("TAX_AMOUNT").Value = Convert.ToDouble(oiL.VAT)

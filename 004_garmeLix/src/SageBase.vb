@@ -109,6 +109,14 @@ Public MustInherit Class SageBase
     Public ActiveCompanyId As Integer = 0
 
     Public MustOverride Sub Disconnect()
+
+    ''' <summary>
+    ''' The UNIT_PRICE every version posts: the line net per unit, or the whole line net when the
+    ''' quantity is zero. A line with quantity 3 and net 30 gives 10.
+    ''' </summary>
+    Protected Shared Function UnitPrice(l As InvoiceLine) As Double
+        Return If(CDbl(l.Quantity) <> 0, CDbl(l.Net) / CDbl(l.Quantity), CDbl(l.Net))
+    End Function
     Public MustOverride Function LogOnAccounts(ByVal User As String, ByVal Pwd As String) As String
     Public MustOverride Function CheckCustomer(accref As String) As Boolean
     Public MustOverride Function AddNewCustomers() As Integer

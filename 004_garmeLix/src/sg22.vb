@@ -44,7 +44,7 @@ Partial Public Class SG22
                     ' UNIT_PRICE gets the line net divided by quantity. For example, quantity 2
                     ' and net 10.00 give a unit price of 5.00 and a net amount of 10.00. A zero
                     ' quantity keeps the whole line net.
-                    oInvPostItem.Fields("UNIT_PRICE").Value = If(CDbl(oLine.Quantity) <> 0, CDbl(oLine.Net) / CDbl(oLine.Quantity), CDbl(oLine.Net))
+                    oInvPostItem.Fields("UNIT_PRICE").Value = UnitPrice(oLine)
                     oInvPostItem.Fields("NET_AMOUNT").Value = CDbl(oLine.Net)
 
                     oInvPostItem.Fields("FULL_NET_AMOUNT").Value = CDbl(oLine.Net)
@@ -145,7 +145,7 @@ Partial Public Class SG22
                     If Me.DescMode = 0 Then oInvPostItem.Fields("DESCRIPTION").Value = Mid(oLine.ctLineType, 1, 50) Else oInvPostItem.Fields("DESCRIPTION").Value = Mid(oLine.Details, 1, 50)
                     oInvPostItem.Fields("QTY_ORDER").Value = CDbl(oLine.Quantity)
 
-                    oInvPostItem.Fields("UNIT_PRICE").Value = If(CDbl(oLine.Quantity) <> 0, CDbl(oLine.Net) / CDbl(oLine.Quantity), CDbl(oLine.Net))
+                    oInvPostItem.Fields("UNIT_PRICE").Value = UnitPrice(oLine)
                     oInvPostItem.Fields("NET_AMOUNT").Value = CDbl(oLine.Net)
 
                     oInvPostItem.Fields("FULL_NET_AMOUNT").Value = CDbl(oLine.Net)

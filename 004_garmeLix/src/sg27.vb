@@ -41,7 +41,7 @@ Public Class SG27
                         oitem.Fields.Item("DESCRIPTION").Value = Mid(Ln.Details, 1, 50)
                     End If
                     oitem.Fields.Item("QTY_ORDER").Value = Convert.ToDouble(Ln.Quantity)
-                    oitem.Fields.Item("UNIT_PRICE").Value = If(Convert.ToDouble(Ln.Quantity) <> 0, Convert.ToDouble(Ln.Net) / Convert.ToDouble(Ln.Quantity), Convert.ToDouble(Ln.Net))
+                    oitem.Fields.Item("UNIT_PRICE").Value = UnitPrice(Ln)
                     oitem.Fields.Item("NET_AMOUNT").Value = Convert.ToDouble(Ln.Net)
                     oitem.Fields.Item("FULL_NET_AMOUNT").Value = Convert.ToDouble(Ln.Net)
                     oitem.Fields.Item("TAX_AMOUNT").Value = Convert.ToDouble(Ln.VAT)
@@ -135,7 +135,7 @@ Public Class SG27
                         oitem.Fields.Item("DESCRIPTION").Value = Mid(Ln.Details, 1, 50)
                     End If
                     oitem.Fields.Item("QTY_ORDER").Value = Convert.ToDouble(Ln.Quantity)
-                    oitem.Fields.Item("UNIT_PRICE").Value = If(Convert.ToDouble(Ln.Quantity) <> 0, Convert.ToDouble(Ln.Net) / Convert.ToDouble(Ln.Quantity), Convert.ToDouble(Ln.Net))
+                    oitem.Fields.Item("UNIT_PRICE").Value = UnitPrice(Ln)
                     oitem.Fields.Item("NET_AMOUNT").Value = Convert.ToDouble(Ln.Net)
                     oitem.Fields.Item("FULL_NET_AMOUNT").Value = Convert.ToDouble(Ln.Net)
                     oitem.Fields.Item("TAX_AMOUNT").Value = Convert.ToDouble(Ln.VAT)

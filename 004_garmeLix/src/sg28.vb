@@ -38,7 +38,7 @@ Public Class SG28
                     iItem.Fields.Item("QTY_ORDER").Value = (System.Convert.ToDouble(l.Quantity))
                     ' UNIT_PRICE receives the line net divided by a non-zero quantity. NET_AMOUNT
                     ' and FULL_NET_AMOUNT receive the line net.
-                    iItem.Fields.Item("UNIT_PRICE").Value = If(System.Convert.ToDouble(l.Quantity) <> 0, System.Convert.ToDouble(l.Net) / System.Convert.ToDouble(l.Quantity), System.Convert.ToDouble(l.Net))
+                    iItem.Fields.Item("UNIT_PRICE").Value = UnitPrice(l)
                     iItem.Fields.Item("NET_AMOUNT").Value = (System.Convert.ToDouble(l.Net))
                     iItem.Fields.Item("FULL_NET_AMOUNT").Value = (System.Convert.ToDouble(l.Net))
                     iItem.Fields.Item("TAX_AMOUNT").Value = (System.Convert.ToDouble(l.VAT))
@@ -135,7 +135,7 @@ Public Class SG28
                     End If
 
                     iItem.Fields.Item("QTY_ORDER").Value = (System.Convert.ToDouble(l.Quantity))
-                    iItem.Fields.Item("UNIT_PRICE").Value = If(System.Convert.ToDouble(l.Quantity) <> 0, System.Convert.ToDouble(l.Net) / System.Convert.ToDouble(l.Quantity), System.Convert.ToDouble(l.Net))
+                    iItem.Fields.Item("UNIT_PRICE").Value = UnitPrice(l)
                     iItem.Fields.Item("NET_AMOUNT").Value = (System.Convert.ToDouble(l.Net))
                     iItem.Fields.Item("FULL_NET_AMOUNT").Value = (System.Convert.ToDouble(l.Net))
                     iItem.Fields.Item("TAX_AMOUNT").Value = (System.Convert.ToDouble(l.VAT))

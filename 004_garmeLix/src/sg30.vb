@@ -58,7 +58,7 @@ Public Class SG30
                     End If
 
                     oItem.Fields.Item("QTY_ORDER").Value = Convert.ToDouble(sLine.Quantity)
-                    oItem.Fields.Item("UNIT_PRICE").Value = If(Convert.ToDouble(sLine.Quantity) <> 0, Convert.ToDouble(sLine.Net) / Convert.ToDouble(sLine.Quantity), Convert.ToDouble(sLine.Net))
+                    oItem.Fields.Item("UNIT_PRICE").Value = UnitPrice(sLine)
                     oItem.Fields.Item("NET_AMOUNT").Value = Convert.ToDouble(sLine.Net)
                     oItem.Fields.Item("FULL_NET_AMOUNT").Value = Convert.ToDouble(sLine.Net)
                     oItem.Fields.Item("TAX_AMOUNT").Value = Convert.ToDouble(sLine.VAT)
@@ -150,7 +150,7 @@ Public Class SG30
                         oItem.Fields.Item("DESCRIPTION").Value = Mid(sLine.Details, 1, 50)
                     End If
                     oItem.Fields.Item("QTY_ORDER").Value = Convert.ToDouble(sLine.Quantity)
-                    oItem.Fields.Item("UNIT_PRICE").Value = If(Convert.ToDouble(sLine.Quantity) <> 0, Convert.ToDouble(sLine.Net) / Convert.ToDouble(sLine.Quantity), Convert.ToDouble(sLine.Net))
+                    oItem.Fields.Item("UNIT_PRICE").Value = UnitPrice(sLine)
                     oItem.Fields.Item("NET_AMOUNT").Value = Convert.ToDouble(sLine.Net)
                     oItem.Fields.Item("FULL_NET_AMOUNT").Value = Convert.ToDouble(sLine.Net)
                     oItem.Fields.Item("TAX_AMOUNT").Value = Convert.ToDouble(sLine.VAT)
