@@ -141,9 +141,13 @@ Public Class BulkEmailer
             Else
                 SentCount = CInt(Await Man.SendEmails(Mails, SaveToSentItems))
             End If
-            ' Mails is cleared only when every message is reported sent. Otherwise all of them
-            ' stay queued, including the ones that did go out.
-            If SentCount = mc Then Mails.Clear()
+            ' Mails is cleared when every message is reported sent. When the rest were each
+            ' refused (the manager's FailedMail), only those stay queued; otherwise all stay.
+            If SentCount = mc Then
+                Mails.Clear()
+            ElseIf Man.FailedMailCount = mc - SentCount Then
+                Mails.RemoveAll(Function(m) Not Man.FailedMail.Contains(m))
+            End If
             ' The local SentCount hides the property, so Me is needed to store the result.
             Me.SentCount = SentCount
             Return SentCount

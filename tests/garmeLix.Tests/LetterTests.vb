@@ -124,11 +124,12 @@ Public Class LetterTests
         bulk.Mails.Add(Mail("bob@example.org"))
         Assert.Equal(2, bulk.SendTheMails(True).Result)
         Assert.Equal(1, bulk.NotSentCount)
-        Assert.Equal(3, bulk.MessageCount)
+        ' Only the refused message stays queued, so a second send does not repeat the others.
+        Assert.Equal(1, bulk.MessageCount)
         Assert.Equal(1, man.FailedMailCount)
 
-        ' Sent again, the queued messages keep one copy and one reply-to address.
-        bulk.SendTheMails(True).Wait()
+        ' Sent again, nothing goes out twice, and the queued message keeps one copy and one reply-to address.
+        Assert.Equal(0, bulk.SendTheMails(True).Result)
         Assert.Equal(1, bulk.Mails(0).CC.Count)
         Assert.Equal(1, bulk.Mails(0).ReplyToList.Count)
     End Sub
