@@ -122,6 +122,7 @@ Partial Public Class frmWriteRib
 
 
         Catch ex As Exception
+            ctErrorBox(ex.Message & " in SaveTemplate")
         End Try
     End Sub
     Private Sub btnImportTemplate_ItemClick(sender As Object, e As ItemClickEventArgs) Handles btnImportTemplate.ItemClick
@@ -338,13 +339,17 @@ Partial Public Class frmWriteRib
                 Dim tto As MailMessage = New MailMessage()
 
                 Dim mto As MailAddress
-                ' Each recipient address must be valid, or the MailAddress constructor throws and
-                ' the batch is abandoned.
-                If Not String.IsNullOrEmpty(m.DisplayName) Then
-                    mto = New MailAddress(m.Address, m.DisplayName)
-                Else
-                    mto = New MailAddress(m.Address)
-                End If
+                ' A recipient address the MailAddress constructor refuses skips that message
+                ' only; it is not queued and stays unsent.
+                Try
+                    If Not String.IsNullOrEmpty(m.DisplayName) Then
+                        mto = New MailAddress(m.Address, m.DisplayName)
+                    Else
+                        mto = New MailAddress(m.Address)
+                    End If
+                Catch ex As FormatException
+                    Continue For
+                End Try
                 tto.To.Add(mto)
 
                 tto.Subject = m.Subject

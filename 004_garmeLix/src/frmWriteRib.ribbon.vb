@@ -173,15 +173,20 @@ Partial Public Class frmWriteRib
                 Dim mailMessage As New MailMessage
                 mailMessage.From = fromAddress
                 Dim toAddress As MailAddress
-                If row.Table.Columns.Contains("EmailName") Then
-                    If Not IsDBNull(row("EmailName")) Then
-                        toAddress = New MailAddress(CStr(row("Email")), CStr(row("EmailName")))
+                ' An address the MailAddress constructor refuses skips this row only.
+                Try
+                    If row.Table.Columns.Contains("EmailName") Then
+                        If Not IsDBNull(row("EmailName")) Then
+                            toAddress = New MailAddress(CStr(row("Email")), CStr(row("EmailName")))
+                        Else
+                            toAddress = New MailAddress(CStr(row("Email")))
+                        End If
                     Else
                         toAddress = New MailAddress(CStr(row("Email")))
                     End If
-                Else
-                    toAddress = New MailAddress(CStr(row("Email")))
-                End If
+                Catch ex As FormatException
+                    Continue For
+                End Try
                 mailMessage.To.Add(toAddress)
                 mailMessage.Subject = reportName
 
