@@ -25,7 +25,7 @@ Partial Public Class Form1
           Case "SD", "DS"
             bedtpSD.Visibility = BarItemVisibility.Always
             bedtpSD.Caption = prm.ParamCaption
-          Case "FD", "DF"
+          Case "FD", "DF", "DT"
             bedtpFD.Visibility = BarItemVisibility.Always
             bedtpFD.Caption = prm.ParamCaption
           Case "CN", "CD", "SV", "SN", "ZN", "VE", "VR", "VN", "CO"

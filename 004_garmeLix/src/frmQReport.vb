@@ -792,12 +792,9 @@ Public Class frmQReport
                         bedtpFD.Visibility = DevExpress.XtraBars.BarItemVisibility.Always
                         bedtpFD.Caption = pm.ParamCaption
 
-                    ' One date parameter shows both date editors under the same caption.
-                    ' RunTheReport picks one of them through bedtpSD.Tag.
+                    ' One date parameter shows the finish date editor, which RunTheReport reads
+                    ' unless bedtpSD.Tag names the parameter.
                     Case "DT"
-                        bedtpSD.Visibility = DevExpress.XtraBars.BarItemVisibility.Always
-                        bedtpSD.Caption = pm.ParamCaption
-
                         bedtpFD.Visibility = DevExpress.XtraBars.BarItemVisibility.Always
                         bedtpFD.Caption = pm.ParamCaption
 

@@ -112,6 +112,11 @@ Public Class InvoicingTests
         Await CType(Run(frm, "LoadTheData"), Task)
 
         Assert.Equal("Service 2 in North on 09/03/2031", Ins.Single().Lines.Single().Details)
+
+        ' A day alone shows the finish date editor that it is read from.
+        SetF(frm, "CurrentDefv3", New ctxReportDef With {.ReportParams = "DT,0,Day"})
+        Run(frm, "SetCriteria")
+        Assert.Equal(BarItemVisibility.Always, CType(GetF(frm, "bedtpFD"), BarEditItem).Visibility)
     End Function
 
     <Fact>

@@ -59,6 +59,13 @@ Public Class ReportTests
         Dim rows = rep.RunCtxReport(d, pms).Result
         Assert.Equal(d.WorkingTableName, rows.TableName)
         Assert.Equal({"RepTest A", "RepTest B"}, rows.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("PuName"))).Where(Function(n) n.StartsWith("RepTest")))
+
+        ' A single date shows one editor, and the date chosen there is the one sent.
+        Dim day = QuickReport(New ctxReportDef With {.ReportName = "RepTest Day", .ReportParams = "DT,0,Day"})
+        Dim shown = {"bedtpSD", "bedtpFD"}.Select(Function(n) CType(GetF(day, n), BarEditItem)).Single(Function(b) b.Visibility = BarItemVisibility.Always)
+        shown.EditValue = New Date(2033, 5, 2)
+        Run(day, "RunTheReport")
+        Assert.Equal(New Date(2033, 5, 2), CType(GetF(day, "v3Params"), List(Of ctxParam)).Single().ParamValue)
     End Sub
 
     <Fact>
