@@ -362,6 +362,7 @@ Partial Public Class Form1
 
     Private Sub LoadV3Menu()
         Try
+            cboOptMenu.BeginUpdate()
             Dim reps As List(Of ctxReportMenuItem) = Nothing
 
             reps = CentralApp.CentralReports.BuildInvoicesMenu
@@ -379,7 +380,6 @@ Partial Public Class Form1
                 End If
             End If
             v3Reps = reps(0)
-            beSelectOption.BeginUpdate()
             cboOptMenu.Items.Clear()
 
             If v3Reps.Reports IsNot Nothing Then

@@ -337,7 +337,6 @@ Partial Public Class Form1
             UpdateDisplayAfterGen()
         Catch ex As Exception
             Module1.ctErrorBox(ex.Message & " in GenClick", MsgBoxStyle.ApplicationModal, "valroLia Error")
-            Me.Finalize()
 
         Finally
             Grid.EndUpdate()
