@@ -6,9 +6,9 @@ namespace ctxCore.Models
 	/// <summary>
 	/// Single Place to record the reporting Options available to the system
 	/// </summary>
-	public static class ctxReportingOptions
+	public static partial class ctxReportingOptions
 	{
-		public enum ctxReportTypes
+		public enum ctxEngineReportTypes
 		{
 			/// <summary>
 			/// Members take values from zero in declaration order, so inserting one shifts every

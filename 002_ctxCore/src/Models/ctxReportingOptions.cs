@@ -2,7 +2,7 @@ using System.Collections.Generic;
 
 namespace ctxCore.Models
 {
-  public static  class ctxReportingOptions
+  public static  partial class ctxReportingOptions
     {
         /// <summary>
         /// Values are stored numbers and not in sequence; changing one alters the meaning of saved
