@@ -788,13 +788,9 @@ Public Class frmQReport
                         bedtpSD.Visibility = DevExpress.XtraBars.BarItemVisibility.Always
                         bedtpSD.Caption = pm.ParamCaption
 
-                    Case "FD", "DF"
-                        bedtpFD.Visibility = DevExpress.XtraBars.BarItemVisibility.Always
-                        bedtpFD.Caption = pm.ParamCaption
-
-                    ' One date parameter shows the finish date editor, which RunTheReport reads
-                    ' unless bedtpSD.Tag names the parameter.
-                    Case "DT"
+                    ' One date parameter (DT) shows the finish date editor, which RunTheReport
+                    ' reads unless bedtpSD.Tag names the parameter.
+                    Case "FD", "DF", "DT"
                         bedtpFD.Visibility = DevExpress.XtraBars.BarItemVisibility.Always
                         bedtpFD.Caption = pm.ParamCaption
 
